@@ -1,0 +1,652 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+Imports System.Windows.Interop
+Imports EnvDTE
+Imports EnvDTE80
+Imports BelveNex.Controls
+Imports BelveNex.SolutionEnumerator
+Imports MyCustomControls
+Namespace Support
+Partial Friend Class SolutionExplorerWindow
+
+#Region "Variables"
+
+    Private Const WindowName As String = "winSolutionExplorer"
+    Private Const SW_SHOWMINIMIZED As Integer = 2
+    Private Const SW_SHOWNORMAL As Integer = 1
+    Private Const SW_SHOWMAXIMIZED As Integer = 3
+    Private Const WPF_RESTORETOMAXIMIZED As Integer = 2
+
+    Private m_SolutionNodes As SortableObservableCollection
+    Private csProjectName As String = ""                    'Holder for current project name.
+    Private WithEvents m_CodeModelEvents As EnvDTE80.CodeModelEvents  'link events so that we can later disconnect
+    Private Root As String
+    Private miErrors As Integer = 0
+    Private mbSignToolFinished As Boolean = False
+    Private mbInitializing As Boolean
+    Private mbReady As Boolean
+    Private mbTreeBuilt As Boolean = False
+    Private mhtTriplets As New Hashtable
+    Private moCodeProcessor As CodePrintSession
+    Private mdePIBuildInit As Integer
+    Private m_ProjItem As EnvDTE.ProjectItem
+    Private WithEvents m_ProjectItemsEvents As EnvDTE.ProjectItemsEvents
+    Private WithEvents m_ProjectsEvents As EnvDTE.ProjectsEvents
+    Private WithEvents m_SolutionEvents As EnvDTE.SolutionEvents
+    Private WithEvents m_SolutionHierarchy As EnumerateSolution
+    Private m_sortDescriptionsSolutionExplorer As System.ComponentModel.SortDescriptionCollection
+    Private goWC As SolutionLoaderProgressWindow
+#End Region 'Variables
+
+    Public Sub New()
+        InitializeComponent()
+        ' InitializeComponent must run first, because trwSolution and its image list are used
+        ' below.
+        Dim sAssemblyFolder As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().CodeBase)
+        Root = Path.Combine(sAssemblyFolder, ResourceLoader.GetString(65600)).Replace(ResourceLoader.GetString(65655), "")
+        ' The image list is filled before EnumerateSolution receives trwSolution.NodesImageList.
+        InitializeImageList()
+        m_SolutionHierarchy = New EnumerateSolution(AddInModule.HostApplication, trwSolution.NodesImageList, Root, False)
+        mbInitializing = False
+        ConnectSolutionEvents()
+        AddHandler m_SolutionHierarchy.Changed, AddressOf m_SolutionHierarchy_Changed
+    End Sub
+
+#Region "Window Move"
+    ''' <summary>
+    ''' Field order matches the native POINT and is needed for WINDOWPLACEMENT to marshal correctly.
+    ''' </summary>
+    <Serializable>
+    <StructLayout(LayoutKind.Sequential)>
+    Public Structure POINT
+        Public X As Integer
+        Public Y As Integer
+
+        Public Sub New(ByVal newX As Integer, ByVal newY As Integer)
+            Me.X = newX
+            Me.Y = newY
+        End Sub
+    End Structure
+
+    ''' <summary>
+    ''' Field order matches the native RECT and is needed for WINDOWPLACEMENT to marshal correctly.
+    ''' </summary>
+    <Serializable>
+    <StructLayout(LayoutKind.Sequential)>
+    Public Structure RECT
+        Public Left As Integer
+        Public Top As Integer
+        Public Right As Integer
+        Public Bottom As Integer
+
+        Public Sub New(ByVal newLeft As Integer, ByVal newTop As Integer, ByVal newRight As Integer, ByVal newBottom As Integer)
+            Me.Left = newLeft
+            Me.Top = newTop
+            Me.Right = newRight
+            Me.Bottom = newBottom
+        End Sub
+    End Structure
+
+    ''' <summary>
+    ''' Sequential layout keeps the fields in the native WINDOWPLACEMENT order, so no field may be
+    ''' reordered, added or removed. The type is Serializable so it can be kept in the settings
+    ''' store.
+    ''' </summary>
+    <Serializable>
+    <StructLayout(LayoutKind.Sequential)>
+    Public Structure WINDOWPLACEMENT
+        Public length As Integer
+        Public flags As Integer
+        Public showCmd As Integer
+        Public minPosition As POINT
+        Public maxPosition As POINT
+        Public normalPosition As RECT
+    End Structure
+
+    <DllImport("user32.dll", EntryPoint:="GetWindowPlacement")>
+    Private Shared Function GetWindowPlacement(ByVal hWnd As IntPtr, ByRef lpwndpl As WINDOWPLACEMENT) As Boolean
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="SetWindowPlacement")>
+    Private Shared Function SetWindowPlacement(ByVal hWnd As IntPtr, ByRef lpwndpl As WINDOWPLACEMENT) As Boolean
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="ReleaseCapture")>
+    Public Shared Function ReleaseCapture() As Boolean
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="SendMessage")>
+    Public Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    End Function
+    Private Const WM_NCLBUTTONDOWN As Integer = &HA1
+    Private Const HTCAPTION As Integer = 2
+
+
+    ''' <summary>
+    ''' Handing a left-button press to Windows as a caption click lets the window be dragged by any
+    ''' part of its surface. ReleaseCapture has to run first, because WPF holds mouse capture during
+    ''' the press and the system drag loop would not start while it does.
+    ''' </summary>
+    Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles Me.MouseDown
+        If e.LeftButton = MouseButtonState.Pressed Then
+            Dim sucess As Boolean = ReleaseCapture()
+            Dim hwndSource As HwndSource = CType(PresentationSource.FromVisual(Me), HwndSource)
+            Dim handle As IntPtr = hwndSource.Handle
+            Dim i As Integer = SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+        End If
+    End Sub
+
+    Friend WriteOnly Property CodeProcessor() As CodePrintSession
+        Set(value As CodePrintSession)
+            moCodeProcessor = value
+        End Set
+    End Property
+
+    Friend ReadOnly Property isReady As Boolean
+        Get
+            Return mbReady
+        End Get
+    End Property
+#End Region 'Window Move
+#Region "Event Handlers"
+    Private Sub btnClose_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+        Close()
+    End Sub
+
+    Private Sub tbExport_Click(sender As Object, e As System.EventArgs) Handles tbExport.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(62954), "")
+            txtSolutionExplorerStatus.Text = ""
+            Dim quality As AddInModule.PrintQuality = AddInModule.PrintQuality.Export
+            ' Each output command sets the shared zoom to fit width before rendering, and the
+            ' setting persists in PrintSettings.Current.
+            AddInModule.PrintSettings.Current.Zoom = AddInModule.ZoomLevel.FitWidth
+            ' Export goes ahead only when the add-in is collated and the tree has nodes. Otherwise
+            ' the user only sees the message.
+            If quality = AddInModule.PrintQuality.Export And Not AddInModule.IsCollated Then
+                Dim result As MsgBoxResult = AddInModule.ShowMessage(String.Format(AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.Export, ResourceLoader.GetString(37294)), ResourceLoader.GetString(36057)), "", MsgBoxStyle.Information Or MsgBoxStyle.MsgBoxSetForeground)
+            ElseIf Not (trwSolution.Nodes.Count < 1) Then
+                moCodeProcessor.Execute(quality, Me)
+            End If
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        End Try
+    End Sub
+
+    Private Sub tbPreview_Click(sender As Object, e As System.EventArgs) Handles tbPreview.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(62983), "")
+            txtSolutionExplorerStatus.Text = ""
+            Dim quality As AddInModule.PrintQuality = AddInModule.PrintQuality.Preview
+            AddInModule.PrintSettings.Current.Zoom = AddInModule.ZoomLevel.FitWidth
+            ' An empty tree renders nothing and shows no message.
+            If Not (trwSolution.Nodes.Count < 1) Then
+                moCodeProcessor.Execute(quality, Me)
+            End If
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        Finally
+        End Try
+    End Sub
+
+    Private Sub tbPrint_Click(sender As Object, e As System.EventArgs) Handles tbPrint.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(63014), "")
+            txtSolutionExplorerStatus.Text = ""
+            Dim quality As AddInModule.PrintQuality = AddInModule.PrintQuality.Print
+            AddInModule.PrintSettings.Current.Zoom = AddInModule.ZoomLevel.FitWidth
+            If Not (trwSolution.Nodes.Count < 1) Then
+                moCodeProcessor.Execute(quality, Me)
+            End If
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        Finally
+        End Try
+    End Sub
+
+    Private Sub tbRefresh_Click(sender As Object, e As System.EventArgs) Handles tbRefresh.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(63041), "")
+            ' Set before the rebuild so BuildSolutionExplorerTree sees the forced refresh.
+            AddInModule.ForceRefresh = True
+            BuildSolutionExplorerTree()
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        End Try
+    End Sub
+
+    Private Sub tbRestore_Click(sender As Object, e As System.EventArgs) Handles tbRestore.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(63072), "")
+            RestoreTreeState()
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        End Try
+    End Sub
+
+    Private Sub tbSave_Click(sender As Object, e As System.EventArgs) Handles tbSave.Click
+        Dim sInfo As String = ""
+        Try
+            AddInModule.Logger.Write(ResourceLoader.GetString(24886), ResourceLoader.GetString(63041), "")
+            SaveTreeState()
+        Catch ex As Exception
+            AddInModule.HandleError(ex, sInfo)
+        End Try
+    End Sub
+
+    Private Sub ScrollViewer_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs)
+        Dim scv As ScrollViewer = CType(sender, ScrollViewer)
+        ' Each wheel notch moves exactly one line whatever the size of Delta. Marking the event
+        ' handled stops the default wheel scrolling from also running.
+        If e.Delta > 0 Then
+            scv.LineUp()
+        Else
+            scv.LineDown()
+        End If
+        e.Handled = True
+    End Sub
+
+    ''' <summary>
+    ''' Fires when a TreeView node is collapsed.
+    ''' </summary>
+    ''' <param name="tnThisNode"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub trwSolution_Collapsed(tnThisNode As TreeNode,
+                                      e As RoutedEventArgs) Handles trwSolution.Collapsed
+    End Sub
+
+    Private Sub trwSolution_Expanded(tnNode As TreeNode,
+                                     e As RoutedEventArgs) Handles trwSolution.Expanded
+        ' Children are loaded on the first expand only. Population comes before sorting so the
+        ' newly added children are included in the sort, and each node is sorted once.
+        If tnNode.hasChildren Then
+            If Not tnNode.isPopulated Then
+                Dim NodeTag As AddInModule.NodeTag = tnNode.Tag
+                PopulateChildren(tnNode, NodeTag.Item)
+            End If
+            If Not tnNode.IsSorted Then
+                tnNode.SortChildrenByFolderThenByName()
+            End If
+        End If
+    End Sub
+
+    Private Sub trwSolution_Selected(tvItem As TreeNode,
+                                     e As RoutedEventArgs) Handles trwSolution.Selected
+        Dim NodeTag As AddInModule.NodeTag = tvItem.Tag
+        Dim tvi As TreeViewItem = TryCast(e.OriginalSource, TreeViewItem)
+        If AddInModule.IsDeveloper Then
+            Me.txtSolutionExplorerStatus.Text = String.Format(ResourceLoader.GetString(64857), tvItem.Level, tvItem.Text, tvItem.SortSequence, System.IO.Path.GetFileName(tvItem.ImageFilename), NodeTag.Anchor IsNot Nothing)
+        End If
+    End Sub
+
+    Protected Overrides Sub OnClosing(e As CancelEventArgs)
+        ' The base call raises Closing, so winSolutionExplorer_Closing has already run and may
+        ' have cancelled the close to hide the window instead. The placement is stored on every
+        ' close attempt, including one that only hides.
+        MyBase.OnClosing(e)
+
+        'Store size and position 
+        Dim Wp As New WINDOWPLACEMENT
+        ' GetWindowPlacement requires length to hold the structure size before the call, or it
+        ' fails.
+        Wp.length = Marshal.SizeOf(GetType(WINDOWPLACEMENT))
+
+        Dim Success = GetWindowPlacement(New WindowInteropHelper(TryCast(Me, System.Windows.Window)).Handle, Wp)
+        If Success Then
+            SettingsAccess.Settings.SolutionExplorerWindowPlacement = Wp
+        End If
+        ' Settings are saved even when reading the placement failed, leaving the last stored
+        ' placement in place.
+        SettingsAccess.Settings.Save()
+    End Sub
+
+    Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
+        'Restore size and position 
+        Try
+            Dim Wp As WINDOWPLACEMENT = SettingsAccess.Settings.SolutionExplorerWindowPlacement
+
+            'Skip the restore when the stored rectangle has no width or no height
+            If (Wp.normalPosition.Right = 0) And (Wp.normalPosition.Left = 0) Or (Wp.normalPosition.Top = 0) And (Wp.normalPosition.Bottom = 0) Then
+
+            Else
+                ' The stored length and flags are not relied on and are set again before the call.
+                Wp.length = Marshal.SizeOf(GetType(WINDOWPLACEMENT))
+                Wp.flags = 0
+                ' A window saved while minimized comes back in its normal state, so it never
+                ' reopens as only a taskbar entry.
+                Wp.showCmd = IIf(Wp.showCmd = SW_SHOWMINIMIZED, SW_SHOWNORMAL, Wp.showCmd)
+                SetWindowPlacement(New WindowInteropHelper(TryCast(Me, System.Windows.Window)).Handle, Wp)
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    ''' <summary>
+    ''' This method causes the progress window to make isVisible invisible and not close. 
+    ''' We want to be able to look at the details after initial processing is complete.
+    ''' </summary>
+    Private Sub winSolutionExplorer_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        ' A visible window is hidden and the close is cancelled, so it stays alive for later
+        ' reuse. Only a close that arrives while the window is already hidden goes ahead.
+        If Visibility = System.Windows.Visibility.Visible Then
+            Visibility = System.Windows.Visibility.Hidden
+            e.Cancel = True
+        End If
+    End Sub
+
+    Private Sub winSolutionExplorer_Initialized(sender As Object, e As System.EventArgs) Handles Me.Initialized
+        ' For non-developers every tab header is collapsed, so they cannot switch tabs, and the
+        ' developer status text in the Selected handlers is skipped.
+        If Not AddInModule.IsDeveloper Then
+            Dim tsi As New Style
+            tsi.Setters.Add(New Setter(VisibilityProperty, System.Windows.Visibility.Collapsed))
+            tcMain.ItemContainerStyle = tsi
+        End If
+    End Sub
+
+
+    Private Sub winSolutionExplorer_Loaded(sender As Object,
+                                             e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+
+        LoadLogo()
+        AddInModule.ControlBinder.PrepareLabels(Me, btnAbort, lblMember, lblSolution, lblProject, lblProjectItem)
+
+        ' The output line counter starts from zero each time the window loads.
+        Me.OutputLineCount = 0
+        Me.ucRenderingWindowTitle.Version = AddInModule.SourcePath
+
+        ' Print and export are available only when the add-in is collated. Preview stays enabled.
+        tbPrint.IsEnabled = AddInModule.IsCollated
+
+        tbExport.IsEnabled = AddInModule.IsCollated
+        BuildSolutionExplorerTree()
+    End Sub
+
+#End Region 'Event Handlers
+#Region "Methods"
+#Region "Friend Methods"
+#Region "Friend Event"
+    Friend Delegate Sub AbortRequestHandler(ShowOutput As Boolean)
+    Friend Event AbortRequested As AbortRequestHandler
+#End Region 'Friend Event
+#End Region 'Friend Methods
+#Region "Private Methods"
+#Region "Event Handlers"
+    Private mbAbortClicked As Boolean = False
+
+    Private Sub btnAbort_Click(sender As Object,
+                               e As System.Windows.RoutedEventArgs) Handles btnAbort.Click
+        ' The flag is set before the event is raised, so handlers that read it already see the
+        ' abort.
+        mbAbortClicked = True
+        RaiseEvent AbortRequested(True)
+    End Sub
+
+    Private Sub trwProgress_Collapsed(tnThisNode As TreeNode,
+                                      e As RoutedEventArgs) Handles trwSolution.Collapsed
+    End Sub
+
+    Private Sub trwProgress_Expanded(tnNode As TreeNode,
+                                     e As RoutedEventArgs) Handles trwProgress.Expanded
+        If tnNode.hasChildren Then
+            If Not tnNode.isPopulated Then
+                Dim NodeTag As AddInModule.NodeTag = tnNode.Tag
+                PopulateChildren(tnNode, NodeTag.Item)
+            End If
+            If Not tnNode.IsSorted Then
+                tnNode.SortChildrenByFolderThenByName()
+            End If
+        End If
+    End Sub
+
+    Private Sub trwProgress_Selected(tvItem As TreeNode,
+                                     e As RoutedEventArgs) Handles trwProgress.Selected
+        Dim NodeTag As AddInModule.NodeTag = tvItem.Tag
+        Dim tvi As TreeViewItem = TryCast(e.OriginalSource, TreeViewItem)
+        ' Scrolling to the left end keeps the start of deeply indented node text in view. If the
+        ' template has no part named ScrollViewer, nothing moves.
+        If tvi IsNot Nothing Then
+            With Me.trwProgress.Tree
+                Dim scv As ScrollViewer = TryCast(.Template.FindName("ScrollViewer", Me.trwProgress.Tree), ScrollViewer)
+                If scv IsNot Nothing Then
+                    scv.ScrollToLeftEnd()
+                End If
+            End With
+        End If
+        If AddInModule.IsDeveloper Then
+            Me.txtRenderingStatus.Text = String.Format(ResourceLoader.GetString(65236), tvItem.Level, tvItem.Text, tvItem.isPopulated, tvItem.IsRendered, NodeTag.Anchor IsNot Nothing, tvItem.SortSequence, System.IO.Path.GetFileName(tvItem.ImageFilename))
+        End If
+    End Sub
+#End Region 'Event Handlers
+
+#End Region 'Private Methods
+#End Region 'Methods
+#Region "ICustomPropertyBinding"
+
+
+#Region "Properties"
+    Dim msMemberName As String = ""
+    Dim mdeMemberPercentComplete As Double
+
+    Friend Property NodeToShowProgress As TreeNode
+
+    Public WriteOnly Property SolutionProgressVisibility As Visibility
+        Set(value As Visibility)
+            ' The panel is touched only when its visibility actually changes.
+            Dim bVisibilityChanged As Boolean = grdSolutioneProgress.Visibility <> value
+            If bVisibilityChanged Then
+                grdSolutioneProgress.Visibility = value
+            End If
+        End Set
+    End Property
+
+    Public WriteOnly Property ProjectProgressVisibility As Visibility
+        Set(value As Visibility)
+            Dim bVisibilityChanged As Boolean = grdProjectProgress.Visibility <> value
+            If bVisibilityChanged Then
+                grdProjectProgress.Visibility = value
+            End If
+        End Set
+    End Property
+
+    Public WriteOnly Property ProjectItemProgressVisibility As Visibility
+        Set(value As Visibility)
+            Dim bVisibilityChanged As Boolean = grdProjectItemProgress.Visibility <> value
+            If bVisibilityChanged Then
+                grdProjectItemProgress.Visibility = value
+            End If
+        End Set
+    End Property
+
+    Public Property MemberPercentComplete As Double
+        Get
+            Return mdeMemberPercentComplete
+        End Get
+        Set(value As Double)
+            ' Unlike the other percentages, a repeated value here never refreshes the display,
+            ' including a repeated 0.
+            If mdeMemberPercentComplete <> value Then
+                mdeMemberPercentComplete = value
+                ucCall("MemberPercentComplete")
+                AddInModule.DoEvents()
+            End If
+        End Set
+    End Property
+
+    Dim mlOutputLines As Long = 0
+    Public Property OutputLineCount As Long
+        Get
+            Return mlOutputLines
+        End Get
+        Set(value As Long)
+            ' Every assignment notifies, even when the count is unchanged.
+            mlOutputLines = value
+            ucCall("OutputLineCount")
+        End Set
+    End Property
+
+    Dim mdProgressImageHeight As Integer = 16
+    Public Property ProgressImageHeight As Integer
+        Get
+            Return mdProgressImageHeight
+        End Get
+        Set(value As Integer)
+            mdProgressImageHeight = value
+            ucCall("ProgressImageHeight")
+        End Set
+    End Property
+    Dim mdProgressImageWidth As Integer = 16
+
+    Public Property ProgressImageWidth As Integer
+        Get
+            Return mdProgressImageWidth
+        End Get
+        Set(value As Integer)
+            mdProgressImageWidth = value
+            ucCall("ProgressImageWidth")
+        End Set
+    End Property
+    Dim sMeasurementUnit As String
+    Friend WriteOnly Property ProgressMeasurementUnit As String
+        Set(value As String)
+            ' Lower-cased with the invariant culture so later comparisons do not depend on the
+            ' user's locale. A Nothing value throws here.
+            sMeasurementUnit = value.ToLower(AddInModule.InvariantCultureInfo)
+            AddInModule.DoEvents()
+        End Set
+    End Property
+
+    Dim m_LastProgressNode As TreeNode
+    Dim msProjectItem As String = ""
+    Dim mdeProjectItemPercentComplete As Double
+
+    Public Property ProjectItemPercentComplete As Double
+        Get
+            Return mdeProjectItemPercentComplete
+        End Get
+        Set(value As Double)
+            If mdeProjectItemPercentComplete <> value Or value = 0 Then
+                'Normally we only want to update the display when a value changes. 
+                'However, we always want to reset the display when the value is 0
+                mdeProjectItemPercentComplete = value
+                ucCall("ProjectItemPercentComplete")
+                AddInModule.DoEvents()
+            End If
+        End Set
+    End Property
+
+    Dim msProjectName As String = ""
+    Dim mdeProjectPercentComplete As Double
+
+    Public Property ProjectPercentComplete As Double
+        Get
+            Return mdeProjectPercentComplete
+        End Get
+        Set(value As Double)
+            If mdeProjectPercentComplete <> value Or value = 0 Then
+                'Normally we only want to update the display when a value changes. 
+                'However, we always want to reset the display when the value is 0
+                mdeProjectPercentComplete = value
+                ucCall("ProjectPercentComplete")
+                AddInModule.DoEvents()
+            End If
+        End Set
+    End Property
+
+    Dim m_ActiveTree As wpfTreeview
+    Dim msSolutionName As String = ""
+    Dim mdeSolutionPercentComplete As Double
+
+    Public Property SolutionPercentComplete As Double
+        Get
+            Return mdeSolutionPercentComplete
+        End Get
+        Set(value As Double)
+            If mdeSolutionPercentComplete <> value Or value = 0 Then
+                'Normally we only want to update the display when a value changes. 
+                'However, we always want to reset the display when the value is 0
+                mdeSolutionPercentComplete = value
+                ucCall("SolutionPercentComplete")
+                AddInModule.DoEvents()
+            End If
+        End Set
+    End Property
+
+    Dim m_ProgressVisibility As Visibility
+
+    Public Property MemberName As String
+        Get
+            Return msMemberName
+        End Get
+        Set(value As String)
+            ' Names notify only when the text changes, so setting the same name again causes no
+            ' redraw.
+            If msMemberName <> value Then
+                msMemberName = value
+                ucCall("MemberName")
+            End If
+        End Set
+    End Property
+
+    Public Property ProjectItemName As String
+        Get
+            Return msProjectItem
+        End Get
+        Set(value As String)
+            If msProjectItem <> value Then
+                msProjectItem = value
+                ucCall("ProjectItemName")
+            End If
+        End Set
+    End Property
+
+    Public Property ProjectName As String
+        Get
+            Return msProjectName
+        End Get
+        Set(value As String)
+            If msProjectName <> value Then
+                msProjectName = value
+                ucCall("ProjectName")
+            End If
+        End Set
+    End Property
+
+    Public Property SolutionName As String
+        Get
+            Return msSolutionName
+        End Get
+        Set(value As String)
+            If msSolutionName <> value Then
+                msSolutionName = value
+                ucCall("SolutionName")
+            End If
+        End Set
+    End Property
+
+    Friend WriteOnly Property Status As String
+        Set(value As String)
+            UpdateStatusBar(value)
+            AddInModule.DoEvents()
+        End Set
+    End Property
+#End Region 'Properties
+#End Region 'ICustomPropertyBinding
+#Region "Events"
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+#End Region 'Events
+
+End Class
+End Namespace

@@ -1,0 +1,52 @@
+Namespace Support
+
+    ''' <summary>
+    ''' Pairs an extension, kept in its original case, with its language kind. Both values stay
+    ''' writable after construction.
+    ''' </summary>
+    Friend Class MapEntry
+        Private m_Extensions As String
+
+        Private m_Language As AddInModule.StageKind
+
+        ''' <summary>
+        ''' Leaves Key Nothing and Kind at the enum's zero value.
+        ''' </summary>
+        Public Sub New()
+
+        End Sub
+
+        Public Sub New(extensions As String, language As AddInModule.StageKind)
+
+            m_Extensions = extensions
+
+            m_Language = language
+
+        End Sub
+
+        Friend Property Key() As String
+            Get
+
+                Return m_Extensions
+            End Get
+            Set(value As String)
+
+                m_Extensions = value
+
+            End Set
+        End Property
+
+        Friend Property Kind() As AddInModule.StageKind
+            Get
+
+                Return m_Language
+            End Get
+            Set(value As AddInModule.StageKind)
+
+                m_Language = value
+
+            End Set
+        End Property
+    End Class
+
+End Namespace

@@ -1,0 +1,102 @@
+Imports C1.C1Preview
+Imports BelveNex
+Imports BelveNex.PrintPreview
+
+
+Namespace Support
+
+    Friend Class RenderBase
+        Private Const cModulename As String = "clsRenderBase"
+
+        Private mStyle As Style
+        Private mDocOutput As SolutionExplorerWindow
+        Private mRenderSourceCode As S1RenderSourceCode
+        Private miCurrentLine As Integer
+        Private mOutlinesByEndLineNumber As SortedList
+        Private mOutlinesByStartLineNumber As SortedList
+        Private mblnClosedOutlines As Boolean
+        Private mOptions As PrintJobData
+        Private mblnStopped As Boolean = True
+
+        Friend Sub New(ByRef RenderworkCode As S1RenderSourceCode, ByRef DocOutput As SolutionExplorerWindow,
+                       ByVal Outlines As SortedList)
+            Me.mRenderSourceCode = RenderworkCode
+            Me.mRenderSourceCode.OutlinesByStartLineNumber = Outlines
+            Me.mDocOutput = DocOutput
+            Me.mOutlinesByStartLineNumber = Outlines
+            Me.mblnClosedOutlines = False
+            Me.mRenderSourceCode.OutputCodeInClosedOutlines = AddInModule.PrintSettings.RenderToPageView.AutoCollapse
+            Me.mblnStopped = True
+        End Sub
+
+        Friend Property RenderStyle() As Style
+            Get
+                Return Me.mStyle
+            End Get
+            Set(ByVal Value As Style)
+                Me.mStyle = Value
+            End Set
+        End Property
+
+        Public Property Outlines() As SortedList
+            Get
+                Return Me.mOutlinesByStartLineNumber
+            End Get
+            Set(ByVal Value As SortedList)
+                Me.mOutlinesByStartLineNumber = Value
+                If Me.mOutlinesByEndLineNumber Is Nothing Then
+                    Me.mOutlinesByEndLineNumber = New SortedList()
+                Else
+                    Me.mOutlinesByEndLineNumber.Clear()
+                End If
+
+                For l As Integer = 0 To Me.mOutlinesByStartLineNumber.Count - 1
+                    Dim myOutline As BelveNex.Outlines.Outline = CType(Me.mOutlinesByStartLineNumber.GetByIndex(l), BelveNex.Outlines.Outline)
+                    If Not Me.mOutlinesByEndLineNumber.ContainsKey(myOutline.EndLine) Then
+                        Me.mOutlinesByEndLineNumber.Add(myOutline.EndLine, myOutline)
+                    End If
+                Next
+            End Set
+        End Property
+
+#Region "Public Properties"
+        Public Property Options() As PrintJobData
+            Get
+                Return Me.mOptions
+            End Get
+            Set(ByVal Value As PrintJobData)
+                Me.mOptions = Value
+            End Set
+
+        End Property
+#End Region
+
+#Region "Private Properties"
+        Private ReadOnly Property FullName() As String
+            Get
+                Dim solutionPath As String = AddInModule.HostApplication.Solution.FullName
+                Dim loc As Integer = solutionPath.LastIndexOf(ResourceLoader.GetString(1061))
+
+                If loc = -1 Then
+
+                    solutionPath = AddInModule.HostApplication.Solution.FullName
+
+                Else
+
+                    Dim FileDirectory As String = solutionPath.Substring(loc + 1)
+
+                    Dim AddLB As String = ResourceLoader.GetString(1064)
+                    solutionPath = AddInModule.AdjustString(FileDirectory, AddLB)
+
+                End If
+
+                Return solutionPath
+            End Get
+
+
+        End Property
+#End Region
+
+
+    End Class
+End Namespace

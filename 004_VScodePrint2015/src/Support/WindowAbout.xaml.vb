@@ -1,0 +1,92 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+Imports System.Windows.Interop
+Imports System.Runtime.InteropServices
+
+Namespace Support
+Partial Friend Class RegistrationWindow
+    Inherits MyCustomControls.CustomWindow
+#Region "Declarations, Properties, Constructors & Destructors"
+    <DllImport("user32.dll")>
+    Public Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    End Function
+    <DllImport("user32.dll")>
+    Public Shared Function ReleaseCapture() As Boolean
+    End Function
+
+    ''' <summary>
+    ''' Sending WM_NCLBUTTONDOWN with HTCAPTION makes Windows treat the click as a click on the
+    ''' title bar, so the window can be dragged from any point.
+    ''' </summary>
+    Const HTCAPTION As Integer = &H2
+    Const WM_NCLBUTTONDOWN As Integer = &HA1
+
+    Private mboolRegistered As AddInModule.MessageCode
+    Private mstrRegisteredKey As String
+    Private mstrRegisteredProductCode As String
+    Private mstrRegisteredVersion As String
+    Private mstrRegisteredDate As String
+
+    Friend WithEvents picFormTitle As System.Windows.Forms.PictureBox
+    Private WithEvents m_CheckRegistration As VScodePrint2015.clsChabiWala
+
+    Public Sub New()
+        InitializeComponent()
+
+        Dim strRemainDaysToExpireMessage As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
+        ' These run before the registered check below, which reads mstrRegisteredDate.
+        CheckRegistration()
+        ProductVersionGetInfo()
+        ' Find out whether the software is registered or not
+        If AddInModule.IsCollated Then
+            txtRegisteredUserName.Text = strRemainDaysToExpireMessage
+            txtPurchaseDate.Text = mstrRegisteredDate
+            ' Hidden rather than Collapsed keeps the button's space, so Close does not shift left.
+            btnBuyNow.Visibility = Visibility.Hidden
+            txtPurchaseDate.Visibility = Visibility.Visible
+        Else
+            txtRegisteredUserName.Text = AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageBoxCodesRegistration, ResourceLoader.GetString(20243))
+            btnBuyNow.Visibility = Visibility.Visible
+            txtPurchaseDate.Visibility = Visibility.Hidden
+            ' Cleared so no date is shown while unregistered.
+            txtPurchaseDate.Text = ""
+        End If
+
+        ucWindowTitle.Version = AddInModule.SourcePath
+
+        Me.Caption = ResourceLoader.GetString(36501)
+    End Sub
+#End Region
+#Region "Constructors"
+    Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles Me.MouseDown
+
+        If e.LeftButton = MouseButtonState.Pressed Then
+            ' WPF holds mouse capture during the press; releasing it lets the system move loop
+            ' take the drag.
+            ReleaseCapture()
+            Dim s As HwndSource = PresentationSource.FromVisual(Me)
+            Dim p As IntPtr = s.Handle
+            Dim result As Integer = SendMessage(p, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Close the current window
+    ''' </summary>
+    Private Sub btnClose_Click(sender As Object, e As RoutedEventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub btnBuyNow_Click(sender As Object, e As RoutedEventArgs)
+        ' Buy now - provide the purchase link here
+        Dim strOnlineStoreUrl As String = ResourceLoader.GetString(36512)
+        ' With the .NET Framework default of shell execute, a URL opens in the default browser.
+        Dim webReference As Process = Process.Start(New ProcessStartInfo(strOnlineStoreUrl))
+        e.Handled = True
+
+    End Sub
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,651 @@
+Option Explicit On
+Option Infer Off
+
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports Support
+
+Namespace VScodePrint2015
+
+Partial Friend Class PrintOptionsWindow
+  Inherits MyCustomControls.CustomWindow
+
+  'Helper routine to set the selected index
+  Private Sub SelectColorUsing(ByVal TargetValue As BelveNex.PrintPreview.enColorUsing)
+    Dim lngIndex As Integer
+    Dim objItem As ComboItem
+
+    'Determine the selected index by comparing values
+    For lngIndex = 0 To cboColorUsing.Items.Count - 1
+      objItem = cboColorUsing.Items.Item(lngIndex)
+      If objItem.Value = TargetValue Then Exit For
+    Next lngIndex
+    ' When no item matches, the loop ends with the index equal to Count, so the first entry is
+    ' shown instead.
+    If lngIndex = cboColorUsing.Items.Count Then lngIndex = 0
+    'Show the selected index
+    If cboColorUsing.Items.Count > 0 Then cboColorUsing.SelectedIndex = lngIndex
+  End Sub
+
+  ''' <summary>
+  ''' Loads one font item into the font controls. With RefreshRtb False, the caller can change
+  ''' several items and refresh the sample once.
+  ''' </summary>
+  Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshRtb As Boolean = True)
+    Dim objFontItem As BelveNex.PrintPreview.clsFontItem
+    Dim strSize As String
+    Dim strProcName As String = ""
+
+    Try
+      AddInModule.Logger.uw(ResourceLoader.kr(24970), ResourceLoader.kr(48422), "")
+      'Don't allow inter-initialization of toolbar
+      If AddInModule.ShowHeaders Then Return
+      ' The flag is set before the controls are touched, so a nested call that arrives during the
+      ' update returns at the check above.
+      AddInModule.ShowHeaders = True
+
+      'Get the appropriate family
+      If AddInModule.PrintSettings.rl.ColorUsing = BelveNex.PrintPreview.enColorUsing.Custom Then
+        ' In custom colour mode the font comes from the custom set; in every other mode it comes
+        ' from the editor font set.
+        objFontItem = AddInModule.PrintSettings.rl.CustomFontItems.Font(FontItemKey)
+      Else
+        objFontItem = AddInModule.PrintSettings.rl.EditorFontItems.Font(FontItemKey)
+      End If
+
+      'Trim font name
+      strSize = Microsoft.VisualBasic.Trim(objFontItem.Name)
+      'Candidate for cult sensitivity, but we will create settings using the same locale.
+      cboFontNames.SelectedIndex = cboFontNames.Items.IndexOf(strSize)
+      ' A font name that is not in the list falls back to the first font.
+      If cboFontNames.SelectedIndex = -1 Then cboFontNames.SelectedIndex = 0
+      'Size is value and is not culture sensitive
+      strSize = objFontItem.Size
+      ' A size that is not in the list gives IndexOf -1, which leaves the size box with no
+      ' selection.
+      cboFontSizes.SelectedIndex = cboFontSizes.Items.IndexOf(strSize)
+
+      'Font Style
+      chkFontBold.IsChecked = objFontItem.Bold
+
+      'Set colors
+      clrFontForeground.Color = AddInModule.civ(objFontItem.Foreground)
+      clrFontBackground.Color = AddInModule.civ(objFontItem.Background)
+
+      'Set disabled
+      lblFontName.IsEnabled = Not objFontItem.ShowDisabled
+      cboFontNames.IsEnabled = Not objFontItem.ShowDisabled
+      lblFontSize.IsEnabled = Not objFontItem.ShowDisabled
+      cboFontSizes.IsEnabled = Not objFontItem.ShowDisabled
+      chkFontBold.IsEnabled = Not objFontItem.ShowDisabled
+      chkOutputInColor.IsEnabled = Not objFontItem.ShowDisabled
+      lblFontForeground.IsEnabled = Not objFontItem.ShowDisabled
+      lblFontBackground.IsEnabled = Not objFontItem.ShowDisabled
+      chkOutputInColor.IsEnabled = Not objFontItem.ShowDisabled
+
+      AddInModule.cip()
+      'Refresh sample
+      If RefreshRtb Then
+        QueueRefresh()
+      End If
+      'Don't allow inter-initialization of toolbar
+      AddInModule.ShowHeaders = False
+
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+
+#Region " Output Tab"
+  '=======================================================================================
+  'Control cluster:
+  ' Control cluster: OutputIndex
+  '  chkOutputIndex, rbtnIndexEndofProjectItem, rbtnIndexEndofProject,
+  '   rbtnIndexEndofSolution, rbtnIndexEndofOutput
+  'Methods:       InitializeIndexOptions       - initializes the output tab
+  '---------------------------------------------------------------------------------------
+  Private Sub InitializeIndexOptions()
+    ' Settings are copied into the controls before the handlers are attached below, so these
+    ' assignments do not write back through the change handlers.
+    AddInModule.ControlBinder.qi(Me, New Object() {chkOutputIndex,
+          rbtnIndexEndofProjectItem, rbtnIndexEndofProject, rbtnIndexEndofSolution, rbtnIndexEndofOutput})
+
+    chkOutputIndex.IsChecked = AddInModule.PrintSettings.rj.blg
+
+    'Select the appropriate radio button
+    Select Case AddInModule.PrintSettings.rj.blh
+      Case AddInModule.PrintRange.EndOfProjectItem
+        rbtnIndexEndofProjectItem.IsChecked = True
+      Case AddInModule.PrintRange.EndOfProject
+        rbtnIndexEndofProject.IsChecked = True
+      Case AddInModule.PrintRange.EndOfSolution
+        rbtnIndexEndofSolution.IsChecked = True
+      Case AddInModule.PrintRange.EndOfOutput
+        rbtnIndexEndofOutput.IsChecked = True
+    End Select
+
+    'Enable/disable based on Index output
+    rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.rj.blg
+    ' The end-of radio buttons are usable only while an index is being printed.
+    rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.rj.blg
+    rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.rj.blg
+    rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.rj.blg
+
+    'add event handlers
+    AddHandler chkOutputIndex.Checked, AddressOf chkOutputIndex_Changed
+    AddHandler chkOutputIndex.Unchecked, AddressOf chkOutputIndex_Changed
+    AddHandler rbtnIndexEndofProjectItem.Checked, AddressOf rbtnIndexEndofProjectItem_Changed
+    AddHandler rbtnIndexEndofProjectItem.Unchecked, AddressOf rbtnIndexEndofProjectItem_Changed
+    AddHandler rbtnIndexEndofProject.Checked, AddressOf rbtnIndexEndofProject_Changed
+    AddHandler rbtnIndexEndofProject.Unchecked, AddressOf rbtnIndexEndofProject_Changed
+    AddHandler rbtnIndexEndofSolution.Checked, AddressOf rbtnIndexEndofSolution_Changed
+    AddHandler rbtnIndexEndofSolution.Unchecked, AddressOf rbtnIndexEndofSolution_Changed
+    AddHandler rbtnIndexEndofOutput.Checked, AddressOf rbtnIndexEndofOutput_Changed
+    AddHandler rbtnIndexEndofOutput.Unchecked, AddressOf rbtnIndexEndofOutput_Changed
+
+    'set focus and exit
+    chkOutputIndex.Focus()
+  End Sub
+  ''' <summary>
+  ''' Stores whether an index is printed and enables or disables the placement choices to match.
+  ''' </summary>
+  Private Sub chkOutputIndex_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
+    Dim strProcName As String = ""
+
+    'Avoid inter-initialization or exiting.
+    If AddInModule.ShowFooters Then Return
+    Try
+      AddInModule.PrintSettings.rj.blg = chkOutputIndex.IsChecked.Value
+
+      'Enable/disable based on Index output
+      rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.rj.blg
+      rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.rj.blg
+      rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.rj.blg
+      rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.rj.blg
+
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+  ''' <summary>
+  ''' The handler is wired to both Checked and Unchecked, and it stores its own placement whichever
+  ''' event fired.
+  ''' </summary>
+  Private Sub rbtnIndexEndofOutput_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
+    Dim strProcName As String = ""
+
+    'Avoid inter-initialization or exiting.
+    If AddInModule.ShowFooters Then Return
+    Try
+      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfOutput
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+  Private Sub rbtnIndexEndofProjectItem_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
+    Dim strProcName As String = ""
+
+    'Avoid inter-initialization or exiting.
+    If AddInModule.ShowFooters Then Return
+    Try
+      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfProjectItem
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+  Private Sub rbtnIndexEndofProject_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
+    Dim strProcName As String = ""
+
+    'Avoid inter-initialization or exiting.
+    If AddInModule.ShowFooters Then Return
+    Try
+      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfProject
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+  Private Sub rbtnIndexEndofSolution_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
+    Dim strProcName As String = ""
+
+    'Avoid inter-initialization or exiting.
+    If AddInModule.ShowFooters Then Return
+    Try
+      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfSolution
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+#End Region
+
+#Region " Page Page"
+  '=======================================================================================
+  'Control cluster:
+  ' Control cluster: Papers
+  '  lblPaperSize, cboPaperSizes
+  ' Control cluster: Orientation
+  '  lblOrientation, rbtnPageOrientationPortrait, rbtnPageOrientationLandscape
+  ' Control cluster: Margins
+  '  lblUnits cboMarginUnits
+  '  txtMarginTop, txtMarginBottom, txtMarginLeft, txtMarginRight
+  '---------------------------------------------------------------------------------------
+  Private Sub InitializePageSetup()
+    ' Every control is filled from the settings before any change handler is attached. Because of
+    ' this, loading values neither writes back to the settings nor queues a preview refresh.
+    Dim strProcName As String = ""
+
+    Try
+      AddInModule.ControlBinder.qi(Me, New Object() {lblPaperSize, lblOrientation, rbtnPageOrientationPortrait, rbtnPageOrientationLandscape, lblUnits})
+
+      'Fill combobox with paper sizes then select the current
+      PopulatePaperSizes()
+      'The set the selected one
+      SelectPaperKind(AddInModule.PrintSettings.rq.bnb)
+      'Select appropriate orientation
+      If AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Landscape Then
+        rbtnPageOrientationLandscape.IsChecked = True
+      Else
+        rbtnPageOrientationPortrait.IsChecked = True
+      End If
+
+      'So we show then show selected values
+      With txtMarginTop
+        ' All four margins start at 0 to 20, with two decimals, 0.01 steps and 0.5 as the default,
+        ' before the stored values are applied.
+        .DecimalPlaces = 2
+        .Minimum = 0
+        .Maximum = 20
+        .Increment = 0.01D
+        .Value = 0.5D
+      End With
+      With txtMarginBottom
+        .DecimalPlaces = 2
+        .Minimum = 0
+        .Maximum = 20
+        .Increment = 0.01D
+        .Value = 0.5D
+      End With
+      With txtMarginLeft
+        .DecimalPlaces = 2
+        .Minimum = 0
+        .Maximum = 20
+        .Increment = 0.01D
+        .Value = 0.5D
+      End With
+      With txtMarginRight
+        .DecimalPlaces = 2
+        .Minimum = 0
+        .Maximum = 20
+        .Increment = 0.01D
+        .Value = 0.5D
+      End With
+      With cboMarginUnits
+        .Items.Clear()
+        Dim intIndex As Integer
+        AddInModule.cip()
+        ' The first unit item is the one that ConvertMarginUnits treats as inches, and the second
+        ' is the one it treats as centimetres.
+        intIndex = .Items.Add(New ComboItem(AddInModule.ControlBinder.qi(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
+        intIndex = .Items.Add(New ComboItem(AddInModule.ControlBinder.qi(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
+        .SelectedIndex = 0
+      End With
+
+      SelectMarginUnit(AddInModule.PrintSettings.rq.bna.bms)
+      'Assumed that if the unit is changed then new values are current
+      If AddInModule.PrintSettings.rq.bna.bmu >= txtMarginTop.Minimum And AddInModule.PrintSettings.rq.bna.bmu < txtMarginTop.Maximum Then
+        txtMarginTop.Value = AddInModule.PrintSettings.rq.bna.bmu
+      Else
+        ' An out-of-range top margin is replaced by the control Minimum, both in the settings and
+        ' on screen.
+        AddInModule.PrintSettings.rq.bna.bmu = txtMarginTop.Minimum
+        txtMarginTop.Value = AddInModule.PrintSettings.rq.bna.bmu
+      End If
+      If AddInModule.PrintSettings.rq.bna.bmq >= txtMarginBottom.Minimum And AddInModule.PrintSettings.rq.bna.bmq < txtMarginBottom.Maximum Then
+        txtMarginBottom.Value = AddInModule.PrintSettings.rq.bna.bmq
+      Else
+        AddInModule.PrintSettings.rq.bna.bmq = txtMarginBottom.Minimum
+        txtMarginBottom.Value = AddInModule.PrintSettings.rq.bna.bmq
+      End If
+      If AddInModule.PrintSettings.rq.bna.bmr >= txtMarginLeft.Minimum And AddInModule.PrintSettings.rq.bna.bmr < txtMarginLeft.Maximum Then
+        txtMarginLeft.Value = AddInModule.PrintSettings.rq.bna.bmr
+      Else
+        AddInModule.PrintSettings.rq.bna.bmr = txtMarginLeft.Minimum
+        txtMarginLeft.Value = AddInModule.PrintSettings.rq.bna.bmr
+      End If
+      If AddInModule.PrintSettings.rq.bna.bmt >= txtMarginRight.Minimum And AddInModule.PrintSettings.rq.bna.bmt <= txtMarginRight.Maximum Then
+        txtMarginRight.Value = AddInModule.PrintSettings.rq.bna.bmt
+      Else
+        AddInModule.PrintSettings.rq.bna.bmt = txtMarginRight.Minimum
+        txtMarginRight.Value = AddInModule.PrintSettings.rq.bna.bmt
+      End If
+
+      'Because of a display bug in the control, we need to increment and decrement
+      txtMarginTop.Value += 0.1D
+      txtMarginTop.Value -= 0.1D
+      txtMarginBottom.Value += 0.1D
+      txtMarginBottom.Value -= 0.1D
+      txtMarginLeft.Value += 0.1D
+      txtMarginLeft.Value -= 0.1D
+      txtMarginRight.Value += 0.1D
+      txtMarginRight.Value -= 0.1D
+
+      'Reset stored values that are out of range
+      ClampMarginValues()
+
+      'page sizes
+      AddHandler cboPaperSizes.SelectionChanged, AddressOf cboPaperSizes_SelectionChanged
+      'margin values
+      AddHandler txtMarginLeft.ValueChanged, AddressOf OnMarginLeftChanged
+      AddHandler txtMarginRight.ValueChanged, AddressOf OnMarginRightChanged
+      AddHandler txtMarginTop.ValueChanged, AddressOf OnMarginTopChanged
+      AddHandler txtMarginBottom.ValueChanged, AddressOf OnMarginBottomChanged
+      'units
+      AddHandler Me.cboMarginUnits.SelectionChanged, AddressOf cboMarginUnits_ValuesChanged
+      'page orientation
+      AddHandler rbtnPageOrientationLandscape.Checked, AddressOf OrientationChanged
+      AddHandler rbtnPageOrientationPortrait.Checked, AddressOf OrientationChanged
+
+      'set focus
+      Dim blnFocused As Boolean = cboPaperSizes.Focus()
+    Catch exThis As Exception
+      AddInModule.adi(exThis, strProcName)
+    End Try
+  End Sub
+
+  Private Sub SelectMarginUnit(ByVal TargetValue As String)
+    Dim lngIndex As Integer
+    Dim objItem As ComboItem
+
+    'Determine the selected index by comparing values
+    For lngIndex = 0 To cboMarginUnits.Items.Count - 1
+      objItem = cboMarginUnits.Items.Item(lngIndex)
+      If objItem.Value = TargetValue Then Exit For
+    Next lngIndex
+    ' When no item matches, the loop ends with the index equal to Count, so the first unit is
+    ' shown.
+    If lngIndex = cboMarginUnits.Items.Count Then lngIndex = 0
+    'Show the selected index
+    If cboMarginUnits.Items.Count > 0 Then cboMarginUnits.SelectedIndex = lngIndex
+  End Sub
+  Private Sub PopulatePaperSizes()
+    Dim colProperSizes As Collection
+    Dim objPaperSize As Printing.PaperSize
+
+    colProperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.rs.bnn)
+    cboPaperSizes.Items.Clear()
+    AddInModule.PrintSettings.rx.Clear()
+    For Each objPaperSize In GetPrinterPaperSizes(AddInModule.PrintSettings.rs.bnn)
+      Try 'Items may not have non-blank name and value pair
+        ' An item whose name or raw kind cannot form a ComboItem is skipped, and the rest of the
+        ' list is still filled.
+        cboPaperSizes.Items.Add(New ComboItem(objPaperSize.PaperName, objPaperSize.RawKind))
+      Catch
+      End Try
+    Next
+  End Sub
+  Private Function GetPrinterPaperSizes(ByVal PrinterName As String) As Collection
+    Dim colPaperSizes As New Collection
+    Dim objPrinterPrintDocument As New System.Drawing.Printing.PrintDocument
+    Dim objPrinterSettings As New System.Drawing.Printing.PrinterSettings
+    Dim objPaperSize As Printing.PaperSize
+
+    'Get all the printer's characteristics
+    objPrinterSettings.PrinterName = PrinterName
+    ' An invalid or unknown printer name yields an empty collection. The paper combo is then empty
+    ' and nothing gets selected.
+    If objPrinterSettings.IsValid Then
+      For Each objPaperSize In objPrinterSettings.PaperSizes
+        ' Only sizes whose kind is defined in PaperKind are kept, so printer-specific raw kinds
+        ' are dropped. For every listed item, RawKind equals the PaperKind value.
+        If [Enum].IsDefined(objPaperSize.Kind.GetType, objPaperSize.Kind) Then
+          ' RawKind is also the collection key, so a repeated kind keeps only its first entry.
+          If Not colPaperSizes.Contains(objPaperSize.RawKind) Then colPaperSizes.Add(objPaperSize, objPaperSize.RawKind)
+        End If
+      Next objPaperSize
+    End If
+    'Clean up
+    objPrinterPrintDocument.Dispose()
+    objPrinterSettings = Nothing
+
+    Return colPaperSizes
+  End Function
+
+  Private Sub SelectPaperKind(ByVal TargetValue As Printing.PaperKind)
+    Dim lngIndex As Integer
+    Dim objItem As ComboItem
+
+    'Determine the selected index by comparing values
+    For lngIndex = 0 To cboPaperSizes.Items.Count - 1
+      objItem = cboPaperSizes.Items.Item(lngIndex)
+      ' This match works because every listed Value is the RawKind of a defined PaperKind.
+      If objItem.Value = TargetValue Then Exit For
+    Next lngIndex
+    ' When no item matches, the loop ends with the index equal to Count, so the first paper size
+    ' is shown instead.
+    If lngIndex = cboPaperSizes.Items.Count Then lngIndex = 0
+    'Show the selected index
+    If cboPaperSizes.Items.Count > 0 Then cboPaperSizes.SelectedIndex = lngIndex
+  End Sub
+  ''' <summary>
+  ''' Converts the four margin values when the unit changes. It reads the stored unit, so the caller
+  ''' must store the new unit first. The converted values are written back to the settings at the
+  ''' end.
+  ''' </summary>
+  Private Sub ConvertMarginUnits()
+    Dim strProcName As String = ""
+
+    Try
+      AddInModule.Logger.uw(ResourceLoader.kr(24970), ResourceLoader.kr(48505), "")
+      Select Case AddInModule.PrintSettings.rq.bna.bms
+        Case ResourceLoader.kr(1811)
+          ' Switching to this unit converts centimetres to inches, capped at 5. For example, 2.00
+          ' becomes 2.00 × 0.394 = 0.788.
+          txtMarginTop.Maximum = 5
+          txtMarginBottom.Maximum = 5
+          txtMarginLeft.Maximum = 5
+          txtMarginRight.Maximum = 5
+          ' If the control rejects a converted value, that margin falls back to Minimum instead of
+          ' stopping the remaining conversions.
+          Try
+            txtMarginTop.Value *= 0.394
+          Catch
+            txtMarginTop.Value = txtMarginTop.Minimum
+          End Try
+          Try
+            txtMarginBottom.Value *= 0.394
+          Catch
+            txtMarginBottom.Value = txtMarginBottom.Minimum
+          End Try
+          Try
+            txtMarginLeft.Value *= 0.394
+          Catch
+            txtMarginLeft.Value = txtMarginLeft.Minimum
+          End Try
+          Try
+            txtMarginRight.Value *= 0.394
+          Catch
+            txtMarginRight.Value = txtMarginRight.Minimum
+          End Try
+        Case ResourceLoader.kr(29552)
+          ' Switching to this unit converts inches to centimetres. The cap is 12.7, which is the
+          ' old 5-inch cap × 2.54. The cap is raised before the values are scaled, so a 5.00 value
+          ' becomes 12.70 and still fits.
+          txtMarginTop.Maximum = 127 / 10
+          txtMarginBottom.Maximum = 127 / 10
+          txtMarginLeft.Maximum = 127 / 10
+          txtMarginRight.Maximum = 127 / 10
+          Try
+            txtMarginTop.Value *= 2.54
+          Catch
+            txtMarginTop.Value = txtMarginTop.Minimum
+          End Try
+          Try
+            txtMarginBottom.Value *= 2.54
+          Catch
+            txtMarginBottom.Value = txtMarginBottom.Minimum
+          End Try
+          Try
+            txtMarginLeft.Value *= 2.54
+          Catch
+            txtMarginLeft.Value = txtMarginLeft.Minimum
+          End Try
+          Try
+            txtMarginRight.Value *= 2.54
+          Catch
+            txtMarginRight.Value = txtMarginRight.Minimum
+          End Try
+      End Select
+      ' The settings take the converted control values, so from now on the stored margins are
+      ' numbers in the new unit.
+      With AddInModule.PrintSettings.rq.bna
+        .bmu = CDec(txtMarginTop.Value)
+        .bmq = CDec(txtMarginBottom.Value)
+        .bmr = CDec(txtMarginLeft.Value)
+        .bmt = CDec(txtMarginRight.Value)
+      End With
+    Catch exthis As Exception
+      AddInModule.adi(exthis, strProcName)
+    End Try
+  End Sub
+  Private Sub ClampMarginValues()
+    ' A stored margin outside the spin-box range takes a default: 2 for the second unit in
+    ' cboMarginUnits, otherwise 0.5. Only the settings change here; the spin boxes keep their
+    ' values.
+    If AddInModule.PrintSettings.rq.bna.bmu < txtMarginTop.Minimum Or AddInModule.PrintSettings.rq.bna.bmu > txtMarginTop.Maximum Then AddInModule.PrintSettings.rq.bna.bmu = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.rq.bna.bmq < txtMarginBottom.Minimum Or AddInModule.PrintSettings.rq.bna.bmq > txtMarginBottom.Maximum Then AddInModule.PrintSettings.rq.bna.bmq = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.rq.bna.bmr < txtMarginLeft.Minimum Or AddInModule.PrintSettings.rq.bna.bmr > txtMarginLeft.Maximum Then AddInModule.PrintSettings.rq.bna.bmr = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.rq.bna.bmt < txtMarginRight.Minimum Or AddInModule.PrintSettings.rq.bna.bmt > txtMarginRight.Maximum Then AddInModule.PrintSettings.rq.bna.bmt = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
+  End Sub
+  Private Sub OrientationChanged(sender As Object, e As EventArgs)
+    If AddInModule.ShowFooters Then Return
+    ' Only Checked events are wired. The IsChecked test means the button that became selected is
+    ' the one that sets the orientation.
+    If sender Is rbtnPageOrientationPortrait Then
+      If rbtnPageOrientationPortrait.IsChecked Then
+        AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Portrait
+        RefreshPreview(False, ParseContext.ContextStyle.autoColor)
+      End If
+    ElseIf sender Is rbtnPageOrientationLandscape Then
+      If rbtnPageOrientationLandscape.IsChecked Then
+        AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Landscape
+        RefreshPreview(False, ParseContext.ContextStyle.autoColor)
+      End If
+    End If
+  End Sub
+  Private Sub cboPaperSizes_SelectionChanged(sender As Object, e As EventArgs)
+    Dim objItem As ComboItem
+    Dim strProcName As String = ""
+
+    If AddInModule.ShowFooters Then Return
+    Try
+      objItem = cboPaperSizes.SelectedItem
+      ' The flag is held during the update so that selection events raised by the refresh are
+      ' ignored.
+      AddInModule.ShowFooters = True
+      ' The combo Value holds the RawKind, which maps back to PaperKind because only defined kinds
+      ' are listed.
+      AddInModule.PrintSettings.rq.bnb = CType(objItem.Value, Printing.PaperKind)
+      QueueRefresh()
+      AddInModule.ShowFooters = False
+    Catch EX As Exception
+      AddInModule.adi(EX, strProcName)
+    End Try
+  End Sub
+  ''' <summary>
+  ''' Receives the new spin-box value directly. A value equal to the stored one does not queue a
+  ''' refresh.
+  ''' </summary>
+  Private Sub OnMarginBottomChanged(NewValue As Decimal)
+    If AddInModule.ShowFooters Then Return
+    AddInModule.ShowFooters = True
+    If AddInModule.PrintSettings.rq.bna.bmq <> NewValue Then
+      AddInModule.PrintSettings.rq.bna.bmq = NewValue
+      QueueRefresh()
+      AddInModule.ShowFooters = False
+    End If
+  End Sub
+  Private Sub OnMarginLeftChanged(NewValue As Decimal)
+    If AddInModule.ShowFooters Then Return
+    AddInModule.ShowFooters = True
+    If AddInModule.PrintSettings.rq.bna.bmr <> NewValue Then
+      AddInModule.PrintSettings.rq.bna.bmr = NewValue
+      QueueRefresh()
+      AddInModule.ShowFooters = False
+    End If
+  End Sub
+  Private Sub OnMarginRightChanged(NewValue As Decimal)
+    If AddInModule.ShowFooters Then Return
+    AddInModule.ShowFooters = True
+    If AddInModule.PrintSettings.rq.bna.bmt <> NewValue Then
+      AddInModule.PrintSettings.rq.bna.bmt = NewValue
+      QueueRefresh()
+      AddInModule.ShowFooters = False
+    End If
+  End Sub
+  Private Sub OnMarginTopChanged(NewValue As Decimal)
+    If AddInModule.ShowFooters Then Return
+    AddInModule.ShowFooters = True
+    If AddInModule.PrintSettings.rq.bna.bmu <> NewValue Then
+      AddInModule.PrintSettings.rq.bna.bmu = NewValue
+      QueueRefresh()
+      AddInModule.ShowFooters = False
+    End If
+  End Sub
+  Private Sub cboMarginUnits_ValuesChanged(sender As Object, e As EventArgs)
+    Dim objItem As ComboItem
+
+    If AddInModule.ShowFooters Then Return
+    objItem = cboMarginUnits.SelectedItem
+    ' The unit is stored before ConvertMarginUnits runs because that routine picks its factor from
+    ' the stored unit.
+    AddInModule.PrintSettings.rq.bna.bms = objItem.Value
+    ConvertMarginUnits()
+    RefreshPreview(False, ParseContext.ContextStyle.autoColor)
+  End Sub
+#End Region
+#Region " Footer Page"
+  Private Sub FooterTextChanged(sender As Object, e As EventArgs)
+    Dim objitem As clsListItem
+
+
+    If AddInModule.ShowFooters Then Return
+
+    'We assume that if nothing is selected, then they want the custom text
+    With AddInModule.PrintSettings.rn.bmg
+      ' With no list item selected, the typed text is stored as custom footer text under the fixed
+      ' custom id. A selected item supplies both its text and its ID. Left maps to blj, center to
+      ' bli and right to blk.
+      If sender Is cboFooterLeft Then
+        objitem = cboFooterLeft.SelectedItem
+        If objitem Is Nothing Then
+          .blj.bma = sender.Text
+          .blj.bmb = ResourceLoader.kr(48542)
+        Else
+          .blj.bma = objitem.Text
+          .blj.bmb = objitem.ID
+        End If
+      ElseIf sender Is cboFooterCenter Then
+        objitem = cboFooterCenter.SelectedItem
+        If objitem Is Nothing Then
+          .bli.bma = sender.Text
+          .bli.bmb = ResourceLoader.kr(48542)
+        Else
+          .bli.bma = objitem.Text
+          .bli.bmb = objitem.ID
+        End If
+      ElseIf sender Is cboFooterRight Then
+        objitem = cboFooterRight.SelectedItem
+        If objitem Is Nothing Then
+          .blk.bma = sender.Text
+          .blk.bmb = ResourceLoader.kr(48542)
+        Else
+          .blk.bma = objitem.Text
+          .blk.bmb = objitem.ID
+        End If
+      End If
+
+
+    End With
+  End Sub
+#End Region
+End Class
+End Namespace

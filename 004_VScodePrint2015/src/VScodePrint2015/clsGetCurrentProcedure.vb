@@ -1,0 +1,5 @@
+Namespace VScodePrint2015
+Public Class clsGetCurrentProcedure
+
+End Class
+End Namespace

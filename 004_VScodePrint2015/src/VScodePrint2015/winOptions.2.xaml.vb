@@ -1,0 +1,36 @@
+Imports MyCustomControls
+
+Imports C1.C1Report
+
+Imports Window = System.Windows.Window
+
+Namespace VScodePrint2015
+Partial Class PrintOptionsWindow
+    Inherits CustomWindow
+
+    Private Sub InitializeState()
+        ' The preview style is the raw value 3 cast to ContextStyle, so changing the number
+        ' changes the style.
+        Me.RefreshPreview(False, CType(3, Global.Support.ParseContext.ContextStyle))
+    End Sub
+
+    Public Class LineThicknessCollection
+        Public Property Source As List(Of ColorEntry)
+        Public Sub New()
+            ' Starts as an empty list, not Nothing, so entries can be added right away.
+            Me.Source = New List(Of ColorEntry)
+        End Sub
+    End Class
+
+    Partial Public Structure ColorEntry
+        Public Property Thickness As String
+        Private _brush As System.Windows.Media.SolidColorBrush
+        Public Sub New(ByVal Thickness As String, ByVal Color As System.Windows.Media.SolidColorBrush)
+            Me.Thickness = Thickness
+            Me.Color = Color
+        End Sub
+    End Structure
+
+
+End Class
+End Namespace
