@@ -156,6 +156,7 @@ Public Class S1RenderGrid
       Dim tva As Style = Me.Cols(i).Style
 
       swidth = ""
+      tva.TextAlignVert = AlignVertEnum.Top
       ' Any character that is not a format code becomes part of the width. For example, ">25"
       ' gives right-aligned text and a width of "25mm", and "^12.5mm" gives centered text 12.5mm
       ' wide.
@@ -184,7 +185,6 @@ Public Class S1RenderGrid
             swidth = swidth & c
         End Select
       Next
-      tva.TextAlignVert = AlignVertEnum.Top
       ' A bare number is taken as millimetres.
       If Not swidth.EndsWith("mm") Then swidth = swidth & "mm"
       Me.Cols(i).Width = swidth
@@ -267,8 +267,8 @@ Public Class S1RenderGrid
     ' New rows are numbered from the existing row count. Afterwards the cursor is on the last row
     ' written, one column past its last cell.
     For i = prevcount To prevcount + arows.Length - 1
-      _s = Data.Split("|"c)
-      For j = CurrentColumnIndex To _s.Length - 1
+      _s = arows(i - prevcount).Split("|"c)
+      For j = 0 To _s.Length - 1
         rt = New C1.C1Preview.RenderText(_s(j), TextStyle)
         If Me.Cells(i, j).Style.TextAlignHorz = AlignHorzEnum.Left Then
           rt.Style.Padding.Left = "2pt"
