@@ -24,19 +24,22 @@ Partial Friend NotInheritable Class MySettings
     End Property
 
     ''' <summary>
-    ''' Application-scoped settings are read-only at run time, and Save never writes them back. A
-    ''' new placement has to be stored somewhere other than this property.
+    ''' User-scoped, so a new placement can be assigned here and Save writes it back for the
+    ''' user.
     ''' </summary>
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.System.Configuration.DefaultSettingValueAttribute(""), _
-     Global.System.Configuration.ApplicationScopedSettingAttribute()> _
-    Public ReadOnly Property SolutionExplorerWindowPlacement() As Global.Support.SolutionExplorerWindow.WINDOWPLACEMENT
+     Global.System.Configuration.UserScopedSettingAttribute()> _
+    Public Property SolutionExplorerWindowPlacement() As Global.Support.SolutionExplorerWindow.WINDOWPLACEMENT
         Get
             ' The key must match the property name exactly. The stored value is cast to the
             ' struct, so a value that cannot convert throws here rather than falling back to a
             ' default.
             Return CType(Me("SolutionExplorerWindowPlacement"),Global.Support.SolutionExplorerWindow.WINDOWPLACEMENT)
         End Get
+        Set(value As Global.Support.SolutionExplorerWindow.WINDOWPLACEMENT)
+            Me("SolutionExplorerWindowPlacement") = value
+        End Set
     End Property
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _

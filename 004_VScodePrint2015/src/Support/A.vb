@@ -28,6 +28,13 @@ Namespace Support
 		Public Sub New()
 
 		End Sub
+
+		''' <summary>
+		''' Decodes nothing: the result is always empty.
+		''' </summary>
+		Friend Shared Function Decode(ByVal key As Integer, ByVal source As System.IO.Stream) As Byte()
+			Return New Byte() {}
+		End Function
 	End Class
 
 	Friend Class FontHolder

@@ -141,6 +141,14 @@ Namespace Support
         End Sub
 #End Region
 
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not bDisposedValue Then
+                charArray = Nothing
+                bDisposedValue = True
+            End If
+        End Sub
+
     End Class
 
 

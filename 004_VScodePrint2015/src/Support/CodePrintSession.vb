@@ -189,5 +189,23 @@ Namespace Support
 
 #End Region
 
+
+        Private m_disposed As Boolean
+
+        Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+            If Not m_disposed Then
+                If disposing Then
+                    If m_renderBasic IsNot Nothing Then m_renderBasic.Dispose()
+                    If m_renderCpp IsNot Nothing Then m_renderCpp.Dispose()
+                    If m_renderCss IsNot Nothing Then m_renderCss.Dispose()
+                    If m_basicPageRenderer IsNot Nothing Then m_basicPageRenderer.Dispose()
+                    If m_fontMappedRenderer IsNot Nothing Then m_fontMappedRenderer.Dispose()
+                    If m_basicTableRenderer IsNot Nothing Then m_basicTableRenderer.Dispose()
+                    If m_textPageRenderer IsNot Nothing Then m_textPageRenderer.Dispose()
+                End If
+                m_disposed = True
+            End If
+        End Sub
+
     End Class
 End Namespace

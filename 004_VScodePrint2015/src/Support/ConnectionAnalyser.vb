@@ -51,5 +51,29 @@ Partial Friend Class ConnectionAnalyser : Implements System.IDisposable
 
 #End Region
 
+
+    ''' <summary>
+    ''' Puts the check back to its start: no connection open or closed, no variable name taken.
+    ''' </summary>
+    Private Sub InitialiseCheck()
+        m_bVarNameAccepted = False
+        m_bOpenConnect = False
+        m_bCloseConnect = False
+        m_bExamineFinished = False
+        m_iorderOpen = 0
+        m_iorderClose = 0
+        m_listOpenConnections.Clear()
+        m_listClosedConnections.Clear()
+        m_listVariableNames.Clear()
+    End Sub
+
+    Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            m_listOpenConnections.Clear()
+            m_listClosedConnections.Clear()
+            m_listVariableNames.Clear()
+        End If
+    End Sub
+
 End Class
 End Namespace

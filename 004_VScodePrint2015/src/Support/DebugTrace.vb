@@ -50,5 +50,14 @@ Namespace Support
             End Set
         End Property
 
+        ''' <summary>
+        ''' Closes the file opened before and opens fileName for appending.
+        ''' </summary>
+        Private Sub OpenLogFile(ByVal fileName As String)
+            If outputWin IsNot Nothing Then outputWin.Close()
+            strFileDirectoryName = System.IO.Path.GetDirectoryName(fileName)
+            outputWin = New System.IO.FileStream(fileName, System.IO.FileMode.Append, System.IO.FileAccess.Write, System.IO.FileShare.Read)
+        End Sub
+
     End Class
 End Namespace

@@ -62,6 +62,7 @@ Namespace Support
         Public Sub New()
             _fonts = New clsFonts()
             _cache = New Hashtable
+            _outline = New AddInModule.FileNames()
             _isReady = False
             disposedValue = False
             _isReady = False

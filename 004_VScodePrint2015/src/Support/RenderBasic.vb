@@ -57,5 +57,11 @@ Namespace Support
             GC.SuppressFinalize(Me)
         End Sub
 
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso mConnectionAnalyser IsNot Nothing Then mConnectionAnalyser.Dispose()
+            mConnectionAnalyser = Nothing
+        End Sub
+
     End Class
 End Namespace

@@ -46,6 +46,14 @@ Namespace Support
             GC.SuppressFinalize(Me)
         End Sub
 
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then
+                mColScopeCheck.Clear()
+                mColInBlock.Clear()
+            End If
+        End Sub
+
     End Class
 
 

@@ -25,5 +25,21 @@ Friend Class ResourceLoader
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' No string table is in the assembly, so every id yields the marker "#" followed by the id:
+    ''' distinct ids stay distinct.
+    ''' </summary>
+    Friend Shared Function GetString(ByVal id As Integer) As String
+        Return "#" & id
+    End Function
+
+    Friend Shared Function kr(ByVal id As Integer) As String
+        Return GetString(id)
+    End Function
+
+    Friend Shared Function Load_String_From_Text_File(ByVal id As Integer) As String
+        Return GetString(id)
+    End Function
+
 End Class
 End Namespace

@@ -25,7 +25,25 @@ Friend Module SessionFiles
     Public Enum LogKind
         Primary = 1
         Secondary = 2
+        Encrypted = 3
     End Enum
+
+    ''' <summary>
+    ''' Writes source to target: encrypted with key and iv (AES, CBC) for LogKind.Encrypted, as it
+    ''' is otherwise.
+    ''' </summary>
+    Friend Sub ahn(ByVal source As String, ByVal target As String, ByVal key As Byte(), ByVal iv As Byte(), ByVal kind As LogKind)
+        If kind <> LogKind.Encrypted Then
+            IO.File.Copy(source, target, True)
+            Return
+        End If
+        Using cipher As System.Security.Cryptography.Aes = System.Security.Cryptography.Aes.Create(),
+              input As IO.FileStream = IO.File.OpenRead(source),
+              output As IO.FileStream = IO.File.Create(target),
+              crypto As New System.Security.Cryptography.CryptoStream(output, cipher.CreateEncryptor(key, iv), System.Security.Cryptography.CryptoStreamMode.Write)
+            input.CopyTo(crypto)
+        End Using
+    End Sub
 
 End Module
 

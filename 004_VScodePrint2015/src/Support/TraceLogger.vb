@@ -20,6 +20,54 @@ Namespace Support
 
         End Sub
 
+        ''' <summary>
+        ''' Turns on the entries of EnterFunction and Write, which otherwise need a verbose trace
+        ''' switch.
+        ''' </summary>
+        Friend DetailedLogging As Boolean
+
+        ''' <summary>
+        ''' Lines reach the file only while the trace switch or DetailedLogging is on.
+        ''' </summary>
+        Friend Sub WriteLog(text As String)
+            If m_TraceSwitch.Enabled OrElse DetailedLogging Then mtraceListner.WriteLine(String.Format(AddInModule.InvariantCultureInfo, "{0:o} {1}", Now, text))
+        End Sub
+
+        Friend Sub WriteSection(text As String)
+            WriteLog("")
+            WriteLog(text)
+        End Sub
+
+        Friend Sub EnterFunction(className As String, funcName As String, info As String)
+            If DetailedLogging OrElse mo_TraceSwitch.TraceVerbose Then WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0}.{1} {2}", className, funcName, info))
+        End Sub
+
+        Friend Sub Write(className As String, funcName As String, info As String)
+            EnterFunction(className, funcName, info)
+        End Sub
+
+        ''' <summary>
+        ''' Logs info with the milliseconds since the stopwatch last restarted.
+        ''' </summary>
+        Friend Sub WriteStatus(className As String, funcName As String, info As String)
+            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0}.{1}: {2} ({3} ms)", className, funcName, info, objWatchClass.ElapsedMilliseconds))
+        End Sub
+
+        ''' <summary>
+        ''' Logs text with the elapsed milliseconds; restart starts the stopwatch again from 0.
+        ''' </summary>
+        Friend Sub WriteStatus(text As String, restart As Boolean)
+            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0} ({1} ms)", text, objWatchClass.ElapsedMilliseconds))
+            If restart Then objWatchClass.Restart()
+        End Sub
+
+        Friend Sub WriteStatus()
+            mtraceListner.Flush()
+        End Sub
+
+        Friend Sub LogStatus(className As String, funcName As String, info As String)
+            WriteStatus(className, funcName, info)
+        End Sub
 
     End Class
 

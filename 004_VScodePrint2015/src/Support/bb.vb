@@ -80,6 +80,15 @@ Namespace Support
         End Sub
 
 
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not m_Disposed Then
+                If disposing AndAlso m_Analyser IsNot Nothing Then m_Analyser.Dispose()
+                m_Analyser = Nothing
+                m_Disposed = True
+            End If
+        End Sub
+
     End Class
     Partial Friend Class FontMappedRenderer
         Inherits RenderBase
@@ -193,6 +202,10 @@ Namespace Support
 
             Public Sub New()
 
+            End Sub
+
+            Friend Sub Add(ByVal entry As FontMapEntry)
+                Dictionary.Add(entry.Kind, entry)
             End Sub
         End Class
 
@@ -378,6 +391,19 @@ Namespace Support
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not m_Disposed Then
+                If disposing Then
+                    If m_BasicRenderer IsNot Nothing Then m_BasicRenderer.Dispose()
+                    If m_TableRenderer IsNot Nothing Then m_TableRenderer.Dispose()
+                End If
+                m_BasicRenderer = Nothing
+                m_TableRenderer = Nothing
+                m_Disposed = True
+            End If
+        End Sub
+
     End Class
 
     Partial Friend Class PrintLayout
@@ -427,6 +453,16 @@ Namespace Support
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not m_Disposed Then
+                m_Table = Nothing
+                m_RenderArea = Nothing
+                m_Document = Nothing
+                m_Disposed = True
+            End If
+        End Sub
+
     End Class
     Partial Friend Class BasicTableRenderer
         Inherits RenderBase
@@ -497,6 +533,15 @@ Namespace Support
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not m_Disposed Then
+                If disposing AndAlso m_Analyser IsNot Nothing Then m_Analyser.Dispose()
+                m_Analyser = Nothing
+                m_Disposed = True
+            End If
+        End Sub
+
     End Class
     Partial Friend Class TextPageRenderer
         Inherits RenderBase
@@ -545,5 +590,14 @@ Namespace Support
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not m_Disposed Then
+                If disposing AndAlso m_Analyser IsNot Nothing Then m_Analyser.Dispose()
+                m_Analyser = Nothing
+                m_Disposed = True
+            End If
+        End Sub
+
     End Class
 End Namespace

@@ -95,6 +95,21 @@ Namespace Support
             GC.SuppressFinalize(Me)
         End Sub
 
+
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not disposedValue Then
+                If disposing Then
+                    m_Datasets.Clear()
+                    m_SheetNames.Clear()
+                    m_ColumnHeaders.Clear()
+                    m_Fields.Clear()
+                    m_FieldTypes.Clear()
+                End If
+                m_XlDoc = Nothing
+                disposedValue = True
+            End If
+        End Sub
+
     End Class
 
     ''' <summary>

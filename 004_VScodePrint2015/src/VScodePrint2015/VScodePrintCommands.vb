@@ -574,7 +574,7 @@ Namespace VScodePrint2015
             ' it. Call this before ShowDialog.
             Dim iHwnd = AddInModule.HostApplication.MainWindow.HWnd
             Dim oHelper = New System.Windows.Interop.WindowInteropHelper(oThisWinForm)
-            oHelper.Owner = New IntPtr(iHwnd)
+            oHelper.Owner = iHwnd
         End Sub
 
         Friend Shared Sub ClearOwnerWindow(ByVal thisWinForm As System.Windows.Window)
@@ -610,8 +610,8 @@ Namespace VScodePrint2015
         Private Sub LoadSettingsManager()
             ' A minimized manager is only restored. Settings are reloaded and the window shown
             ' only when it was not minimized.
-            If m_printManager.WindowState = Windows.WindowState.Minimized Then
-                m_printManager.WindowState = Windows.WindowState.Normal
+            If m_printManager.WindowState = System.Windows.WindowState.Minimized Then
+                m_printManager.WindowState = System.Windows.WindowState.Normal
             Else
                 If m_printManager.IsLoaded Then
                 Else
@@ -910,8 +910,8 @@ Namespace VScodePrint2015
             m_currentKey = m
         End Sub
 
-        Private Sub RegisteredStatus(ByRef m As AddInModule.MessageCode) Handles CheckRegistration.RegisteredProductCode
-            m_regStatus = m
+        Private Sub RegisteredStatus(ByRef m As clsChabiWala.en_PRODUCT_CODES) Handles CheckRegistration.RegisteredProductCode
+            m_regStatus = CType(m, AddInModule.MessageCode)
         End Sub
 
 

@@ -66,6 +66,13 @@ Namespace VScodePrint2015
 		End Sub
 
 		''' <summary>
+		''' Detects the language again, for a culture changed since the start.
+		''' </summary>
+		Friend Sub Refresh()
+			DetectLanguage()
+		End Sub
+
+		''' <summary>
 		''' ActiveCulture and LanguageCode stay Nothing until DetectLanguage completes; Connect
 		''' reads LanguageCode for LoadDocument only after calling it.
 		''' </summary>

@@ -23,7 +23,7 @@ Namespace VScodePrint2015
             Dim RegItems() As String
             Dim DllIDs() As String
             Dim slItems As New SortedList
-            Dim langid As Integer = AddInModule.adj()
+            Dim langid As Integer = AddInModule.GetVsVersion()
             Try
                 ' If the key does not exist, OpenSubKey returns Nothing and the next line throws,
                 ' which sends control to the fixed list.
@@ -212,7 +212,7 @@ Namespace VScodePrint2015
             End Select
             ' Logging comes before the Add, so a duplicate key is still logged even though the Add
             ' that follows throws ArgumentException.
-            AddInModule.Logger.uz(String.Format(ResourceLoader.kr(19621), Key.ToUpper(AddInModule.InvariantCultureInfo), value))
+            AddInModule.Logger.WriteLog(String.Format(ResourceLoader.kr(19621), Key.ToUpper(AddInModule.InvariantCultureInfo), value))
             Dictionary.Add(Key.ToUpper(AddInModule.InvariantCultureInfo), New MapEntry(Key, Language))
 
         End Sub

@@ -280,7 +280,7 @@ Public Class clsMessages : Implements IDisposable
 
     Try
 
-      AddInModule.Logger.uw(sModule, ResourceLoader.kr(24071), "")
+      AddInModule.Logger.Write(sModule, ResourceLoader.kr(24071), "")
 
       For Each ctlControl As Control In ctlContainer.Controls
 
@@ -307,7 +307,7 @@ Public Class clsMessages : Implements IDisposable
           End Select
 
           If Not bCancel Then
-            ' SortedList.Add throws on a duplicate name. The Catch passes it to AddInModule.adi,
+            ' SortedList.Add throws on a duplicate name. The Catch passes it to AddInModule.HandleError,
             ' and the rest of this container level is skipped. Nested levels run in their own
             ' call, so a duplicate there only stops that level.
             csList.Add(sVal, sVal)
@@ -324,7 +324,7 @@ Public Class clsMessages : Implements IDisposable
 
 
     Catch ex As Exception
-      AddInModule.adi(ex, sMsg)
+      AddInModule.HandleError(ex, sMsg)
     End Try
 
 
@@ -433,6 +433,33 @@ Public Class clsMessages : Implements IDisposable
     Return lstControls
 
   End Function
+
+  Friend Function GetMessage(ByVal cMsgClass As AddInModule.CommandId, ByVal sKey As String) As String
+    Return GetTextForKind(cMsgClass, sKey)
+  End Function
+
+  Friend Function fetchLang(ByVal cMsgClass As AddInModule.CommandId, ByVal sKey As String) As String
+    Return GetTextForKind(cMsgClass, sKey)
+  End Function
+
+  Friend Function GetCaption(ByVal cMsgClass As AddInModule.CommandId, ByVal sKey As String) As String
+    Return GetTextForKind(cMsgClass, sKey)
+  End Function
+
+  Friend Function GetCaption(ByVal sKey As String) As String
+    Return GetText(sKey)
+  End Function
+
+  Friend Function XlateToolBarName(ByVal sKey As String) As String
+    Return GetTrimmedText(sKey)
+  End Function
+
+  ''' <summary>
+  ''' Puts the texts on controls of owner, as LocalizeControls does.
+  ''' </summary>
+  Friend Sub SetCaption(ByVal owner As System.Windows.Window, ByVal ParamArray controls() As Object)
+    LocalizeControls(owner, controls)
+  End Sub
 
   Friend Function GetTextForKind(ByVal cMsgClass As AddInModule.CommandId, ByVal sKey As String) As String
     '-----------------------------------------------------------------------
@@ -695,7 +722,7 @@ Public Class clsMessages : Implements IDisposable
 
     Try
 
-      AddInModule.Logger.uw(sModule, ResourceLoader.kr(22521), "")
+      AddInModule.Logger.Write(sModule, ResourceLoader.kr(22521), "")
 
       If sMsgClass = "" Then
       End If
@@ -742,15 +769,15 @@ Public Class clsMessages : Implements IDisposable
           ' the rest.
           Try
             ' A text ending with this marker counts as missing. The control is cleared, and when
-            ' AddInModule.adl() returns True the miss is logged together with the control's old
+            ' AddInModule.IsDebugMode() returns True the miss is logged together with the control's old
             ' text.
             If sLangLabel.EndsWith(ResourceLoader.kr(25246)) Then
-              If AddInModule.adl() AndAlso Not bInControl Then
+              If AddInModule.IsDebugMode() AndAlso Not bInControl Then
                 AppendLog(String.Format(ResourceLoader.kr(25265), Now, sMsgClass, sValue, TypeName(ctlControl), ctlControl.Text))
               End If
               ctlControl.Text = ""
             Else
-              If AddInModule.adl() AndAlso Not bInControl Then
+              If AddInModule.IsDebugMode() AndAlso Not bInControl Then
               End If
               ctlControl.Text = sLangLabel
             End If
@@ -767,7 +794,7 @@ Public Class clsMessages : Implements IDisposable
       Next
 
     Catch ex As Exception
-      AddInModule.adi(ex, sMessage)
+      AddInModule.HandleError(ex, sMessage)
     End Try
 
     Return bExitContinue
@@ -803,11 +830,11 @@ Public Class clsMessages : Implements IDisposable
 
     Try
 
-      sFilename = Path.Combine(AddInModule.adm(), String.Format(ResourceLoader.kr(25438), sDomain))
-      If AddInModule.adl() Then
-        ' When AddInModule.adl() returns True, this path replaces the one built from
-        ' AddInModule.adm().
-        sFilename = Path.Combine(AddInModule.adn(), String.Format(ResourceLoader.kr(25467), sDomain))
+      sFilename = Path.Combine(AddInModule.GetAppFolder(), String.Format(ResourceLoader.kr(25438), sDomain))
+      If AddInModule.IsDebugMode() Then
+        ' When AddInModule.IsDebugMode() returns True, this path replaces the one built from
+        ' AddInModule.GetAppFolder().
+        sFilename = Path.Combine(AddInModule.AppFolderPath(), String.Format(ResourceLoader.kr(25467), sDomain))
       End If
 
       ' A missing file shows a message and returns False without touching XDMessageText, so texts

@@ -1,0 +1,304 @@
+Namespace Support
+  Partial Friend Class PrintSettings
+
+#Region " Option groups "
+    Friend SourceOptions As New SourceSettings
+    Friend LineNumberOptions As New LineNumberSettings
+    Friend RenderToPageView As New PageViewSettings
+    Friend WatermarkOptions As New WatermarkSettings
+    Friend PrintMethodOptions As New PrintMethodSettings
+    Friend HeaderFooterOptions As New HeaderFooterSettings
+    Friend AlternativeLineOptions As New AlternativeLineSettings
+    Friend BitmapOptions As New BitmapSettings
+    Friend ConnectingLineOptions As New ConnectingLineSettings
+    Friend CoversheetOptions As New CoversheetSettings
+    Friend Current As New CurrentSettings
+    Friend Settings As New ViewerSettings
+    Friend rtSln As New SolutionRenderSettings
+    Friend License As New LicenseInfo
+    Friend PageSetup As New PageSetupSettings
+    Friend XmlPrefs As New PreferenceInfo
+    Friend IntfOptionsOutput As New OutputSettings
+    Friend IntfOptionsPreview As New PreviewSettings
+    Friend DividerLines As New DividerSettings
+    Friend General As New GeneralSettings
+
+    ''' <summary>
+    ''' One divider per DocumentKind.
+    ''' </summary>
+    Private m_dividers As DividerSettings() = NewDividers()
+
+    Private m_settingsFile As String
+#End Region
+
+    ''' <summary>
+    ''' The file ReadSettings reads and SaveOptions writes; the host's options file unless set.
+    ''' </summary>
+    Friend Property SettingsFile As String
+      Get
+        If m_settingsFile Is Nothing Then m_settingsFile = AddInModule.GetVsIniName()
+        Return m_settingsFile
+      End Get
+      Set(value As String)
+        m_settingsFile = value
+      End Set
+    End Property
+
+    Friend ReadOnly Property FontOptions As BelveNex.PrintPreview.clsFonts
+      Get
+        Return _fonts
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' The three colour modes: the editor's colours, no colour, the user's colours.
+    ''' </summary>
+    Friend Sub ResetEditorFonts()
+      _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.WinWordSourceCodeEditor
+      _fonts.OutputInColor = True
+    End Sub
+
+    Friend Sub ResetNoColor()
+      _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.NoColor
+      _fonts.OutputInColor = False
+    End Sub
+
+    Friend Sub ResetCustomColors()
+      _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.CustomColors
+      _fonts.OutputInColor = True
+    End Sub
+
+    Friend ReadOnly Property DividerDisplay(index As Integer) As DividerSettings
+      Get
+        Return m_dividers(index)
+      End Get
+    End Property
+
+    Friend Property ExcludeFilesAndFolders As String
+      Get
+        Return General.ExcludeFilesAndFolders
+      End Get
+      Set(value As String)
+        General.ExcludeFilesAndFolders = value
+      End Set
+    End Property
+
+    ''' <summary>
+    ''' The objects whose fields are the stored settings, each under the name of its entries.
+    ''' </summary>
+    Friend Function OptionGroups() As Dictionary(Of String, Object)
+      Dim groups As New Dictionary(Of String, Object) From {
+        {"SourceOptions", SourceOptions}, {"LineNumberOptions", LineNumberOptions}, {"RenderToPageView", RenderToPageView},
+        {"WatermarkOptions", WatermarkOptions}, {"PrintMethodOptions", PrintMethodOptions}, {"HeaderFooterOptions", HeaderFooterOptions},
+        {"AlternativeLineOptions", AlternativeLineOptions}, {"BitmapOptions", BitmapOptions}, {"ConnectingLineOptions", ConnectingLineOptions},
+        {"CoversheetOptions", CoversheetOptions}, {"Current", Current}, {"Settings", Settings}, {"rtSln", rtSln}, {"License", License},
+        {"PageSetup", PageSetup}, {"XmlPrefs", XmlPrefs}, {"IntfOptionsOutput", IntfOptionsOutput}, {"IntfOptionsPreview", IntfOptionsPreview},
+        {"DividerLines", DividerLines}, {"General", General}, {"_outline", _outline}}
+      For i As Integer = 0 To m_dividers.Length - 1
+        groups.Add("DividerDisplay" & i, m_dividers(i))
+      Next
+      Return groups
+    End Function
+
+    ''' <summary>
+    ''' Reads the settings file; without one the settings keep their values. Either way the
+    ''' settings count as valid afterwards.
+    ''' </summary>
+    Friend Sub ReadSettings()
+      Dim store As New XmlAttributeStore
+      store.LoadFromFile(SettingsFile, OptionGroups())
+      _isReady = True
+      _lastUpdated = Now
+    End Sub
+
+    ''' <summary>
+    ''' The stored value of the entry section.key, "" when there is none. The three numbers are
+    ''' not read.
+    ''' </summary>
+    Friend Function ReadSettings(section As String, key As String, a As Integer, b As Integer, c As Integer) As String
+      Dim store As New XmlAttributeStore
+      store.FileName = SettingsFile
+      Return store.ReadValue(section & "." & key)
+    End Function
+
+    Friend Function ValidateSettings() As Boolean
+      Return _isReady
+    End Function
+
+    Friend Sub WriteSetting(name As String, value As String)
+      Dim store As New XmlAttributeStore
+      store.FileName = SettingsFile
+      store.UpdateVariable(name, value)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps value under name for this session only.
+    ''' </summary>
+    Friend Sub SetValue(name As String, value As String)
+      _cache(name) = value
+    End Sub
+
+    ''' <summary>
+    ''' Empties what SetValue kept; the two texts are not read.
+    ''' </summary>
+    Friend Sub ClearHistory(a As String, b As String)
+      _cache.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the settings to fileName, or to SettingsFile when fileName is empty. mode is not
+    ''' read.
+    ''' </summary>
+    Friend Sub SaveOptions(mode As String, fileName As String)
+      Dim store As New XmlAttributeStore
+      store.Serialize(If(String.IsNullOrEmpty(fileName), SettingsFile, fileName), OptionGroups())
+    End Sub
+
+    ''' <summary>
+    ''' Makes the values now held (for instance just read back from a snapshot) the stored
+    ''' settings.
+    ''' </summary>
+    Friend Function ApplyOptions() As Boolean
+      SaveOptions("", "")
+      Return True
+    End Function
+
+    ''' <summary>
+    ''' Each command starts from the stored settings.
+    ''' </summary>
+    Friend Sub Restart()
+      ReadSettings()
+    End Sub
+
+    Protected Overridable Sub Dispose(disposing As Boolean)
+      If Not disposedValue Then
+        If disposing Then _cache.Clear()
+        disposedValue = True
+      End If
+    End Sub
+
+    Private Shared Function NewDividers() As DividerSettings()
+      Dim kinds As Array = [Enum].GetValues(GetType(AddInModule.DocumentKind))
+      Dim dividers(kinds.Length - 1) As DividerSettings
+      For i As Integer = 0 To dividers.Length - 1
+        dividers(i) = New DividerSettings
+      Next
+      Return dividers
+    End Function
+
+#Region " Group types "
+    Friend Class SourceSettings
+      Friend OutputCollapsedOutlines As Boolean
+      Friend OutputComments As Boolean
+      Friend OutputDesignerCode As Boolean
+    End Class
+
+    Friend Class LineNumberSettings
+      Friend Interval As Decimal
+      Friend OutputLineNumbers As Boolean
+      Friend ResetScope As AddInModule.SearchScope
+    End Class
+
+    Friend Class PageViewSettings
+      Friend AutoCollapse As Boolean
+    End Class
+
+    Friend Class WatermarkSettings
+      Friend bOutputWatermark As Boolean
+      Friend sImageFileName As String
+    End Class
+
+    Friend Class PrintMethodSettings
+      Friend bOutputTOC As Boolean
+      Friend bTOCIncludeMethods As Boolean
+      Friend bTOCIncludeProperties As Boolean
+      Friend bTOCSortMethodsAndPropertiesAlphabetically As Boolean
+    End Class
+
+    Friend Class HeaderFooterSettings
+      Friend oHeaderStringsIn As New AddInModule.SpanSet
+      Friend oFooterStringsIn As New AddInModule.MarginSet
+    End Class
+
+    Friend Class AlternativeLineSettings
+      Friend AlphaBlend As Decimal
+      Friend BackColor As System.Drawing.Color
+      Friend UseAlternativeColors As Boolean
+    End Class
+
+    Friend Class BitmapSettings
+      Friend Alignment As AddInModule.HeaderStyle
+      Friend FolderName As String
+      Friend OutputBitmaps As Boolean
+    End Class
+
+    Friend Class ConnectingLineSettings
+      Friend DrawLines As Boolean
+      Friend LineStyle As New LineStyleSettings
+    End Class
+
+    Friend Class LineStyleSettings
+      Friend Color As System.Drawing.Color
+      Friend Thickness As Integer
+    End Class
+
+    Friend Class CoversheetSettings
+      Friend FileName As String
+      Friend OutputCoversheet As Boolean
+    End Class
+
+    Friend Class CurrentSettings
+      Friend SectionLanguage As Object
+      Friend Zoom As AddInModule.ZoomLevel
+    End Class
+
+    Friend Class ViewerSettings
+      Friend LastWindowPositions As String
+      Friend LastZoomFactor As Double
+      Friend LastZoomMode As C1.Win.C1Preview.ZoomModeEnum
+      Friend LastTabWidth As Integer
+    End Class
+
+    Friend Class SolutionRenderSettings
+      Friend strRVersion As String
+    End Class
+
+    Friend Class LicenseInfo
+      Friend ClientKey As String = ""
+      Friend LicenseKey As String = ""
+      Friend ExtensionKey As String = ""
+    End Class
+
+    Friend Class PageSetupSettings
+      Friend Zoom As AddInModule.ZoomLevel
+    End Class
+
+    Friend Class PreferenceInfo
+      Friend RegisteredName As String
+    End Class
+
+    Friend Class OutputSettings
+      Friend OptionsSelectedDevice As String
+    End Class
+
+    Friend Class PreviewSettings
+      Friend IntfExportLanguage As ParseContext.ContextStyle
+    End Class
+
+    Friend Class DividerSettings
+      Friend Kind As AddInModule.BorderSide
+      Friend LineItem As New LineItemSettings
+    End Class
+
+    Friend Class LineItemSettings
+      Friend LineThickness As Short
+      Friend LineColor As System.Drawing.Color
+    End Class
+
+    Friend Class GeneralSettings
+      Friend ExcludeFilesAndFolders As String
+    End Class
+#End Region
+
+  End Class
+End Namespace
