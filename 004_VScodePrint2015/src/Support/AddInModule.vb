@@ -76,6 +76,11 @@ Namespace Support
     Friend TextKeyTwo As String = ""
     Friend MessageCodes As Long() = New Long() {}
 
+    ''' <summary>
+    ''' The user name that the last key applied in the registration window was issued to.
+    ''' </summary>
+    Friend amr As String = ""
+
     Friend Function DecryptedFormat() As String()
       Return New String() {}
     End Function
@@ -282,6 +287,18 @@ Namespace Support
 
     Friend Function ShowMessage(text As String, caption As String, style As MsgBoxStyle) As MsgBoxResult
       Return MsgBox(text, style, caption)
+    End Function
+
+    Friend Function DoMsgBox(text As String, caption As String, style As MsgBoxStyle) As MsgBoxResult
+      Return ShowMessage(text, caption, style)
+    End Function
+
+    Friend Sub DoMsgBox(ex As Exception, info As String)
+      HandleError(ex, info)
+    End Sub
+
+    Friend Function MessageBox(text As String, caption As String, style As MsgBoxStyle) As MsgBoxResult
+      Return ShowMessage(text, caption, style)
     End Function
 #End Region
 

@@ -179,6 +179,51 @@ Partial Class RestoreOptionsWindow
         System.Windows.Application.LoadComponent(Me, resourceLocater)
     End Sub
 
+    ''' <summary>
+    ''' Called by LoadComponent for each element of LoadOptionsWin.xaml that has a name or a
+    ''' handler, with the ids the markup compiler gave them in document order. The Loaded handler
+    ''' of ucWindowTitle, an element of this assembly's own type, is wired by the BAML itself.
+    ''' </summary>
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)> _
+    Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        Select Case connectionId
+            Case 1
+                Me.winBrowseOptions = CType(target, RestoreOptionsWindow)
+            Case 2
+                Me.ucWindowTitle = CType(target, VScodePrint2015.AboutPanel)
+            Case 3
+                Me.grpLoadOptions = CType(target, System.Windows.Controls.GroupBox)
+            Case 4
+                Me.chkLoadDefaultOptions = CType(target, System.Windows.Controls.CheckBox)
+                AddHandler Me.chkLoadDefaultOptions.Checked, New System.Windows.RoutedEventHandler(AddressOf Me.chkLoadDefaultOptions_Changed)
+                AddHandler Me.chkLoadDefaultOptions.Unchecked, New System.Windows.RoutedEventHandler(AddressOf Me.chkLoadDefaultOptions_Changed)
+            Case 5
+                Me.lblFilename = CType(target, System.Windows.Controls.Label)
+            Case 6
+                Me.txtFilename = CType(target, System.Windows.Controls.TextBox)
+            Case 7
+                Me.btnBrowse = CType(target, System.Windows.Controls.Button)
+                AddHandler Me.btnBrowse.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnBrowse_Click)
+            Case 8
+                Me.btnApply = CType(target, System.Windows.Controls.Button)
+                AddHandler Me.btnApply.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnApply_Click)
+            Case 9
+                Me.btnClose = CType(target, System.Windows.Controls.Button)
+                AddHandler Me.btnClose.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnClose_Click)
+            Case Else
+                _blnInit = True
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Starts the file box at the options file that ships beside the assembly, the file the
+    ''' default-options box stands for.
+    ''' </summary>
+    Private Sub _PopulateFilename()
+        txtFilename.Text = AddInModule.GetDefaultOptionsFile()
+    End Sub
+
 #Region "Form Field Declarations"
     Friend WithEvents winBrowseOptions As RestoreOptionsWindow
 

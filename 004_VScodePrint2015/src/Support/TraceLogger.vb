@@ -69,6 +69,22 @@ Namespace Support
             WriteStatus(className, funcName, info)
         End Sub
 
+        Friend Sub WriteEntry(className As String, funcName As String, info As String)
+            EnterFunction(className, funcName, info)
+        End Sub
+
+        ''' <summary>
+        ''' Logs the step like WriteStatus and puts info on the host's status bar.
+        ''' </summary>
+        Friend Sub SetStatusText(className As String, funcName As String, info As String)
+            WriteStatus(className, funcName, info)
+            AddInModule.ProgressItem.MsgBarStat(info)
+        End Sub
+
+        Friend Sub ShowStatusText(className As String, funcName As String, info As String)
+            SetStatusText(className, funcName, info)
+        End Sub
+
     End Class
 
 End Namespace

@@ -87,6 +87,56 @@ Partial Friend Class RegistrationWindow
         e.Handled = True
 
     End Sub
+
+    ''' <summary>
+    ''' Runs the stored name and key through clsChabiWala; its events, raised only for a key that
+    ''' validates, fill the registered key, product code, version and date. Nothing is stored.
+    ''' </summary>
+    Private Sub CheckRegistration()
+        Dim settings As Global.Support.PrintSettings = AddInModule.ActiveCommandHandler
+        Dim name As String = FirstStored(settings.XmlPrefs.RegisteredName, settings._outline.ProductKey, settings.License.ClientKey)
+        Dim key As String = FirstStored(settings._outline.MaskedKey, settings.License.LicenseKey)
+        mboolRegistered = AddInModule.MessageCode.NOVALUE
+        mstrRegisteredDate = ""
+        If name = "" OrElse key = "" Then Return
+        m_CheckRegistration = New VScodePrint2015.clsChabiWala
+        m_CheckRegistration.ChabiWala(name, key)
+        m_CheckRegistration = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' The product and its version, from the assembly.
+    ''' </summary>
+    Private Sub ProductVersionGetInfo()
+        txtWarning.Text = My.Application.Info.ProductName & " " & My.Application.Info.Version.ToString()
+    End Sub
+
+    Private Sub m_CheckRegistration_RegisteredKey(ByRef Key As String) Handles m_CheckRegistration.RegisteredKey
+        mstrRegisteredKey = Key
+    End Sub
+
+    Private Sub m_CheckRegistration_RegisteredProductCode(ByRef ProductCode As VScodePrint2015.clsChabiWala.en_PRODUCT_CODES) Handles m_CheckRegistration.RegisteredProductCode
+        mboolRegistered = CType(ProductCode, AddInModule.MessageCode)
+        mstrRegisteredProductCode = CStr(CInt(ProductCode))
+    End Sub
+
+    Private Sub m_CheckRegistration_RegisteredVersion(ByRef Version As Short) Handles m_CheckRegistration.RegisteredVersion
+        mstrRegisteredVersion = CStr(Version)
+    End Sub
+
+    Private Sub m_CheckRegistration_RegisteredDate(ByRef RegisteredDate As String) Handles m_CheckRegistration.RegisteredDate
+        mstrRegisteredDate = RegisteredDate
+    End Sub
+
+    ''' <summary>
+    ''' The first of the stored values that is not blank, "" when all are.
+    ''' </summary>
+    Private Shared Function FirstStored(ParamArray values As String()) As String
+        For Each value As String In values
+            If Not String.IsNullOrWhiteSpace(value) Then Return value.Trim()
+        Next
+        Return ""
+    End Function
 #End Region
 End Class
 End Namespace

@@ -86,6 +86,29 @@ Partial Friend Class EmailNoticeWindow
         AddInModule.IsPreviewing = True
         Me.Close()
     End Sub
+
+    ''' <summary>
+    ''' text escaped for a part of a mailto: URI (RFC 6068): every character outside the
+    ''' unreserved set is percent-encoded as UTF-8, so a space becomes %20 and a line break %0D%0A.
+    ''' </summary>
+    Private Function GetWebPage(text As String) As String
+        If String.IsNullOrEmpty(text) Then Return ""
+        Return Uri.EscapeDataString(text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf))
+    End Function
+
+    ''' <summary>
+    ''' Hands the message to the default e-mail program. body is a mailto: URI as btnSend_Click
+    ''' builds it; text that does not start with mailto: becomes the body of a new message. A
+    ''' failure to start the program is left to the caller.
+    ''' </summary>
+    Private Function OpenEmailClient(body As String) As Boolean
+        Dim mailTo As String = body
+        If Not mailTo.StartsWith(Uri.UriSchemeMailto & ":", StringComparison.OrdinalIgnoreCase) Then
+            mailTo = Uri.UriSchemeMailto & ":?body=" & mailTo
+        End If
+        Dim client As Process = Process.Start(New ProcessStartInfo(mailTo) With {.UseShellExecute = True})
+        Return True
+    End Function
 #End Region
 
 End Class

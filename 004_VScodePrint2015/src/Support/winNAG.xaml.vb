@@ -80,6 +80,38 @@ Partial Class NagWindow
         System.Windows.Application.LoadComponent(Me, resourceLocater)
     End Sub
 
+    ''' <summary>
+    ''' Called by LoadComponent for each element of winNAG.xaml that has a name or a handler,
+    ''' with the ids the markup compiler gave them in document order.
+    ''' </summary>
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)> _
+    Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        Select Case connectionId
+            Case 1
+                Me.winNag = CType(target, NagWindow)
+            Case 2
+                Me.ucWindowTitle = CType(target, VScodePrint2015.AboutPanel)
+            Case 3
+                Me.lblNotice = CType(target, System.Windows.Controls.TextBlock)
+            Case 4
+                Me.btnBuyNow = CType(target, System.Windows.Controls.Button)
+                AddHandler Me.btnBuyNow.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnBuyNow_Click)
+            Case 5
+                Me.btnClose = CType(target, System.Windows.Controls.Button)
+                AddHandler Me.btnClose.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnClose_Click)
+            Case Else
+                _blnInit = True
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The notice is the catalogue's unregistered-copy message, the one the About window shows.
+    ''' </summary>
+    Private Sub _LoadNoticeText()
+        lblNotice.Text = AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageBoxCodesRegistration, ResourceLoader.GetString(20243))
+    End Sub
+
 #Region "Form Field Declarations"
 
     Friend WithEvents winNag As NagWindow

@@ -41,22 +41,22 @@ Partial Class RegistrationWindow2
     Friend Delegate Sub UserHandler(ByRef User As String)
     Friend Delegate Sub KeyHandler(ByRef Key As String)
 
-    Private Sub OnRegisteredKey(ByVal Key As String) Handles CheckRegistration.RegisteredKey
+    Private Sub OnRegisteredKey(ByRef Key As String) Handles CheckRegistration.RegisteredKey
         registeredKey = Key
     End Sub
 
-    Private Sub OnRegisteredVersion(ByVal Version As Short) Handles CheckRegistration.RegisteredVersion
+    Private Sub OnRegisteredVersion(ByRef Version As Short) Handles CheckRegistration.RegisteredVersion
         registeredVersion = Version
     End Sub
 
     ''' <summary>
     ''' Shared handler: the registered user goes into module-wide state, not this window.
     ''' </summary>
-    Private Shared Sub OnRegisteredUser(ByVal User As String) Handles CheckRegistration.RegisteredUser
+    Private Shared Sub OnRegisteredUser(ByRef User As String) Handles CheckRegistration.RegisteredUser
         AddInModule.amr = User
     End Sub
 
-    Private Sub OnRegisteredProductCode(ByVal ProductCode As String) Handles CheckRegistration.RegisteredProductCode
+    Private Sub OnRegisteredProductCode(ByRef ProductCode As clsChabiWala.en_PRODUCT_CODES) Handles CheckRegistration.RegisteredProductCode
         registeredProductCode = ProductCode
     End Sub
 
@@ -95,5 +95,71 @@ Partial Class RegistrationWindow2
         bay()
         e.Handled = True
     End Sub
+
+    ''' <summary>
+    ''' Shows the stored registration: the name and keys the settings hold (the start-up check
+    ''' reads _outline, the command check License), and the state that check left.
+    ''' </summary>
+    Private Sub cjr()
+        Dim settings As Global.Support.PrintSettings = AddInModule.ActiveCommandHandler
+        txtRegisteredName.Text = FirstStored(settings.XmlPrefs.RegisteredName, settings._outline.ProductKey, settings.License.ClientKey)
+        txtLicenseKey.Text = FirstStored(settings._outline.MaskedKey, settings.License.LicenseKey)
+        txtUpgradeLicenseKey.Text = FirstStored(settings._outline.DemoKey, settings.License.ExtensionKey)
+        isRegistered = AddInModule.IsCollated
+        If isRegistered Then
+            txtMessage.Text = ""
+        Else
+            txtMessage.Text = AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageBoxCodesRegistration, ResourceLoader.GetString(20243))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Applies the typed name and key. clsChabiWala raises its events only for a key that
+    ''' validates for the name; only then are name and keys stored, under both sets of names the
+    ''' checks read. A key for the upgrade product needs the previous key as well. A full key
+    ''' counts at once under the start-up rule, an upgrade key from the next start-up check on.
+    ''' </summary>
+    Private Sub bay()
+        Dim name As String = txtRegisteredName.Text.Trim()
+        Dim key As String = txtLicenseKey.Text.Trim()
+        Dim previousKey As String = txtUpgradeLicenseKey.Text.Trim()
+        registeredKey = Nothing
+        registeredProductCode = Nothing
+        registeredVersion = 0
+        If name <> "" AndAlso key <> "" Then
+            CheckRegistration = New clsChabiWala
+            CheckRegistration.ChabiWala(name, key)
+            CheckRegistration = Nothing
+        End If
+        Dim isUpgrade As Boolean = registeredProductCode = CStr(CInt(clsChabiWala.en_PRODUCT_CODES.PRODUCT_CODE_VSCODEPRINT_2015_UPGRADE))
+        If registeredKey Is Nothing OrElse (isUpgrade AndAlso previousKey = "") Then
+            lastMessage = AddInModule.MessageCode.WORTHLESS
+            txtMessage.Text = AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageBoxCodesRegistration, ResourceLoader.GetString(20243))
+            txtLicenseKey.Focus()
+            Return
+        End If
+        lastMessage = CType(CInt(registeredProductCode), AddInModule.MessageCode)
+        Dim settings As Global.Support.PrintSettings = AddInModule.ActiveCommandHandler
+        settings.XmlPrefs.RegisteredName = name
+        settings._outline.ProductKey = name
+        settings._outline.MaskedKey = key
+        settings._outline.DemoKey = previousKey
+        settings.License.ClientKey = name
+        settings.License.LicenseKey = key
+        settings.License.ExtensionKey = previousKey
+        settings.SaveOptions("", "")
+        If Not isUpgrade Then AddInModule.IsCollated = AddInModule.IsAppDateOk()
+        cjr()
+    End Sub
+
+    ''' <summary>
+    ''' The first of the stored values that is not blank, "" when all are.
+    ''' </summary>
+    Private Shared Function FirstStored(ParamArray values As String()) As String
+        For Each value As String In values
+            If Not String.IsNullOrWhiteSpace(value) Then Return value.Trim()
+        Next
+        Return ""
+    End Function
 End Class
 End Namespace
