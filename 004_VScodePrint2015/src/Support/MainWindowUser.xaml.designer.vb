@@ -261,5 +261,120 @@ Partial Friend Class SolutionExplorerWindow
         
         System.Windows.Application.LoadComponent(Me, resourceLocater)
     End Sub
+    
+    '''<summary>
+    '''Connect: the markup compiler's own code for mainwindowuser.xaml is left out of the build (this file
+    '''holds the generated part), so the connection ids follow the order of the named elements and event
+    '''handlers in that view.
+    '''</summary>
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)>  _
+    Sub System_Windows_Markup_IComponentConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        Select Case connectionId
+            Case 1
+                Me.winSolutionExplorer = CType(target,Support.SolutionExplorerWindow)
+            Case 2
+                Me.tcMain = CType(target,System.Windows.Controls.TabControl)
+            Case 3
+                Me.tiExplorer = CType(target,System.Windows.Controls.TabItem)
+            Case 4
+                Me.dpBrowse = CType(target,System.Windows.Controls.DockPanel)
+            Case 5
+                Me.sbBrowse = CType(target,System.Windows.Controls.Primitives.StatusBar)
+            Case 6
+                Me.txtSolutionExplorerStatus = CType(target,System.Windows.Controls.TextBlock)
+            Case 7
+                Me.grdBrowseClientArea = CType(target,System.Windows.Controls.Grid)
+            Case 8
+                Me.ucWindowTitle = CType(target,VScodePrint2015.AboutPanel)
+            Case 9
+                Me.tbpTopButtons = CType(target,System.Windows.Controls.Primitives.ToolBarPanel)
+            Case 10
+                Me.tbPreview = CType(target,System.Windows.Controls.Button)
+            Case 11
+                Me.imgPreview = CType(target,System.Windows.Controls.Image)
+            Case 12
+                Me.lblPreview = CType(target,System.Windows.Controls.Label)
+            Case 13
+                Me.tbPrint = CType(target,System.Windows.Controls.Button)
+            Case 14
+                Me.imgPrint = CType(target,System.Windows.Controls.Image)
+            Case 15
+                Me.lblPrint = CType(target,System.Windows.Controls.Label)
+            Case 16
+                Me.tbExport = CType(target,System.Windows.Controls.Button)
+            Case 17
+                Me.imgExport = CType(target,System.Windows.Controls.Image)
+            Case 18
+                Me.lblExport = CType(target,System.Windows.Controls.Label)
+            Case 19
+                Me.trwSolution = CType(target,BelveNex.Controls.wpfTreeview)
+            Case 20
+                Me.lblWait = CType(target,System.Windows.Controls.TextBlock)
+            Case 21
+                Me.tbpBrowseButtons = CType(target,System.Windows.Controls.Primitives.ToolBarPanel)
+            Case 22
+                Me.tbRefresh = CType(target,System.Windows.Controls.Button)
+            Case 23
+                Me.imgRefresh = CType(target,System.Windows.Controls.Image)
+            Case 24
+                Me.lblRefresh = CType(target,System.Windows.Controls.Label)
+            Case 25
+                Me.tbSave = CType(target,System.Windows.Controls.Button)
+            Case 26
+                Me.imgSave = CType(target,System.Windows.Controls.Image)
+            Case 27
+                Me.lblSave = CType(target,System.Windows.Controls.Label)
+            Case 28
+                Me.tbRestore = CType(target,System.Windows.Controls.Button)
+            Case 29
+                Me.imgRestore = CType(target,System.Windows.Controls.Image)
+            Case 30
+                Me.lblRestore = CType(target,System.Windows.Controls.Label)
+            Case 31
+                AddHandler CType(target,System.Windows.Controls.Button).Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnClose_Click)
+            Case 32
+                Me.tiRendering = CType(target,System.Windows.Controls.TabItem)
+            Case 33
+                Me.dpRender = CType(target,System.Windows.Controls.DockPanel)
+            Case 34
+                Me.ucRenderingWindowTitle = CType(target,VScodePrint2015.AboutPanel)
+            Case 35
+                Me.btnAbort = CType(target,System.Windows.Controls.Button)
+            Case 36
+                Me.sbRender = CType(target,System.Windows.Controls.Primitives.StatusBar)
+            Case 37
+                Me.txtRenderingStatus = CType(target,System.Windows.Controls.TextBlock)
+            Case 38
+                Me.lblSolution = CType(target,System.Windows.Controls.Label)
+            Case 39
+                Me.grdSolutioneProgress = CType(target,System.Windows.Controls.Grid)
+            Case 40
+                Me.cpSolutionProgress = CType(target,BelveNex.Controls.CircularProgress)
+            Case 41
+                Me.lblProject = CType(target,System.Windows.Controls.Label)
+            Case 42
+                Me.grdProjectProgress = CType(target,System.Windows.Controls.Grid)
+            Case 43
+                Me.cpProjectProgress = CType(target,BelveNex.Controls.CircularProgress)
+            Case 44
+                Me.lblProjectItem = CType(target,System.Windows.Controls.Label)
+            Case 45
+                Me.grdProjectItemProgress = CType(target,System.Windows.Controls.Grid)
+            Case 46
+                Me.ProjectItemProgress = CType(target,BelveNex.Controls.CircularProgress)
+            Case 47
+                Me.lblMember = CType(target,System.Windows.Controls.Label)
+            Case 48
+                Me.lblOutputLinesCount = CType(target,System.Windows.Controls.Label)
+            Case 49
+                AddHandler CType(target,System.Windows.Controls.ScrollViewer).PreviewMouseWheel, New System.Windows.Input.MouseWheelEventHandler(AddressOf Me.ScrollViewer_PreviewMouseWheel)
+            Case 50
+                Me.trwProgress = CType(target,BelveNex.Controls.wpfTreeview)
+            Case Else
+                Me._contentLoaded = True
+        End Select
+    End Sub
 End Class
 End Namespace

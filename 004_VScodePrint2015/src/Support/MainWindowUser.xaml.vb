@@ -381,6 +381,63 @@ Partial Friend Class SolutionExplorerWindow
     Friend Delegate Sub AbortRequestHandler(ShowOutput As Boolean)
     Friend Event AbortRequested As AbortRequestHandler
 #End Region 'Friend Event
+
+    ''' <summary>
+    ''' Makes the window ready for the print commands, shown or not: the solution tree is built the
+    ''' first time (and again once the solution changed or a refresh is asked for).
+    ''' </summary>
+    Friend Sub EnsureInitialized()
+        mbInitializing = True
+        Try
+            BuildSolutionExplorerTree()
+        Finally
+            mbInitializing = False
+        End Try
+        mbReady = True
+    End Sub
+
+    ''' <summary>
+    ''' Puts the window in its browse state before it is shown: the solution tab, no status text, and
+    ''' print and export available only when the add-in is collated.
+    ''' </summary>
+    Friend Sub Init_Settings()
+        tcMain.SelectedItem = tiExplorer
+        txtSolutionExplorerStatus.Text = ""
+        tbPrint.IsEnabled = AddInModule.IsCollated
+        tbExport.IsEnabled = AddInModule.IsCollated
+    End Sub
+
+    ''' <summary>
+    ''' Shows the window, also after a close only hid it, and brings it to the front.
+    ''' </summary>
+    Friend Sub ShowManager()
+        Show()
+        If WindowState = System.Windows.WindowState.Minimized Then
+            WindowState = System.Windows.WindowState.Normal
+        End If
+        Activate()
+    End Sub
+
+    ''' <summary>
+    ''' Writes one line to this add-in's pane of the host's Output window, made on first use. Without a
+    ''' host nothing is written.
+    ''' </summary>
+    Friend Sub OutputWindowWriteLine(text As String)
+        If AddInModule.HostApplication Is Nothing Then Return
+        Dim paneName As String = My.Application.Info.AssemblyName
+        Dim panes As EnvDTE.OutputWindowPanes = AddInModule.HostApplication.ToolWindows.OutputWindow.OutputWindowPanes
+        Dim pane As EnvDTE.OutputWindowPane = Nothing
+        For Each candidate As EnvDTE.OutputWindowPane In panes
+            If candidate.Name = paneName Then
+                pane = candidate
+                Exit For
+            End If
+        Next
+        If pane Is Nothing Then
+            pane = panes.Add(paneName)
+        End If
+        pane.OutputString(text & Environment.NewLine)
+    End Sub
 #End Region 'Friend Methods
 #Region "Private Methods"
 #Region "Event Handlers"
@@ -429,7 +486,233 @@ Partial Friend Class SolutionExplorerWindow
             Me.txtRenderingStatus.Text = String.Format(ResourceLoader.GetString(65236), tvItem.Level, tvItem.Text, tvItem.isPopulated, tvItem.IsRendered, NodeTag.Anchor IsNot Nothing, tvItem.SortSequence, System.IO.Path.GetFileName(tvItem.ImageFilename))
         End If
     End Sub
+
+    ''' <summary>
+    ''' Any change of the solution, its projects or their items makes the next build of the tree
+    ''' read the solution again.
+    ''' </summary>
+    Private Sub SolutionContents_Changed() Handles m_SolutionEvents.Opened, m_SolutionEvents.AfterClosing,
+        m_ProjectsEvents.ItemAdded, m_ProjectsEvents.ItemRemoved, m_ProjectsEvents.ItemRenamed,
+        m_ProjectItemsEvents.ItemAdded, m_ProjectItemsEvents.ItemRemoved, m_ProjectItemsEvents.ItemRenamed
+        AddInModule.SolutionChanged = True
+    End Sub
+
+    ''' <summary>
+    ''' The handler of EnumerateSolution.Changed, called for each item of the solution as it is read:
+    ''' makes the item's node and adds it below its parent node, or as a root node of the solution
+    ''' tree. The enumerator reads all children of an item, so every node it makes is populated. An
+    ''' empty ImageFilename lets the enumerator fill in the item's image from the image list. After
+    ''' Abort in the loader window no more nodes are made.
+    ''' </summary>
+    Private Sub m_SolutionHierarchy_Changed(ParentNode As TreeNode, ByRef Node As TreeNode, Item As Object, Name As String)
+        If goWC IsNot Nothing AndAlso goWC.AbortRequested Then
+            Node = Nothing
+            Return
+        End If
+        Node = New TreeNode
+        Node.Text = Name
+        Node.Tag = New AddInModule.NodeTag With {.Item = Item}
+        Node.ImageFilename = ""
+        Node.isPopulated = True
+        If ParentNode Is Nothing Then
+            trwSolution.Nodes.Add(Node)
+        Else
+            ParentNode.Nodes.Add(Node)
+            ParentNode.hasChildren = True
+        End If
+        If goWC IsNot Nothing Then
+            goWC.txtStatus.Text = Name
+            AddInModule.DoEvents()
+        End If
+    End Sub
 #End Region 'Event Handlers
+
+#Region "Solution Tree"
+    ''' <summary>
+    ''' Reads the solution into the solution tree when it has not been read yet, when the solution
+    ''' changed since, or when a refresh is asked for; otherwise the tree stays as it is. The loader
+    ''' window shows the progress meanwhile, and the checked nodes stay checked.
+    ''' </summary>
+    Private Sub BuildSolutionExplorerTree()
+        If AddInModule.HostApplication Is Nothing Then Return
+        If mbTreeBuilt AndAlso Not AddInModule.ForceRefresh AndAlso Not AddInModule.SolutionChanged Then Return
+
+        trwSolution.Tree.ItemTemplate = CType(FindResource("SolutionNodeTemplate"), DataTemplate)
+        Dim checkedNames As New HashSet(Of String)(CheckedNodeNames())
+        lblWait.Visibility = System.Windows.Visibility.Visible
+        goWC = New SolutionLoaderProgressWindow
+        goWC.Show()
+        Try
+            trwSolution.Nodes.Clear()
+            m_SolutionHierarchy.LoadSolution(False, True)
+            mbTreeBuilt = True
+            AddInModule.ForceRefresh = False
+            AddInModule.SolutionChanged = False
+        Finally
+            goWC.Close()
+            goWC = Nothing
+            lblWait.Visibility = System.Windows.Visibility.Collapsed
+        End Try
+        CheckNodes(checkedNames)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the nodes of the item's children (projects of a solution, items of a project or folder,
+    ''' the project of a project item, members of a code element) below a node that has none yet,
+    ''' down to the last level: the tree can only expand a node that already has children.
+    ''' </summary>
+    Private Sub PopulateChildren(node As TreeNode, item As Object)
+        Dim children As IEnumerable = ChildItems(item)
+        If children IsNot Nothing AndAlso node.Nodes.Count = 0 Then
+            For Each child As Object In children
+                Dim childNode As TreeNode = Nothing
+                m_SolutionHierarchy_Changed(node, childNode, child, CStr(child.Name))
+                If childNode IsNot Nothing Then
+                    PopulateChildren(childNode, child)
+                End If
+            Next
+        End If
+        node.isPopulated = True
+    End Sub
+
+    Private Shared Function ChildItems(item As Object) As IEnumerable
+        If TypeOf item Is EnvDTE.Solution Then Return CType(item, EnvDTE.Solution).Projects
+        If TypeOf item Is EnvDTE.Project Then Return CType(item, EnvDTE.Project).ProjectItems
+        If TypeOf item Is EnvDTE.ProjectItem Then
+            Dim projectItem As EnvDTE.ProjectItem = CType(item, EnvDTE.ProjectItem)
+            If projectItem.SubProject IsNot Nothing Then Return New Object() {projectItem.SubProject}
+            Return projectItem.ProjectItems
+        End If
+        If TypeOf item Is EnvDTE.CodeElement Then Return CType(item, EnvDTE.CodeElement).Children
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The checked nodes of the solution tree are kept as their full names, one a line, in
+    ''' SolutionTree.txt in the folder of the user's options file.
+    ''' </summary>
+    Private Shared Function TreeStateFile() As String
+        Dim name As String = My.Application.Info.AssemblyName
+        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), name, "SolutionTree.txt")
+    End Function
+
+    Private Sub SaveTreeState()
+        Dim fileName As String = TreeStateFile()
+        Directory.CreateDirectory(Path.GetDirectoryName(fileName))
+        File.WriteAllLines(fileName, CheckedNodeNames())
+    End Sub
+
+    ''' <summary>
+    ''' Checks the nodes saved by SaveTreeState and unchecks all others; nothing changes when nothing
+    ''' was saved.
+    ''' </summary>
+    Private Sub RestoreTreeState()
+        Dim fileName As String = TreeStateFile()
+        If Not File.Exists(fileName) Then Return
+        CheckNodes(New HashSet(Of String)(File.ReadAllLines(fileName)))
+    End Sub
+
+    ''' <summary>
+    ''' The full name of a node is the path of node texts from its root node, joined by "\".
+    ''' </summary>
+    Private Shared Function FullName(node As TreeNode) As String
+        If node.Parent Is Nothing Then Return node.Text
+        Return FullName(node.Parent) & "\" & node.Text
+    End Function
+
+    Private Shared Iterator Function AllNodes(nodes As IEnumerable(Of TreeNode)) As IEnumerable(Of TreeNode)
+        For Each node As TreeNode In nodes
+            Yield node
+            For Each child As TreeNode In AllNodes(node.Nodes)
+                Yield child
+            Next
+        Next
+    End Function
+
+    Private Function CheckedNodeNames() As String()
+        Return AllNodes(trwSolution.Nodes).Where(Function(node) node.IsChecked).Select(Function(node) FullName(node)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Checks exactly the nodes whose full names are given; the tree is drawn again to show it.
+    ''' </summary>
+    Private Sub CheckNodes(fullNames As HashSet(Of String))
+        For Each node As TreeNode In AllNodes(trwSolution.Nodes)
+            node.IsChecked = fullNames.Contains(FullName(node))
+        Next
+        trwSolution.Tree.Items.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Fills the tree's image list with the node images kept in Root (named by extension and state,
+    ''' as EnumerateSolution names them), so that the enumerator finds them by key.
+    ''' </summary>
+    Private Sub InitializeImageList()
+        If Not Directory.Exists(Root) Then Return
+        For Each fileName As String In Directory.GetFiles(Root, "*.gif")
+            Dim key As String = Path.GetFileNameWithoutExtension(fileName)
+            If Not trwSolution.NodesImageList.ContainsKey(key) Then
+                trwSolution.NodesImageList.Add(key, fileName)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Connects the host's solution, project and project item events, so that a change marks the
+    ''' solution tree for reading again.
+    ''' </summary>
+    Private Sub ConnectSolutionEvents()
+        If AddInModule.HostApplication Is Nothing Then Return
+        m_SolutionEvents = AddInModule.HostApplication.Events.SolutionEvents
+        Dim events As EnvDTE80.Events2 = TryCast(AddInModule.HostApplication.Events, EnvDTE80.Events2)
+        If events IsNot Nothing Then
+            m_ProjectsEvents = events.ProjectsEvents
+            m_ProjectItemsEvents = events.ProjectItemsEvents
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the product title and the images of the tool buttons. The images come from the
+    ''' assembly's image resources; without them the buttons show their labels only.
+    ''' </summary>
+    Private Sub LoadLogo()
+        ucWindowTitle.Version = AddInModule.SourcePath
+        Try
+            imgPreview.Source = ToImageSource(ImageResources.PrintPreview_48x48)
+            imgPrint.Source = ToImageSource(ImageResources.Print_48x48)
+            imgExport.Source = ToImageSource(ImageResources.pdf_48x48)
+            imgRefresh.Source = ToImageSource(ImageResources.reload_48x48)
+            imgSave.Source = ToImageSource(ImageResources.save_48x48)
+            imgRestore.Source = ToImageSource(ImageResources.restore_48x48)
+        Catch ex As System.Resources.MissingManifestResourceException
+        End Try
+    End Sub
+
+    Private Shared Function ToImageSource(bitmap As System.Drawing.Bitmap) As System.Windows.Media.ImageSource
+        If bitmap Is Nothing Then Return Nothing
+        Using stream As New MemoryStream
+            bitmap.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
+            stream.Position = 0
+            Dim image As New System.Windows.Media.Imaging.BitmapImage
+            image.BeginInit()
+            image.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+            image.StreamSource = stream
+            image.EndInit()
+            Return image
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Shows the text in the status bar of the tab in view.
+    ''' </summary>
+    Private Sub UpdateStatusBar(text As String)
+        If tcMain.SelectedItem Is tiRendering Then
+            txtRenderingStatus.Text = text
+        Else
+            txtSolutionExplorerStatus.Text = text
+        End If
+    End Sub
+#End Region 'Solution Tree
 
 #End Region 'Private Methods
 #End Region 'Methods
@@ -646,6 +929,13 @@ Partial Friend Class SolutionExplorerWindow
 #End Region 'ICustomPropertyBinding
 #Region "Events"
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+    ''' <summary>
+    ''' Tells the view's bindings that the property of that name has a new value.
+    ''' </summary>
+    Private Sub ucCall(propertyName As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
+    End Sub
 #End Region 'Events
 
 End Class

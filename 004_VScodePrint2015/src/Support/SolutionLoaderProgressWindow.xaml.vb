@@ -64,6 +64,14 @@ Partial Friend Class SolutionLoaderProgressWindow
         End Get
     End Property
 
+    ''' <summary>
+    ''' Puts the window in its starting state, as GenerateProgressWindow.InitializeWindow does: no status
+    ''' shown.
+    ''' </summary>
+    Private Sub bfu()
+        txtStatus.Text = ""
+    End Sub
+
     Friend Enum ProgressState
         Inactive = 0
         Active = 1

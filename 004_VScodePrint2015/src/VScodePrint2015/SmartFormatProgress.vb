@@ -239,5 +239,13 @@ Partial Friend Class GenerateProgressWindow : Inherits MyCustomControls.CustomWi
     End Property
     Dim mblnAbort As Boolean = False
 
+    ''' <summary>
+    ''' Puts the window in its starting state: no abort asked for and no status shown.
+    ''' </summary>
+    Private Sub InitializeWindow()
+        mblnAbort = False
+        txtStatus.Text = ""
+    End Sub
+
 End Class
 End Namespace
