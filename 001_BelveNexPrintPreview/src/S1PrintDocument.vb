@@ -5,4 +5,37 @@ Imports C1.C1Preview
 ''' </summary>
 Public Class S1PrintDocument
   Inherits C1PrintDocument
+
+  ''' <summary>
+  ''' The texts at the left, centre and right of every page's top.
+  ''' </summary>
+  Public Sub SetPageHeader(left As String, center As String, right As String)
+    PageLayout.PageHeader = ThreeColumns(left, center, right)
+  End Sub
+
+  Public Sub SetPageFooter(left As String, center As String, right As String)
+    PageLayout.PageFooter = ThreeColumns(left, center, right)
+  End Sub
+
+  Public Sub SetPage(landscape As Boolean, paper As System.Drawing.Printing.PaperKind, left As Unit, top As Unit, right As Unit, bottom As Unit)
+    With PageLayout.PageSettings
+      .Landscape = landscape
+      .PaperKind = paper
+      .LeftMargin = left
+      .TopMargin = top
+      .RightMargin = right
+      .BottomMargin = bottom
+    End With
+  End Sub
+
+  Private Shared Function ThreeColumns(left As String, center As String, right As String) As RenderTable
+    Dim table As New RenderTable()
+    Dim texts() As String = {left, center, right}
+    Dim aligns() As AlignHorzEnum = {AlignHorzEnum.Left, AlignHorzEnum.Center, AlignHorzEnum.Right}
+    For i As Integer = 0 To 2
+      table.Cells(0, i).RenderObject = New RenderText(texts(i))
+      table.Cols(i).Style.TextAlignHorz = aligns(i)
+    Next
+    Return table
+  End Function
 End Class

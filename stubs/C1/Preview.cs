@@ -50,6 +50,12 @@ namespace C1.C1Preview
         Bottom
     }
 
+    public enum BreakEnum
+    {
+        None,
+        Page
+    }
+
     /// <summary>A length written as text, such as "2pt" or "25mm".</summary>
     public class Unit
     {
@@ -122,10 +128,29 @@ namespace C1.C1Preview
         public Unit Bottom { get; set; } = "0pt";
     }
 
+    /// <summary>A line: its width and colour.</summary>
+    public class LineDef
+    {
+        public LineDef(Unit width, Color color)
+        {
+            Width = width;
+            Color = color;
+        }
+
+        public Unit Width { get; }
+        public Color Color { get; }
+    }
+
+    public class Borders
+    {
+        public LineDef Top { get; set; }
+    }
+
     public class Style
     {
         private StyleCollection mChildren;
         private Offsets mPadding;
+        private Borders mBorders;
 
         public StyleCollection Children
         {
@@ -161,6 +186,15 @@ namespace C1.C1Preview
             {
                 if (mPadding == null) mPadding = new Offsets();
                 return mPadding;
+            }
+        }
+
+        public Borders Borders
+        {
+            get
+            {
+                if (mBorders == null) mBorders = new Borders();
+                return mBorders;
             }
         }
     }
@@ -204,6 +238,9 @@ namespace C1.C1Preview
                 return mStyle;
             }
         }
+
+        public BreakEnum BreakBefore { get; set; }
+        public SplitBehaviorEnum SplitVertBehavior { get; set; } = SplitBehaviorEnum.SplitIfNeeded;
     }
 
     public class RenderObjectCollection : Collection<RenderObject>
@@ -226,6 +263,25 @@ namespace C1.C1Preview
         }
 
         public string Text { get; set; }
+    }
+
+    /// <summary>A piece of a paragraph's text with its own style.</summary>
+    public class ParagraphText
+    {
+        public ParagraphText(string text, Style style)
+        {
+            Text = text;
+            Style = style;
+        }
+
+        public string Text { get; set; }
+        public Style Style { get; }
+    }
+
+    /// <summary>Text made of pieces, each with its own style; saved as one line.</summary>
+    public class RenderParagraph : RenderObject
+    {
+        public Collection<ParagraphText> Content { get; } = new Collection<ParagraphText>();
     }
 
     public class RenderArea : RenderObject
@@ -490,11 +546,14 @@ namespace C1.C1Preview
         public Unit TopMargin { get; set; } = "25mm";
         public Unit BottomMargin { get; set; } = "25mm";
         public bool Landscape { get; set; }
+        public System.Drawing.Printing.PaperKind PaperKind { get; set; } = System.Drawing.Printing.PaperKind.A4;
     }
 
     public class PageLayout
     {
         public PageSettings PageSettings { get; set; } = new PageSettings();
+        public RenderObject PageHeader { get; set; }
+        public RenderObject PageFooter { get; set; }
     }
 
     public class C1PrintDocument
@@ -508,8 +567,8 @@ namespace C1.C1Preview
         {
         }
 
-        /// <summary>Writes the document's plain text: each RenderText's text on a line, and each
-        /// table row by row with cells separated by tabs.</summary>
+        /// <summary>Writes the document's plain text: each RenderText's text on a line, each
+        /// paragraph's pieces on one line, and each table row by row with cells separated by tabs.</summary>
         public void Save(string fileName)
         {
             var sb = new StringBuilder();
@@ -523,6 +582,12 @@ namespace C1.C1Preview
             if (ro is RenderText)
             {
                 sb.AppendLine(((RenderText)ro).Text);
+            }
+            else if (ro is RenderParagraph)
+            {
+                foreach (ParagraphText pt in ((RenderParagraph)ro).Content)
+                    sb.Append(pt.Text);
+                sb.AppendLine();
             }
             else if (ro is RenderTable)
             {
