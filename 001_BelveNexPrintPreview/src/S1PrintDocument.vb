@@ -7,6 +7,16 @@ Public Class S1PrintDocument
   Inherits C1PrintDocument
 
   ''' <summary>
+  ''' Printed on both sides of the paper.
+  ''' </summary>
+  Public Property Duplex As Boolean
+
+  ''' <summary>
+  ''' Each page is shrunk to fit the paper.
+  ''' </summary>
+  Public Property FitToPage As Boolean
+
+  ''' <summary>
   ''' The texts at the left, centre and right of every page's top.
   ''' </summary>
   Public Sub SetPageHeader(left As String, center As String, right As String)

@@ -634,6 +634,13 @@ Partial Friend Class SolutionExplorerWindow
     End Function
 
     ''' <summary>
+    ''' The items (solution, projects, project items, code elements) of the checked nodes.
+    ''' </summary>
+    Friend Function CheckedItems() As Object()
+        Return AllNodes(trwSolution.Nodes).Where(Function(node) node.IsChecked).Select(Function(node) CType(node.Tag, AddInModule.NodeTag).Item).ToArray()
+    End Function
+
+    ''' <summary>
     ''' Checks exactly the nodes whose full names are given; the tree is drawn again to show it.
     ''' </summary>
     Private Sub CheckNodes(fullNames As HashSet(Of String))

@@ -59,6 +59,22 @@ Namespace Support
             End Set
         End Property
 
+        ''' <summary>
+        ''' The parser of the renderer's languages; Nothing renders the lines as plain code.
+        ''' </summary>
+        Protected Overridable ReadOnly Property Parser() As LineParser
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Renders one file's lines into the source code area with this renderer's parser.
+        ''' </summary>
+        Friend Sub Render(job As PrintJob, lines As IEnumerable(Of String), items As SortedList, outlines As SortedList)
+            job.RenderFile(mRenderSourceCode, Parser, lines, items, outlines)
+        End Sub
+
 #Region "Public Properties"
         Public Property Options() As PrintJobData
             Get

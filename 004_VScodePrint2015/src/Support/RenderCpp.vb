@@ -52,6 +52,12 @@ Namespace Support
             End Set
         End Property
 
+        Protected Overrides ReadOnly Property Parser() As LineParser
+            Get
+                Return mlegacyRenderSourceCode
+            End Get
+        End Property
+
         Friend Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             GC.SuppressFinalize(Me)

@@ -41,6 +41,12 @@ Namespace Support
             Me.mlegacyRenderSourceCode = New ParserState()
         End Sub
 
+        Protected Overrides ReadOnly Property Parser() As LineParser
+            Get
+                Return mlegacyRenderSourceCode
+            End Get
+        End Property
+
         Friend Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             GC.SuppressFinalize(Me)

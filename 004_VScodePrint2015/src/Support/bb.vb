@@ -71,6 +71,12 @@ Namespace Support
         End Sub
 
 
+        Protected Overrides ReadOnly Property Parser() As LineParser
+            Get
+                Return m_Parser
+            End Get
+        End Property
+
         Friend Sub Dispose() Implements IDisposable.Dispose
 
             ' Cleanup runs through the Boolean overload with True. GC.SuppressFinalize then keeps
@@ -527,6 +533,12 @@ Namespace Support
         End Sub
 
 
+        Protected Overrides ReadOnly Property Parser() As LineParser
+            Get
+                Return m_Parser
+            End Get
+        End Property
+
         Friend Sub Dispose() Implements IDisposable.Dispose
 
             ' This follows the same dispose pattern: cleanup with True, then no finalizer call.
@@ -583,6 +595,12 @@ Namespace Support
             m_Analyser = New ConnectionAnalyser
         End Sub
 
+
+        Protected Overrides ReadOnly Property Parser() As LineParser
+            Get
+                Return m_Parser
+            End Get
+        End Property
 
         Friend Sub Dispose() Implements IDisposable.Dispose
 

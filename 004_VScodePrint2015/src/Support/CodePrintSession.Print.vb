@@ -1,0 +1,182 @@
+Imports BelveNex.PrintPreview
+
+Namespace Support
+    Partial Friend Class CodePrintSession
+
+        ''' <summary>
+        ''' The files of the print job in hand and their project items (Nothing for a file outside
+        ''' the solution).
+        ''' </summary>
+        Private m_jobItems As New Dictionary(Of String, EnvDTE.ProjectItem)(StringComparer.OrdinalIgnoreCase)
+        Private m_job As PrintJob
+
+        ''' <summary>
+        ''' The print commands: Normal prints the active document, High every code file of the
+        ''' solution, Low the items selected in Solution Explorer. The Preview layout shows the
+        ''' document in the preview window; the other layouts print it.
+        ''' </summary>
+        Friend Sub PrintCodeToPrinter(ByVal quality As AddInModule.PrintQuality, ByVal window As SolutionExplorerWindow)
+            m_jobItems.Clear()
+            Select Case quality
+                Case AddInModule.PrintQuality.Normal
+                    Dim doc As EnvDTE.Document = AddInModule.HostApplication.ActiveDocument
+                    If doc IsNot Nothing Then m_jobItems(doc.FullName) = doc.ProjectItem
+                Case AddInModule.PrintQuality.High
+                    AddFiles(AddInModule.HostApplication.Solution)
+                    For Each fileName As String In m_jobItems.Keys.ToArray()
+                        If PrintJob.ParserFor(PrintJob.KindOf(fileName), IO.Path.GetExtension(fileName)) Is Nothing Then m_jobItems.Remove(fileName)
+                    Next
+                Case AddInModule.PrintQuality.Low
+                    For Each selected As EnvDTE.SelectedItem In AddInModule.HostApplication.SelectedItems
+                        AddFiles(If(selected.ProjectItem, CObj(selected.Project)))
+                    Next
+            End Select
+            Dim document As S1PrintDocument = BuildDocument(window)
+            If m_job.ToPreview() Then
+                ShowPreview(document)
+            Else
+                document.Print()
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The solution-tree window's Preview, Print and Export of the files of the checked nodes.
+        ''' </summary>
+        Friend Sub Execute(ByVal quality As AddInModule.PrintQuality, ByVal window As SolutionExplorerWindow)
+            m_jobItems.Clear()
+            For Each item As Object In window.CheckedItems()
+                AddFiles(item)
+            Next
+            Dim document As S1PrintDocument = BuildDocument(window)
+            Select Case quality
+                Case AddInModule.PrintQuality.Preview
+                    ShowPreview(document)
+                Case AddInModule.PrintQuality.Print
+                    document.Print()
+                Case AddInModule.PrintQuality.Export
+                    Using dialog As New System.Windows.Forms.SaveFileDialog()
+                        dialog.FileName = SolutionName
+                        If dialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then document.Save(dialog.FileName)
+                    End Using
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' The options window's sample document of the given lines in the preview language.
+        ''' </summary>
+        Friend Function jp(ByVal language As ParseContext.ContextStyle, ByVal items As SortedList, ByVal lines As Microsoft.VisualBasic.Collection) As S1PrintDocument
+            Return New PrintJob(AddInModule.PrintSettings).Sample(language, items, lines.Cast(Of Object).Select(Function(line) CStr(line)))
+        End Function
+
+        ''' <summary>
+        ''' Adds the physical files below a solution, project, project item or code element.
+        ''' </summary>
+        Private Sub AddFiles(ByVal item As Object)
+            If TypeOf item Is EnvDTE.Solution Then
+                For Each project As EnvDTE.Project In CType(item, EnvDTE.Solution).Projects
+                    AddFiles(project)
+                Next
+            ElseIf TypeOf item Is EnvDTE.Project AndAlso CType(item, EnvDTE.Project).ProjectItems IsNot Nothing Then
+                For Each child As EnvDTE.ProjectItem In CType(item, EnvDTE.Project).ProjectItems
+                    AddFiles(child)
+                Next
+            ElseIf TypeOf item Is EnvDTE.ProjectItem Then
+                Dim projectItem As EnvDTE.ProjectItem = CType(item, EnvDTE.ProjectItem)
+                If projectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then m_jobItems(projectItem.FileNames(1)) = projectItem
+                If projectItem.SubProject IsNot Nothing Then AddFiles(projectItem.SubProject)
+                If projectItem.ProjectItems IsNot Nothing Then
+                    For Each child As EnvDTE.ProjectItem In projectItem.ProjectItems
+                        AddFiles(child)
+                    Next
+                End If
+            ElseIf TypeOf item Is EnvDTE.CodeElement Then
+                AddFiles(CType(item, EnvDTE.CodeElement).ProjectItem)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The document of the job's files, each rendered by the renderer of its language, while
+        ''' the progress window shows; Abort there leaves the remaining files out.
+        ''' </summary>
+        Private Function BuildDocument(ByVal window As SolutionExplorerWindow) As S1PrintDocument
+            m_job = New PrintJob(AddInModule.PrintSettings)
+            m_sourceRender = New S1RenderSourceCode()
+            m_renderBasic = New RenderBasic(window, m_sourceRender, New SortedList(), m_indexCache, New SortedList())
+            m_renderCpp = New RenderCpp(window, m_sourceRender, New SortedList(), m_indexCache, New SortedList())
+            m_renderCss = New RenderCss(window, m_sourceRender, New SortedList(), m_indexCache, New SortedList())
+            m_basicPageRenderer = New BasicPageRenderer(window, m_sourceRender, m_sortedPages, m_indexCache, New SortedList())
+            m_basicTableRenderer = New BasicTableRenderer(window, m_sourceRender, m_sortedPages, m_indexCache, New SortedList())
+            m_textPageRenderer = New TextPageRenderer(window, m_sourceRender, m_sortedPages, m_indexCache, New SortedList())
+            m_fontMappedRenderer = New FontMappedRenderer(window, m_sourceRender, m_sortedPages, m_indexCache, New SortedList())
+            m_progressWindow = New GenerateProgressWindow()
+            m_progressWindow.Show()
+            Try
+                m_docBody = m_job.Build(m_jobItems.Keys.ToArray(), m_sourceRender, Sub(fileName) If Not m_progressWindow.IsAborted Then RenderItem(fileName, window))
+            Finally
+                m_progressWindow.Close()
+            End Try
+            Return m_docBody
+        End Function
+
+        ''' <summary>
+        ''' Renders one file: its text from the editor when it is open, else from disk; its members
+        ''' from the code model and its collapsed regions when it is open.
+        ''' </summary>
+        Private Sub RenderItem(ByVal fileName As String, ByVal window As SolutionExplorerWindow)
+            Dim item As EnvDTE.ProjectItem = m_jobItems(fileName)
+            Dim lines As String() = Nothing
+            Dim members As SortedList = Nothing
+            Dim outlines As SortedList = Nothing
+            If AddInModule.fnProjectItemIsAnOpenDoc(item) AndAlso item.Document IsNot Nothing Then
+                Dim text As EnvDTE.TextDocument = CType(item.Document.Object("TextDocument"), EnvDTE.TextDocument)
+                lines = text.StartPoint.CreateEditPoint().GetText(text.EndPoint).Split({vbCrLf, vbLf}, StringSplitOptions.None)
+                outlines = New BelveNex.Outlines.Outlines().GetCollapsedRegions(fileName, AddInModule.HostApplication)
+                If CodeItems IsNot Nothing AndAlso item.FileCodeModel IsNot Nothing Then
+                    AddInModule.ActiveProjectItem = item
+                    CodeItems.ScanProjectItem(item, window)
+                    members = CodeItems.Items
+                End If
+            Else
+                lines = IO.File.ReadAllLines(fileName)
+            End If
+            RendererFor(PrintJob.KindOf(fileName), IO.Path.GetExtension(fileName)).Render(m_job, lines, members, outlines)
+        End Sub
+
+        ''' <summary>
+        ''' The renderer of a language, as PrintJob.ParserFor picks its parser; plain lines go
+        ''' through the font-mapped renderer.
+        ''' </summary>
+        Private Function RendererFor(ByVal kind As AddInModule.StageKind, ByVal extension As String) As RenderBase
+            Select Case kind
+                Case AddInModule.StageKind.Basic, AddInModule.StageKind.VisualBasic
+                    Return m_renderBasic
+                Case AddInModule.StageKind.VBScript
+                    Return m_textPageRenderer
+                Case AddInModule.StageKind.CSharp
+                    Return m_basicTableRenderer
+                Case AddInModule.StageKind.Cpp
+                    Return m_renderCpp
+                Case AddInModule.StageKind.JScript, AddInModule.StageKind.TypeScript
+                    Return m_basicPageRenderer
+            End Select
+            If String.Equals(extension, ".css", StringComparison.OrdinalIgnoreCase) Then Return m_renderCss
+            Return m_fontMappedRenderer
+        End Function
+
+        ''' <summary>
+        ''' Shows the document in the preview window, in the layout's orientation and colour, the
+        ''' whole page for FitToPage.
+        ''' </summary>
+        Private Sub ShowPreview(ByVal document As S1PrintDocument)
+            m_frmPreview = New VScodePrint2015.winPrintPreview()
+            With m_frmPreview.PrintPreviewControl.S1PrintPreviewControl
+                .Landscape = document.PageLayout.PageSettings.Landscape
+                .ColorMode = m_job.Layout = AddInModule.ZoomLevel.Color
+                If document.FitToPage Then .ZoomMode = C1.Win.C1Preview.ZoomModeEnum.WholePage
+                .Document = document
+            End With
+            m_frmPreview.ShowDialog()
+        End Sub
+
+    End Class
+End Namespace

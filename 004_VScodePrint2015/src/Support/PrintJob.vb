@@ -1,0 +1,182 @@
+Imports BelveNex.PrintPreview
+
+Namespace Support
+
+  ''' <summary>
+  ''' What a print job takes and how its document looks: the files the options let through, the
+  ''' page and the code settings from the layout (PageSetup.Zoom) and the options, and each file's
+  ''' lines through its language's parser. It holds no window, so it also runs where windows can't.
+  ''' </summary>
+  Friend Class PrintJob
+    Friend Options As PrintSettings
+    Friend Layout As AddInModule.ZoomLevel
+
+    Friend Sub New(options As PrintSettings)
+      Me.Options = options
+      Layout = options.PageSetup.Zoom
+    End Sub
+
+    ''' <summary>
+    ''' The Preview layout shows the document in the preview window instead of printing it.
+    ''' </summary>
+    Friend Function ToPreview() As Boolean
+      Return Layout = AddInModule.ZoomLevel.Preview
+    End Function
+
+    ''' <summary>
+    ''' A file is left out when it is designer-generated code (unless asked for) or when its name
+    ''' or one of its folders matches an exclude pattern.
+    ''' </summary>
+    Friend Function Includes(fileName As String) As Boolean
+      If Not Options.SourceOptions.OutputDesignerCode AndAlso fileName.IndexOf(".Designer.", StringComparison.OrdinalIgnoreCase) >= 0 Then Return False
+      Return Not IsExcluded(fileName, Options.ExcludeFilesAndFolders)
+    End Function
+
+    ''' <summary>
+    ''' The patterns are separated by ";" and may hold the wildcards of Like; case is ignored.
+    ''' </summary>
+    Friend Shared Function IsExcluded(fileName As String, patterns As String) As Boolean
+      If String.IsNullOrEmpty(patterns) Then Return False
+      Dim parts As String() = fileName.ToLowerInvariant().Split("\"c, "/"c)
+      For Each pattern As String In patterns.ToLowerInvariant().Split(";"c)
+        Dim p As String = pattern.Trim()
+        If p <> "" AndAlso parts.Any(Function(part) part Like p) Then Return True
+      Next
+      Return False
+    End Function
+
+    Friend Shared Function KindOf(fileName As String) As AddInModule.StageKind
+      If AddInModule.ExtensionsHelper Is Nothing Then Return AddInModule.StageKind.Unknown
+      Return AddInModule.ExtensionsHelper.GetKind(IO.Path.GetExtension(fileName))
+    End Function
+
+    ''' <summary>
+    ''' The parser of a language; Nothing prints the lines as plain code.
+    ''' </summary>
+    Friend Shared Function ParserFor(kind As AddInModule.StageKind, extension As String) As LineParser
+      Select Case kind
+        Case AddInModule.StageKind.Basic, AddInModule.StageKind.VisualBasic, AddInModule.StageKind.VBScript
+          Return New BasicParser()
+        Case AddInModule.StageKind.CSharp
+          Return New SharpParser()
+        Case AddInModule.StageKind.Cpp
+          Return New CppParser()
+        Case AddInModule.StageKind.JScript, AddInModule.StageKind.TypeScript
+          Return New JScriptParser()
+      End Select
+      If String.Equals(extension, ".css", StringComparison.OrdinalIgnoreCase) Then Return New ParserState()
+      Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The parser of the options window's preview language.
+    ''' </summary>
+    Friend Shared Function ParserFor(language As ParseContext.ContextStyle) As LineParser
+      Select Case language
+        Case ParseContext.ContextStyle.VbNet, ParseContext.ContextStyle.VisualBasic, ParseContext.ContextStyle.VBScript
+          Return New BasicParser()
+        Case ParseContext.ContextStyle.CSharp
+          Return New SharpParser()
+        Case ParseContext.ContextStyle.CPlusPlus
+          Return New CppParser()
+        Case ParseContext.ContextStyle.JavaScript, ParseContext.ContextStyle.TypeScript
+          Return New JScriptParser()
+      End Select
+      Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A document with the layout's page (landscape, margins: none when borderless, narrow for a
+    ''' draft), duplex and fit-to-page, and the header and footer texts of the options.
+    ''' </summary>
+    Friend Function NewDocument() As S1PrintDocument
+      Dim doc As New S1PrintDocument()
+      Dim margin As String = If(Layout = AddInModule.ZoomLevel.Borderless, "0mm", If(Layout = AddInModule.ZoomLevel.Draft, "10mm", "25mm"))
+      doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.PaperKind, margin, margin, margin, margin)
+      doc.Duplex = Layout = AddInModule.ZoomLevel.Duplex
+      doc.FitToPage = Layout = AddInModule.ZoomLevel.FitToPage
+      With Options.HeaderFooterOptions
+        doc.SetPageHeader(If(.oHeaderStringsIn.oLeft.sText, ""), If(.oHeaderStringsIn.oCenter.sText, ""), If(.oHeaderStringsIn.oRight.sText, ""))
+        doc.SetPageFooter(If(.oFooterStringsIn.oLeft.sText, ""), If(.oFooterStringsIn.oCenter.sText, ""), If(.oFooterStringsIn.oRight.sText, ""))
+      End With
+      Return doc
+    End Function
+
+    ''' <summary>
+    ''' Colour only in the Color layout, grey in the Grayscale layout; line numbers, collapsed
+    ''' outlines, the procedure divider and alternative line colours from the options.
+    ''' </summary>
+    Friend Sub Configure(code As S1RenderSourceCode)
+      code.OutputInColor = Layout = AddInModule.ZoomLevel.Color
+      code.Grayscale = Layout = AddInModule.ZoomLevel.Grayscale
+      code.OutputLineNumbers = Options.LineNumberOptions.OutputLineNumbers
+      code.LineNumberInterval = Math.Max(1, CInt(Options.LineNumberOptions.Interval))
+      code.OutputCodeInClosedOutlines = Options.SourceOptions.OutputCollapsedOutlines
+      With Options.DividerDisplay(AddInModule.DocumentKind.Procedure)
+        code.Divider = CType(.Kind, enDividerKind)
+        code.DividerThickness = .LineItem.LineThickness
+        code.DividerColor = .LineItem.LineColor
+      End With
+      code.UseAlternativeColors = Options.AlternativeLineOptions.UseAlternativeColors
+      code.AlternativeBackColor = Options.AlternativeLineOptions.BackColor
+    End Sub
+
+    ''' <summary>
+    ''' Renders one file's lines into code: the functions and properties among the outline items
+    ''' are its procedures, numbering starts again as the reset scope says, outlines are its
+    ''' collapsed regions, and comments are left out unless the options print them.
+    ''' </summary>
+    Friend Sub RenderFile(code As S1RenderSourceCode, parser As LineParser, lines As IEnumerable(Of String), items As SortedList, outlines As SortedList)
+      Dim starts As New List(Of Integer)
+      If items IsNot Nothing Then
+        For Each item As AddInModule.OutlineItem In items.Values
+          If item.StartLine > 0 AndAlso (item.Kind = EnvDTE.vsCMElement.vsCMElementFunction OrElse item.Kind = EnvDTE.vsCMElement.vsCMElementProperty) Then starts.Add(item.StartLine)
+        Next
+      End If
+      Dim resets As New List(Of Integer)
+      If Options.LineNumberOptions.ResetScope <> AddInModule.SearchScope.Never Then resets.Add(1)
+      If Options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProcedure Then resets.AddRange(starts)
+      code.ProcedureStartLines = starts
+      code.LineNumberResets = resets
+      code.OutlinesByStartLineNumber = outlines
+      code.RenderLines(lines.Select(Function(line) ParseLine(parser, line)).ToList())
+    End Sub
+
+    Private Function ParseLine(parser As LineParser, line As String) As clsCodeSpan()
+      If parser Is Nothing Then Return {New clsCodeSpan(line, enSpanKind.Code)}
+      Dim spans As clsCodeSpan() = parser.ParseLine(line)
+      If Options.SourceOptions.OutputComments Then Return spans
+      Return spans.Where(Function(span) span.Kind <> enSpanKind.Comment).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The document of the files the options let through, all in code. render renders a file (with
+    ''' its members and outlines); without it each file is read from disk and parsed by its
+    ''' extension's language.
+    ''' </summary>
+    Friend Function Build(fileNames As IEnumerable(Of String), code As S1RenderSourceCode, render As Action(Of String)) As S1PrintDocument
+      Dim doc As S1PrintDocument = NewDocument()
+      Configure(code)
+      For Each fileName As String In fileNames.Where(AddressOf Includes)
+        If render Is Nothing Then
+          RenderFile(code, ParserFor(KindOf(fileName), IO.Path.GetExtension(fileName)), IO.File.ReadAllLines(fileName), Nothing, Nothing)
+        Else
+          render(fileName)
+        End If
+      Next
+      doc.Body.Add(code)
+      Return doc
+    End Function
+
+    ''' <summary>
+    ''' The options window's sample: the lines in the preview language, the items its procedures.
+    ''' </summary>
+    Friend Function Sample(language As ParseContext.ContextStyle, items As SortedList, lines As IEnumerable(Of String)) As S1PrintDocument
+      Dim code As New S1RenderSourceCode()
+      Dim doc As S1PrintDocument = Build({}, code, Nothing)
+      RenderFile(code, ParserFor(language), lines, items, Nothing)
+      Return doc
+    End Function
+  End Class
+
+End Namespace

@@ -1,0 +1,85 @@
+Imports Xunit
+
+''' <summary>
+''' The print jobs' rules (which files go in, what the layout sets) and the jobs that run here: a
+''' file list exported and the options window's sample.
+''' </summary>
+Public Class PrintSessionTests
+
+  <Fact>
+  Public Sub ExcludePatternsMatchTheFileNameOrAFolderIgnoringCase()
+    Assert.True(PrintJob.IsExcluded("C:\src\App\obj\Debug\a.vb", "*.Designer.vb; obj"))
+    Assert.True(PrintJob.IsExcluded("C:\src\App\Form1.designer.VB", "*.Designer.vb;obj"))
+    Assert.False(PrintJob.IsExcluded("C:\src\objects\Form1.vb", "*.Designer.vb;obj"))
+    Assert.False(PrintJob.IsExcluded("C:\src\a.vb", ""))
+    Dim job As New PrintJob(New PrintSettings())
+    Assert.False(job.Includes("C:\src\Form1.Designer.vb"))
+    job.Options.SourceOptions.OutputDesignerCode = True
+    Assert.True(job.Includes("C:\src\Form1.Designer.vb"))
+  End Sub
+
+  <Fact>
+  Public Sub TheLayoutSetsColourGreyOrientationMarginsDuplexFitAndPreview()
+    Dim options As New PrintSettings()
+    For Each layout As AddInModule.ZoomLevel In [Enum].GetValues(GetType(AddInModule.ZoomLevel))
+      options.PageSetup.Zoom = layout
+      Dim job As New PrintJob(options)
+      Dim code As New S1RenderSourceCode()
+      Dim doc = job.Build({}, code, Nothing)
+      Assert.Equal(layout = AddInModule.ZoomLevel.Color, code.OutputInColor)
+      Assert.Equal(layout = AddInModule.ZoomLevel.Grayscale, code.Grayscale)
+      Assert.Equal(layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.Landscape)
+      Assert.Equal(layout = AddInModule.ZoomLevel.Duplex, doc.Duplex)
+      Assert.Equal(layout = AddInModule.ZoomLevel.FitToPage, doc.FitToPage)
+      Assert.Equal(layout = AddInModule.ZoomLevel.Preview, job.ToPreview())
+      Dim margin As Double = If(layout = AddInModule.ZoomLevel.Borderless, 0, If(layout = AddInModule.ZoomLevel.Draft, 10, 25))
+      Assert.Equal(margin, doc.PageLayout.PageSettings.LeftMargin.ConvertUnit(UnitTypeEnum.Millimeter), 6)
+    Next
+  End Sub
+
+  <Fact>
+  Public Sub AFileListIsExportedWithoutExcludedFilesOrCommentsNumberedPerFile()
+    Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+    IO.Directory.CreateDirectory(folder)
+    Dim files = {"a.vb", "b.cs", "a.Designer.vb", "notes.txt"}.Select(Function(name) IO.Path.Combine(folder, name)).ToArray()
+    IO.File.WriteAllLines(files(0), {"Module M ' note", "End Module"})
+    IO.File.WriteAllLines(files(1), {"// head", "class C { }", "/* x */ int y;"})
+    IO.File.WriteAllLines(files(2), {"Partial Class F"})
+    IO.File.WriteAllLines(files(3), {"notes"})
+    Dim options As New PrintSettings()
+    options.LineNumberOptions.OutputLineNumbers = True
+    options.LineNumberOptions.Interval = 1
+    options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProjectItem
+    options.ExcludeFilesAndFolders = "*.txt"
+    AddInModule.ExtensionsHelper = New VScodePrint2015.clsFleExtensions()
+    Try
+      AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.StageKind.VisualBasic)
+      AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.StageKind.CSharp)
+      Dim export As String = IO.Path.Combine(folder, "export.txt")
+      Call New PrintJob(options).Build(files, New S1RenderSourceCode(), Nothing).Save(export)
+      Assert.Equal({"    1 Module M ", "    2 End Module", "    1 ", "    2 class C { }", "    3  int y;"}, IO.File.ReadAllLines(export))
+    Finally
+      AddInModule.ExtensionsHelper = Nothing
+      IO.Directory.Delete(folder, True)
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub TheSampleHasTheHeaderTextsAndADividerAndNewNumbersPerProcedure()
+    Dim options As New PrintSettings()
+    options.LineNumberOptions.OutputLineNumbers = True
+    options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProcedure
+    options.SourceOptions.OutputComments = True
+    options.DividerDisplay(AddInModule.DocumentKind.Procedure).Kind = AddInModule.BorderSide.DrawLine
+    options.HeaderFooterOptions.oHeaderStringsIn.oRight.sText = "#1"
+    Dim items As New SortedList From {{3, New AddInModule.OutlineItem With {.StartLine = 3, .EndLine = 4, .Kind = EnvDTE.vsCMElement.vsCMElementFunction}}}
+    Dim doc = New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, items, {"class C {", "  // one", "  void F() {", "  }", "}"})
+    Dim code = DirectCast(doc.Body.Single(), S1RenderSourceCode)
+    Assert.Equal({False, True}, code.Children.Select(Function(block) block.Style.Borders.Top IsNot Nothing).ToArray())
+    Assert.Equal("#1", DirectCast(DirectCast(doc.PageLayout.PageHeader, RenderTable).Cells(0, 2).RenderObject, RenderText).Text)
+    Dim file As String = IO.Path.GetTempFileName()
+    doc.Save(file)
+    Assert.Equal({"    1 class C {", "    2   // one", "    1   void F() {", "    2   }", "    3 }"}, IO.File.ReadAllLines(file))
+    IO.File.Delete(file)
+  End Sub
+End Class
