@@ -22,6 +22,13 @@ Namespace Support
     Friend IntfOptionsPreview As New PreviewSettings
     Friend DividerLines As New DividerSettings
     Friend General As New GeneralSettings
+    Friend IndexOptions As New IndexSettings
+
+    ''' <summary>
+    ''' The paper sizes listed for the chosen printer; the options window empties it before it lists
+    ''' them anew. Not stored.
+    ''' </summary>
+    Friend PaperSizes As New Collection
 
     ''' <summary>
     ''' One divider per DocumentKind.
@@ -93,7 +100,7 @@ Namespace Support
         {"AlternativeLineOptions", AlternativeLineOptions}, {"BitmapOptions", BitmapOptions}, {"ConnectingLineOptions", ConnectingLineOptions},
         {"CoversheetOptions", CoversheetOptions}, {"Current", Current}, {"Settings", Settings}, {"rtSln", rtSln}, {"License", License},
         {"PageSetup", PageSetup}, {"XmlPrefs", XmlPrefs}, {"IntfOptionsOutput", IntfOptionsOutput}, {"IntfOptionsPreview", IntfOptionsPreview},
-        {"DividerLines", DividerLines}, {"General", General}, {"_outline", _outline}}
+        {"DividerLines", DividerLines}, {"General", General}, {"IndexOptions", IndexOptions}, {"_outline", _outline}}
       For i As Integer = 0 To m_dividers.Length - 1
         groups.Add("DividerDisplay" & i, m_dividers(i))
       Next
@@ -271,6 +278,29 @@ Namespace Support
 
     Friend Class PageSetupSettings
       Friend Zoom As AddInModule.ZoomLevel
+      Friend Orientation As AddInModule.Orientation
+      Friend PaperKind As System.Drawing.Printing.PaperKind
+      Friend Margins As New MarginSettings
+    End Class
+
+    ''' <summary>
+    ''' The four page margins, in the unit whose code Unit holds (inches or centimetres, the codes
+    ''' of the options window's unit list).
+    ''' </summary>
+    Friend Class MarginSettings
+      Friend Top As Decimal
+      Friend Bottom As Decimal
+      Friend Left As Decimal
+      Friend Right As Decimal
+      Friend Unit As String
+    End Class
+
+    ''' <summary>
+    ''' Whether an index is printed, and at the end of what.
+    ''' </summary>
+    Friend Class IndexSettings
+      Friend OutputIndex As Boolean
+      Friend Placement As AddInModule.PrintRange
     End Class
 
     Friend Class PreferenceInfo

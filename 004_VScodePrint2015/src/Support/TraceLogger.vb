@@ -46,6 +46,10 @@ Namespace Support
             EnterFunction(className, funcName, info)
         End Sub
 
+        Friend Sub Log(className As String, funcName As String, info As String)
+            Write(className, funcName, info)
+        End Sub
+
         ''' <summary>
         ''' Logs info with the milliseconds since the stopwatch last restarted.
         ''' </summary>

@@ -13,8 +13,6 @@ Imports C1.C1Report
 Namespace VScodePrint2015
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class PrintOptionsWindow
-    Inherits MyCustomControls.CustomWindow
-    Implements System.Windows.Markup.IComponentConnector
 
 
     Const COMPONENT_NAME As String = "winOptions"

@@ -7,7 +7,11 @@ Imports Support
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits MyCustomControls.CustomWindow
+
+    ''' <summary>
+    ''' True while ShowDividerSettings puts a divider's stored settings on the controls.
+    ''' </summary>
+    Private m_api As Boolean
 
 #Region "Divider line events"
 

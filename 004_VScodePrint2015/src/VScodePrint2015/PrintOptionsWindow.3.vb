@@ -8,7 +8,6 @@ Imports Support
 Namespace VScodePrint2015
 
 Partial Friend Class PrintOptionsWindow
-  Inherits MyCustomControls.CustomWindow
 
   'Helper routine to set the selected index
   Private Sub SelectColorUsing(ByVal TargetValue As BelveNex.PrintPreview.enColorUsing)
@@ -37,7 +36,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     Try
-      AddInModule.Logger.uw(ResourceLoader.kr(24970), ResourceLoader.kr(48422), "")
+      AddInModule.Logger.Write(ResourceLoader.kr(24970), ResourceLoader.kr(48422), "")
       'Don't allow inter-initialization of toolbar
       If AddInModule.ShowHeaders Then Return
       ' The flag is set before the controls are touched, so a nested call that arrives during the
@@ -45,12 +44,12 @@ Partial Friend Class PrintOptionsWindow
       AddInModule.ShowHeaders = True
 
       'Get the appropriate family
-      If AddInModule.PrintSettings.rl.ColorUsing = BelveNex.PrintPreview.enColorUsing.Custom Then
+      If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.Custom Then
         ' In custom colour mode the font comes from the custom set; in every other mode it comes
         ' from the editor font set.
-        objFontItem = AddInModule.PrintSettings.rl.CustomFontItems.Font(FontItemKey)
+        objFontItem = AddInModule.PrintSettings.FontOptions.CustomFontItems.Font(FontItemKey)
       Else
-        objFontItem = AddInModule.PrintSettings.rl.EditorFontItems.Font(FontItemKey)
+        objFontItem = AddInModule.PrintSettings.FontOptions.EditorFontItems.Font(FontItemKey)
       End If
 
       'Trim font name
@@ -69,8 +68,8 @@ Partial Friend Class PrintOptionsWindow
       chkFontBold.IsChecked = objFontItem.Bold
 
       'Set colors
-      clrFontForeground.Color = AddInModule.civ(objFontItem.Foreground)
-      clrFontBackground.Color = AddInModule.civ(objFontItem.Background)
+      clrFontForeground.Color = System.Drawing.ColorTranslator.FromHtml(objFontItem.Foreground)
+      clrFontBackground.Color = System.Drawing.ColorTranslator.FromHtml(objFontItem.Background)
 
       'Set disabled
       lblFontName.IsEnabled = Not objFontItem.ShowDisabled
@@ -83,7 +82,7 @@ Partial Friend Class PrintOptionsWindow
       lblFontBackground.IsEnabled = Not objFontItem.ShowDisabled
       chkOutputInColor.IsEnabled = Not objFontItem.ShowDisabled
 
-      AddInModule.cip()
+      AddInModule.DoEvents()
       'Refresh sample
       If RefreshRtb Then
         QueueRefresh()
@@ -92,7 +91,7 @@ Partial Friend Class PrintOptionsWindow
       AddInModule.ShowHeaders = False
 
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
 
@@ -107,13 +106,13 @@ Partial Friend Class PrintOptionsWindow
   Private Sub InitializeIndexOptions()
     ' Settings are copied into the controls before the handlers are attached below, so these
     ' assignments do not write back through the change handlers.
-    AddInModule.ControlBinder.qi(Me, New Object() {chkOutputIndex,
+    AddInModule.ControlBinder.Localize(Me, New Object() {chkOutputIndex,
           rbtnIndexEndofProjectItem, rbtnIndexEndofProject, rbtnIndexEndofSolution, rbtnIndexEndofOutput})
 
-    chkOutputIndex.IsChecked = AddInModule.PrintSettings.rj.blg
+    chkOutputIndex.IsChecked = AddInModule.PrintSettings.IndexOptions.OutputIndex
 
     'Select the appropriate radio button
-    Select Case AddInModule.PrintSettings.rj.blh
+    Select Case AddInModule.PrintSettings.IndexOptions.Placement
       Case AddInModule.PrintRange.EndOfProjectItem
         rbtnIndexEndofProjectItem.IsChecked = True
       Case AddInModule.PrintRange.EndOfProject
@@ -125,11 +124,11 @@ Partial Friend Class PrintOptionsWindow
     End Select
 
     'Enable/disable based on Index output
-    rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.rj.blg
+    rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
     ' The end-of radio buttons are usable only while an index is being printed.
-    rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.rj.blg
-    rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.rj.blg
-    rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.rj.blg
+    rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
+    rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
+    rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
 
     'add event handlers
     AddHandler chkOutputIndex.Checked, AddressOf chkOutputIndex_Changed
@@ -155,16 +154,16 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.rj.blg = chkOutputIndex.IsChecked.Value
+      AddInModule.PrintSettings.IndexOptions.OutputIndex = chkOutputIndex.IsChecked.Value
 
       'Enable/disable based on Index output
-      rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.rj.blg
-      rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.rj.blg
-      rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.rj.blg
-      rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.rj.blg
+      rbtnIndexEndofProjectItem.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
+      rbtnIndexEndofProject.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
+      rbtnIndexEndofSolution.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
+      rbtnIndexEndofOutput.IsEnabled = AddInModule.PrintSettings.IndexOptions.OutputIndex
 
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
   ''' <summary>
@@ -177,9 +176,9 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfOutput
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfOutput
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
   Private Sub rbtnIndexEndofProjectItem_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
@@ -188,9 +187,9 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfProjectItem
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfProjectItem
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
   Private Sub rbtnIndexEndofProject_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
@@ -199,9 +198,9 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfProject
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfProject
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
   Private Sub rbtnIndexEndofSolution_Changed(sender As Object, e As System.Windows.RoutedEventArgs)
@@ -210,9 +209,9 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.rj.blh = AddInModule.PrintRange.EndOfSolution
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfSolution
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
 #End Region
@@ -234,14 +233,14 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     Try
-      AddInModule.ControlBinder.qi(Me, New Object() {lblPaperSize, lblOrientation, rbtnPageOrientationPortrait, rbtnPageOrientationLandscape, lblUnits})
+      AddInModule.ControlBinder.Localize(Me, New Object() {lblPaperSize, lblOrientation, rbtnPageOrientationPortrait, rbtnPageOrientationLandscape, lblUnits})
 
       'Fill combobox with paper sizes then select the current
       PopulatePaperSizes()
       'The set the selected one
-      SelectPaperKind(AddInModule.PrintSettings.rq.bnb)
+      SelectPaperKind(AddInModule.PrintSettings.PageSetup.PaperKind)
       'Select appropriate orientation
-      If AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Landscape Then
+      If AddInModule.PrintSettings.PageSetup.Orientation = AddInModule.Orientation.Landscape Then
         rbtnPageOrientationLandscape.IsChecked = True
       Else
         rbtnPageOrientationPortrait.IsChecked = True
@@ -281,41 +280,41 @@ Partial Friend Class PrintOptionsWindow
       With cboMarginUnits
         .Items.Clear()
         Dim intIndex As Integer
-        AddInModule.cip()
+        AddInModule.DoEvents()
         ' The first unit item is the one that ConvertMarginUnits treats as inches, and the second
         ' is the one it treats as centimetres.
-        intIndex = .Items.Add(New ComboItem(AddInModule.ControlBinder.qi(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
-        intIndex = .Items.Add(New ComboItem(AddInModule.ControlBinder.qi(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
+        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
+        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
         .SelectedIndex = 0
       End With
 
-      SelectMarginUnit(AddInModule.PrintSettings.rq.bna.bms)
+      SelectMarginUnit(AddInModule.PrintSettings.PageSetup.Margins.Unit)
       'Assumed that if the unit is changed then new values are current
-      If AddInModule.PrintSettings.rq.bna.bmu >= txtMarginTop.Minimum And AddInModule.PrintSettings.rq.bna.bmu < txtMarginTop.Maximum Then
-        txtMarginTop.Value = AddInModule.PrintSettings.rq.bna.bmu
+      If AddInModule.PrintSettings.PageSetup.Margins.Top >= txtMarginTop.Minimum And AddInModule.PrintSettings.PageSetup.Margins.Top < txtMarginTop.Maximum Then
+        txtMarginTop.Value = AddInModule.PrintSettings.PageSetup.Margins.Top
       Else
         ' An out-of-range top margin is replaced by the control Minimum, both in the settings and
         ' on screen.
-        AddInModule.PrintSettings.rq.bna.bmu = txtMarginTop.Minimum
-        txtMarginTop.Value = AddInModule.PrintSettings.rq.bna.bmu
+        AddInModule.PrintSettings.PageSetup.Margins.Top = txtMarginTop.Minimum
+        txtMarginTop.Value = AddInModule.PrintSettings.PageSetup.Margins.Top
       End If
-      If AddInModule.PrintSettings.rq.bna.bmq >= txtMarginBottom.Minimum And AddInModule.PrintSettings.rq.bna.bmq < txtMarginBottom.Maximum Then
-        txtMarginBottom.Value = AddInModule.PrintSettings.rq.bna.bmq
+      If AddInModule.PrintSettings.PageSetup.Margins.Bottom >= txtMarginBottom.Minimum And AddInModule.PrintSettings.PageSetup.Margins.Bottom < txtMarginBottom.Maximum Then
+        txtMarginBottom.Value = AddInModule.PrintSettings.PageSetup.Margins.Bottom
       Else
-        AddInModule.PrintSettings.rq.bna.bmq = txtMarginBottom.Minimum
-        txtMarginBottom.Value = AddInModule.PrintSettings.rq.bna.bmq
+        AddInModule.PrintSettings.PageSetup.Margins.Bottom = txtMarginBottom.Minimum
+        txtMarginBottom.Value = AddInModule.PrintSettings.PageSetup.Margins.Bottom
       End If
-      If AddInModule.PrintSettings.rq.bna.bmr >= txtMarginLeft.Minimum And AddInModule.PrintSettings.rq.bna.bmr < txtMarginLeft.Maximum Then
-        txtMarginLeft.Value = AddInModule.PrintSettings.rq.bna.bmr
+      If AddInModule.PrintSettings.PageSetup.Margins.Left >= txtMarginLeft.Minimum And AddInModule.PrintSettings.PageSetup.Margins.Left < txtMarginLeft.Maximum Then
+        txtMarginLeft.Value = AddInModule.PrintSettings.PageSetup.Margins.Left
       Else
-        AddInModule.PrintSettings.rq.bna.bmr = txtMarginLeft.Minimum
-        txtMarginLeft.Value = AddInModule.PrintSettings.rq.bna.bmr
+        AddInModule.PrintSettings.PageSetup.Margins.Left = txtMarginLeft.Minimum
+        txtMarginLeft.Value = AddInModule.PrintSettings.PageSetup.Margins.Left
       End If
-      If AddInModule.PrintSettings.rq.bna.bmt >= txtMarginRight.Minimum And AddInModule.PrintSettings.rq.bna.bmt <= txtMarginRight.Maximum Then
-        txtMarginRight.Value = AddInModule.PrintSettings.rq.bna.bmt
+      If AddInModule.PrintSettings.PageSetup.Margins.Right >= txtMarginRight.Minimum And AddInModule.PrintSettings.PageSetup.Margins.Right <= txtMarginRight.Maximum Then
+        txtMarginRight.Value = AddInModule.PrintSettings.PageSetup.Margins.Right
       Else
-        AddInModule.PrintSettings.rq.bna.bmt = txtMarginRight.Minimum
-        txtMarginRight.Value = AddInModule.PrintSettings.rq.bna.bmt
+        AddInModule.PrintSettings.PageSetup.Margins.Right = txtMarginRight.Minimum
+        txtMarginRight.Value = AddInModule.PrintSettings.PageSetup.Margins.Right
       End If
 
       'Because of a display bug in the control, we need to increment and decrement
@@ -347,7 +346,7 @@ Partial Friend Class PrintOptionsWindow
       'set focus
       Dim blnFocused As Boolean = cboPaperSizes.Focus()
     Catch exThis As Exception
-      AddInModule.adi(exThis, strProcName)
+      AddInModule.HandleError(exThis, strProcName)
     End Try
   End Sub
 
@@ -370,10 +369,10 @@ Partial Friend Class PrintOptionsWindow
     Dim colProperSizes As Collection
     Dim objPaperSize As Printing.PaperSize
 
-    colProperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.rs.bnn)
+    colProperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
     cboPaperSizes.Items.Clear()
-    AddInModule.PrintSettings.rx.Clear()
-    For Each objPaperSize In GetPrinterPaperSizes(AddInModule.PrintSettings.rs.bnn)
+    AddInModule.PrintSettings.PaperSizes.Clear()
+    For Each objPaperSize In GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
       Try 'Items may not have non-blank name and value pair
         ' An item whose name or raw kind cannot form a ComboItem is skipped, and the rest of the
         ' list is still filled.
@@ -434,8 +433,8 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     Try
-      AddInModule.Logger.uw(ResourceLoader.kr(24970), ResourceLoader.kr(48505), "")
-      Select Case AddInModule.PrintSettings.rq.bna.bms
+      AddInModule.Logger.Write(ResourceLoader.kr(24970), ResourceLoader.kr(48505), "")
+      Select Case AddInModule.PrintSettings.PageSetup.Margins.Unit
         Case ResourceLoader.kr(1811)
           ' Switching to this unit converts centimetres to inches, capped at 5. For example, 2.00
           ' becomes 2.00 × 0.394 = 0.788.
@@ -496,24 +495,24 @@ Partial Friend Class PrintOptionsWindow
       End Select
       ' The settings take the converted control values, so from now on the stored margins are
       ' numbers in the new unit.
-      With AddInModule.PrintSettings.rq.bna
-        .bmu = CDec(txtMarginTop.Value)
-        .bmq = CDec(txtMarginBottom.Value)
-        .bmr = CDec(txtMarginLeft.Value)
-        .bmt = CDec(txtMarginRight.Value)
+      With AddInModule.PrintSettings.PageSetup.Margins
+        .Top = CDec(txtMarginTop.Value)
+        .Bottom = CDec(txtMarginBottom.Value)
+        .Left = CDec(txtMarginLeft.Value)
+        .Right = CDec(txtMarginRight.Value)
       End With
     Catch exthis As Exception
-      AddInModule.adi(exthis, strProcName)
+      AddInModule.HandleError(exthis, strProcName)
     End Try
   End Sub
   Private Sub ClampMarginValues()
     ' A stored margin outside the spin-box range takes a default: 2 for the second unit in
     ' cboMarginUnits, otherwise 0.5. Only the settings change here; the spin boxes keep their
     ' values.
-    If AddInModule.PrintSettings.rq.bna.bmu < txtMarginTop.Minimum Or AddInModule.PrintSettings.rq.bna.bmu > txtMarginTop.Maximum Then AddInModule.PrintSettings.rq.bna.bmu = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
-    If AddInModule.PrintSettings.rq.bna.bmq < txtMarginBottom.Minimum Or AddInModule.PrintSettings.rq.bna.bmq > txtMarginBottom.Maximum Then AddInModule.PrintSettings.rq.bna.bmq = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
-    If AddInModule.PrintSettings.rq.bna.bmr < txtMarginLeft.Minimum Or AddInModule.PrintSettings.rq.bna.bmr > txtMarginLeft.Maximum Then AddInModule.PrintSettings.rq.bna.bmr = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
-    If AddInModule.PrintSettings.rq.bna.bmt < txtMarginRight.Minimum Or AddInModule.PrintSettings.rq.bna.bmt > txtMarginRight.Maximum Then AddInModule.PrintSettings.rq.bna.bmt = IIf(AddInModule.PrintSettings.rq.bna.bms = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.PageSetup.Margins.Top < txtMarginTop.Minimum Or AddInModule.PrintSettings.PageSetup.Margins.Top > txtMarginTop.Maximum Then AddInModule.PrintSettings.PageSetup.Margins.Top = IIf(AddInModule.PrintSettings.PageSetup.Margins.Unit = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.PageSetup.Margins.Bottom < txtMarginBottom.Minimum Or AddInModule.PrintSettings.PageSetup.Margins.Bottom > txtMarginBottom.Maximum Then AddInModule.PrintSettings.PageSetup.Margins.Bottom = IIf(AddInModule.PrintSettings.PageSetup.Margins.Unit = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.PageSetup.Margins.Left < txtMarginLeft.Minimum Or AddInModule.PrintSettings.PageSetup.Margins.Left > txtMarginLeft.Maximum Then AddInModule.PrintSettings.PageSetup.Margins.Left = IIf(AddInModule.PrintSettings.PageSetup.Margins.Unit = ResourceLoader.kr(29552), 2, 0.5)
+    If AddInModule.PrintSettings.PageSetup.Margins.Right < txtMarginRight.Minimum Or AddInModule.PrintSettings.PageSetup.Margins.Right > txtMarginRight.Maximum Then AddInModule.PrintSettings.PageSetup.Margins.Right = IIf(AddInModule.PrintSettings.PageSetup.Margins.Unit = ResourceLoader.kr(29552), 2, 0.5)
   End Sub
   Private Sub OrientationChanged(sender As Object, e As EventArgs)
     If AddInModule.ShowFooters Then Return
@@ -521,12 +520,12 @@ Partial Friend Class PrintOptionsWindow
     ' the one that sets the orientation.
     If sender Is rbtnPageOrientationPortrait Then
       If rbtnPageOrientationPortrait.IsChecked Then
-        AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Portrait
+        AddInModule.PrintSettings.PageSetup.Orientation = AddInModule.Orientation.Portrait
         RefreshPreview(False, ParseContext.ContextStyle.autoColor)
       End If
     ElseIf sender Is rbtnPageOrientationLandscape Then
       If rbtnPageOrientationLandscape.IsChecked Then
-        AddInModule.PrintSettings.rq.bmz = AddInModule.Orientation.Landscape
+        AddInModule.PrintSettings.PageSetup.Orientation = AddInModule.Orientation.Landscape
         RefreshPreview(False, ParseContext.ContextStyle.autoColor)
       End If
     End If
@@ -543,11 +542,11 @@ Partial Friend Class PrintOptionsWindow
       AddInModule.ShowFooters = True
       ' The combo Value holds the RawKind, which maps back to PaperKind because only defined kinds
       ' are listed.
-      AddInModule.PrintSettings.rq.bnb = CType(objItem.Value, Printing.PaperKind)
+      AddInModule.PrintSettings.PageSetup.PaperKind = CType(objItem.Value, Printing.PaperKind)
       QueueRefresh()
       AddInModule.ShowFooters = False
     Catch EX As Exception
-      AddInModule.adi(EX, strProcName)
+      AddInModule.HandleError(EX, strProcName)
     End Try
   End Sub
   ''' <summary>
@@ -557,8 +556,8 @@ Partial Friend Class PrintOptionsWindow
   Private Sub OnMarginBottomChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
     AddInModule.ShowFooters = True
-    If AddInModule.PrintSettings.rq.bna.bmq <> NewValue Then
-      AddInModule.PrintSettings.rq.bna.bmq = NewValue
+    If AddInModule.PrintSettings.PageSetup.Margins.Bottom <> NewValue Then
+      AddInModule.PrintSettings.PageSetup.Margins.Bottom = NewValue
       QueueRefresh()
       AddInModule.ShowFooters = False
     End If
@@ -566,8 +565,8 @@ Partial Friend Class PrintOptionsWindow
   Private Sub OnMarginLeftChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
     AddInModule.ShowFooters = True
-    If AddInModule.PrintSettings.rq.bna.bmr <> NewValue Then
-      AddInModule.PrintSettings.rq.bna.bmr = NewValue
+    If AddInModule.PrintSettings.PageSetup.Margins.Left <> NewValue Then
+      AddInModule.PrintSettings.PageSetup.Margins.Left = NewValue
       QueueRefresh()
       AddInModule.ShowFooters = False
     End If
@@ -575,8 +574,8 @@ Partial Friend Class PrintOptionsWindow
   Private Sub OnMarginRightChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
     AddInModule.ShowFooters = True
-    If AddInModule.PrintSettings.rq.bna.bmt <> NewValue Then
-      AddInModule.PrintSettings.rq.bna.bmt = NewValue
+    If AddInModule.PrintSettings.PageSetup.Margins.Right <> NewValue Then
+      AddInModule.PrintSettings.PageSetup.Margins.Right = NewValue
       QueueRefresh()
       AddInModule.ShowFooters = False
     End If
@@ -584,8 +583,8 @@ Partial Friend Class PrintOptionsWindow
   Private Sub OnMarginTopChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
     AddInModule.ShowFooters = True
-    If AddInModule.PrintSettings.rq.bna.bmu <> NewValue Then
-      AddInModule.PrintSettings.rq.bna.bmu = NewValue
+    If AddInModule.PrintSettings.PageSetup.Margins.Top <> NewValue Then
+      AddInModule.PrintSettings.PageSetup.Margins.Top = NewValue
       QueueRefresh()
       AddInModule.ShowFooters = False
     End If
@@ -597,7 +596,7 @@ Partial Friend Class PrintOptionsWindow
     objItem = cboMarginUnits.SelectedItem
     ' The unit is stored before ConvertMarginUnits runs because that routine picks its factor from
     ' the stored unit.
-    AddInModule.PrintSettings.rq.bna.bms = objItem.Value
+    AddInModule.PrintSettings.PageSetup.Margins.Unit = objItem.Value
     ConvertMarginUnits()
     RefreshPreview(False, ParseContext.ContextStyle.autoColor)
   End Sub
@@ -610,36 +609,36 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.ShowFooters Then Return
 
     'We assume that if nothing is selected, then they want the custom text
-    With AddInModule.PrintSettings.rn.bmg
+    With AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn
       ' With no list item selected, the typed text is stored as custom footer text under the fixed
-      ' custom id. A selected item supplies both its text and its ID. Left maps to blj, center to
-      ' bli and right to blk.
+      ' custom id. A selected item supplies both its text and its ID. Each combo writes the
+      ' footer part of its own side.
       If sender Is cboFooterLeft Then
         objitem = cboFooterLeft.SelectedItem
         If objitem Is Nothing Then
-          .blj.bma = sender.Text
-          .blj.bmb = ResourceLoader.kr(48542)
+          .oLeft.sText = sender.Text
+          .oLeft.sID = ResourceLoader.kr(48542)
         Else
-          .blj.bma = objitem.Text
-          .blj.bmb = objitem.ID
+          .oLeft.sText = objitem.Text
+          .oLeft.sID = objitem.ID
         End If
       ElseIf sender Is cboFooterCenter Then
         objitem = cboFooterCenter.SelectedItem
         If objitem Is Nothing Then
-          .bli.bma = sender.Text
-          .bli.bmb = ResourceLoader.kr(48542)
+          .oCenter.sText = sender.Text
+          .oCenter.sID = ResourceLoader.kr(48542)
         Else
-          .bli.bma = objitem.Text
-          .bli.bmb = objitem.ID
+          .oCenter.sText = objitem.Text
+          .oCenter.sID = objitem.ID
         End If
       ElseIf sender Is cboFooterRight Then
         objitem = cboFooterRight.SelectedItem
         If objitem Is Nothing Then
-          .blk.bma = sender.Text
-          .blk.bmb = ResourceLoader.kr(48542)
+          .oRight.sText = sender.Text
+          .oRight.sID = ResourceLoader.kr(48542)
         Else
-          .blk.bma = objitem.Text
-          .blk.bmb = objitem.ID
+          .oRight.sText = objitem.Text
+          .oRight.sID = objitem.ID
         End If
       End If
 

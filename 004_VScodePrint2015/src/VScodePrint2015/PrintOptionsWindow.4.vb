@@ -8,7 +8,6 @@ Imports Microsoft.VisualStudio.Shell
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits MyCustomControls.CustomWindow
 
 #Region "Classes"
 

@@ -1,4 +1,4 @@
-Imports Support
+Imports ResourceLoader = Support.ResourceLoader
 
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
@@ -11,7 +11,6 @@ Imports Support.AddInModule
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits CustomWindow
 
     ''' <summary>
     ''' Each option group has a Bind routine that fills its controls from PrintSettings and only

@@ -2,7 +2,6 @@ Imports Support
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits MyCustomControls.CustomWindow
 
     Private Sub HeaderTextChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' While ShowFooters is set, header edits are not stored; the settings object is written

@@ -10,7 +10,6 @@ Imports Support
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits MyCustomControls.CustomWindow
 
 #Region "Variables"
 
@@ -374,7 +373,7 @@ Partial Friend Class PrintOptionsWindow
                         Call Me.BuildPageEntries(New Integer() {17})
 
                     ElseIf language = ParseContext.ContextStyle.CSharp Then
-                        ' For example, {9, 15} adds two entries with keys 9 and 15, and their bjk
+                        ' For example, {9, 15} adds two entries with keys 9 and 15, and their EndLine
                         ' values are 19 and 25.
                         Call Me.BuildPageEntries(New Integer() {9, 15})
 
@@ -395,7 +394,7 @@ Partial Friend Class PrintOptionsWindow
                 End With
             Catch exc As Exception
                 ' GroupName is always "" at this point.
-                AddInModule.adi(exc, GroupName)
+                AddInModule.HandleError(exc, GroupName)
             End Try
 
         Finally
@@ -419,16 +418,16 @@ Partial Friend Class PrintOptionsWindow
 
             LineStruc = New AddInModule.OutlineItem
 
-            LineStruc.bjo = ""
+            LineStruc.Name = ""
 
-            LineStruc.bjp = sectionNumbers(ItemCounter)
+            LineStruc.StartLine = sectionNumbers(ItemCounter)
 
-            ' bjk is always 10 above bjp; for section 17 that gives 27.
-            LineStruc.bjk = sectionNumbers(ItemCounter) + 10
+            ' EndLine is always 10 above StartLine; for section 17 that gives 27.
+            LineStruc.EndLine = sectionNumbers(ItemCounter) + 10
 
-            LineStruc.bjn = vsCMElement.vsCMElementFunction
+            LineStruc.Kind = vsCMElement.vsCMElementFunction
 
-            LineStruc.bjm = Nothing
+            LineStruc.Codeelement = Nothing
 
             ' Keyed by the section number itself, so entries come out in numeric order whatever
             ' order the caller passed them in.
@@ -464,7 +463,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
 
     Private Sub BindControls()
-        AddInModule.ControlBinder.qi(Me, New Object() {btnCancel, btnDone, btnRestore, btnSaveAs, expAlternativeLineColor, expBitmaps, expConnectingLines, expCoversheet, expDividers, expExcludeFilesAndFolders, expFontsAndColors, expGeneral, expIndex, expLineNumbers, expPageHeaderFooter, expPageLayout, expTOC, expWatermark, lblExpanderTitle, lblOutputDevice, lblPreviewLanguage})
+        AddInModule.ControlBinder.Localize(Me, New Object() {btnCancel, btnDone, btnRestore, btnSaveAs, expAlternativeLineColor, expBitmaps, expConnectingLines, expCoversheet, expDividers, expExcludeFilesAndFolders, expFontsAndColors, expGeneral, expIndex, expLineNumbers, expPageHeaderFooter, expPageLayout, expTOC, expWatermark, lblExpanderTitle, lblOutputDevice, lblPreviewLanguage})
     End Sub
 
 #End Region

@@ -8,7 +8,6 @@ Imports Support
 
 Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
-    Inherits CustomWindow
 
     Friend WithEvents winOptions As PrintOptionsWindow
     Friend WithEvents ucWindowTitle As AboutPanel

@@ -6,7 +6,6 @@ Imports Window = System.Windows.Window
 
 Namespace VScodePrint2015
 Partial Class PrintOptionsWindow
-    Inherits CustomWindow
 
     Private Sub InitializeState()
         ' The preview style is the raw value 3 cast to ContextStyle, so changing the number
