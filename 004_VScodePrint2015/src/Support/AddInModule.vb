@@ -272,25 +272,6 @@ Namespace Support
       HandleError(ex, info)
     End Sub
 
-    Friend Sub FireErr(ex As Exception, info As String)
-      HandleError(ex, info)
-    End Sub
-
-    ''' <summary>
-    ''' Shows text as a message, as ShowMessage does.
-    ''' </summary>
-    Friend Function FireErr(text As String, caption As String, style As MsgBoxStyle) As MsgBoxResult
-      Return ShowMessage(text, caption, style)
-    End Function
-
-    Friend Sub GeneralExceptionHandler(ex As Exception, info As String)
-      HandleError(ex, info)
-    End Sub
-
-    Friend Sub ShowError(ex As Exception, info As String)
-      HandleError(ex, info)
-    End Sub
-
     Friend Sub LogError(ex As Exception, info As String)
       Logger.WriteLog(String.Format(InvariantCultureInfo, "{0}: {1}", info, ex))
     End Sub
@@ -525,6 +506,28 @@ Namespace Support
 
     Friend Class ToggleState
     End Class
+#End Region
+
+#Region " Options window "
+    ' The error and message helpers the options window calls, under the names its files use.
+    Friend Sub FireErr(ex As Exception, info As String)
+      HandleError(ex, info)
+    End Sub
+
+    ''' <summary>
+    ''' Shows text as a message, as ShowMessage does.
+    ''' </summary>
+    Friend Function FireErr(text As String, caption As String, style As MsgBoxStyle) As MsgBoxResult
+      Return ShowMessage(text, caption, style)
+    End Function
+
+    Friend Sub GeneralExceptionHandler(ex As Exception, info As String)
+      HandleError(ex, info)
+    End Sub
+
+    Friend Sub ShowError(ex As Exception, info As String)
+      HandleError(ex, info)
+    End Sub
 #End Region
 
   End Module

@@ -22,13 +22,6 @@ Namespace Support
     Friend IntfOptionsPreview As New PreviewSettings
     Friend DividerLines As New DividerSettings
     Friend General As New GeneralSettings
-    Friend IndexOptions As New IndexSettings
-
-    ''' <summary>
-    ''' The paper sizes listed for the chosen printer; the options window empties it before it lists
-    ''' them anew. Not stored.
-    ''' </summary>
-    Friend PaperSizes As New Collection
 
     ''' <summary>
     ''' One divider per DocumentKind.
@@ -283,26 +276,6 @@ Namespace Support
       Friend Margins As New MarginSettings
     End Class
 
-    ''' <summary>
-    ''' The four page margins, in the unit whose code Unit holds (inches or centimetres, the codes
-    ''' of the options window's unit list).
-    ''' </summary>
-    Friend Class MarginSettings
-      Friend Top As Decimal
-      Friend Bottom As Decimal
-      Friend Left As Decimal
-      Friend Right As Decimal
-      Friend Unit As String
-    End Class
-
-    ''' <summary>
-    ''' Whether an index is printed, and at the end of what.
-    ''' </summary>
-    Friend Class IndexSettings
-      Friend OutputIndex As Boolean
-      Friend Placement As AddInModule.PrintRange
-    End Class
-
     Friend Class PreferenceInfo
       Friend RegisteredName As String
     End Class
@@ -327,6 +300,36 @@ Namespace Support
 
     Friend Class GeneralSettings
       Friend ExcludeFilesAndFolders As String
+    End Class
+#End Region
+
+#Region " Options window "
+    Friend IndexOptions As New IndexSettings
+
+    ''' <summary>
+    ''' The paper sizes listed for the chosen printer; the options window empties it before it lists
+    ''' them anew. Not stored.
+    ''' </summary>
+    Friend PaperSizes As New Collection
+
+    ''' <summary>
+    ''' The four page margins, in the unit whose code Unit holds (inches or centimetres, the codes
+    ''' of the options window's unit list).
+    ''' </summary>
+    Friend Class MarginSettings
+      Friend Top As Decimal
+      Friend Bottom As Decimal
+      Friend Left As Decimal
+      Friend Right As Decimal
+      Friend Unit As String
+    End Class
+
+    ''' <summary>
+    ''' Whether an index is printed, and at the end of what.
+    ''' </summary>
+    Friend Class IndexSettings
+      Friend OutputIndex As Boolean
+      Friend Placement As AddInModule.PrintRange
     End Class
 #End Region
 

@@ -46,10 +46,6 @@ Namespace Support
             EnterFunction(className, funcName, info)
         End Sub
 
-        Friend Sub Log(className As String, funcName As String, info As String)
-            Write(className, funcName, info)
-        End Sub
-
         ''' <summary>
         ''' Logs info with the milliseconds since the stopwatch last restarted.
         ''' </summary>
@@ -71,6 +67,10 @@ Namespace Support
 
         Friend Sub LogStatus(className As String, funcName As String, info As String)
             WriteStatus(className, funcName, info)
+        End Sub
+
+        Friend Sub Log(className As String, funcName As String, info As String)
+            Write(className, funcName, info)
         End Sub
 
     End Class

@@ -222,8 +222,6 @@ Partial Friend Class PrintOptionsWindow
         Select Case connectionId
             Case 1
                 Me.winOptions = CType(target, VScodePrint2015.PrintOptionsWindow)
-                AddHandler Me.winOptions.OkSelected, New System.Windows.RoutedEventHandler(AddressOf Me.btnDone_Click)
-                AddHandler Me.winOptions.CancelSelected, New System.Windows.RoutedEventHandler(AddressOf Me.btnCancel_Click)
             Case 2
                 Me.ucWindowTitle = CType(target, VScodePrint2015.AboutPanel)
             Case 3
