@@ -85,6 +85,10 @@ Namespace Support
             SetStatusText(className, funcName, info)
         End Sub
 
+        Friend Sub Log(className As String, funcName As String, info As String)
+            Write(className, funcName, info)
+        End Sub
+
     End Class
 
 End Namespace
