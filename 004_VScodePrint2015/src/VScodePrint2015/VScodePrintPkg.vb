@@ -33,6 +33,14 @@ Public NotInheritable Class VScodePrintPkg
     End Sub
 
     ''' <summary>
+    ''' Closing the package disposes the commands, which runs Connect.OnDisconnection.
+    ''' </summary>
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing AndAlso VScodePrintCommands.Instance IsNot Nothing Then VScodePrintCommands.Instance.Dispose()
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ''' <summary>
     ''' None of these solution-load callbacks act; each returns S_OK.
     ''' </summary>
     Public Function OnAfterBackgroundSolutionLoadComplete() As Integer Implements IVsSolutionLoadEvents.OnAfterBackgroundSolutionLoadComplete

@@ -1,0 +1,120 @@
+// A stand-in for the Visual Studio host that gives the package only what it asks for.
+using System;
+using System.Collections.Generic;
+using EnvDTE;
+
+namespace VisualStudio.Host
+{
+    /// <summary>
+    /// Answers the DTE2 members the project's code calls: Solution, ActiveDocument, SelectedItems, Events,
+    /// Properties(category, page), MainWindow, StatusBar, Version, CommandBars, and QueryService for
+    /// the code that asks the DTE itself for services.
+    /// </summary>
+    internal sealed class HostDte
+    {
+        private readonly HostServiceProvider _host;
+        private readonly SolutionFolder _solution;
+        private readonly Dictionary<string, object> _propertyValues = new Dictionary<string, object>();
+
+        internal HostDte(HostServiceProvider host, SolutionFolder solution)
+        {
+            _host = host;
+            _solution = solution;
+            SelectedItems = solution.Selection;
+            Events = StandIn.Make<Events>(new HostEvents());
+            MainWindow = StandIn.Make<Window>(new MainWindowOfHost());
+            StatusBar = StandIn.Make<StatusBar>(new StatusLine());
+        }
+
+        public Solution Solution => _solution.Face;
+
+        public Document ActiveDocument => _solution.ActiveDocument?.Face;
+
+        public SelectedItems SelectedItems { get; }
+
+        public Events Events { get; }
+
+        public Window MainWindow { get; }
+
+        public StatusBar StatusBar { get; }
+
+        public string Version => "17.0";
+
+        /// <summary>Read only by Connect.MenuEnabled through ActiveDte, which is never given a DTE.</summary>
+        public object CommandBars => null;
+
+        public Properties get_Properties(string Category, string Page)
+        {
+            return StandIn.Make<Properties>(new PropertyPage(_propertyValues, Category + "|" + Page + "|"));
+        }
+
+        public int QueryService(ref Guid guidService, ref Guid riid, out IntPtr ppvObject)
+        {
+            return _host.QueryService(ref guidService, ref riid, out ppvObject);
+        }
+    }
+
+    /// <summary>Answers Events.GetObject: the host raises no events, so there is no events object.</summary>
+    internal sealed class HostEvents
+    {
+        public object GetObject(string Name) => null;
+    }
+
+    /// <summary>The host has no window of its own.</summary>
+    internal sealed class MainWindowOfHost
+    {
+        public IntPtr HWnd => IntPtr.Zero;
+    }
+
+    /// <summary>The status bar text goes to the console.</summary>
+    internal sealed class StatusLine
+    {
+        public string Text
+        {
+            set { Console.WriteLine("[status] " + value); }
+        }
+    }
+
+    /// <summary>
+    /// Answers Properties.Item(name) over the host's option values, kept by category, page and name.
+    /// </summary>
+    internal sealed class PropertyPage
+    {
+        private readonly Dictionary<string, object> _values;
+        private readonly string _prefix;
+
+        internal PropertyPage(Dictionary<string, object> values, string prefix)
+        {
+            _values = values;
+            _prefix = prefix;
+        }
+
+        public Property Item(object index)
+        {
+            return StandIn.Make<Property>(new PropertyValue(_values, _prefix + index));
+        }
+    }
+
+    /// <summary>Answers Property.Value: what was set, 0 before that.</summary>
+    internal sealed class PropertyValue
+    {
+        private readonly Dictionary<string, object> _values;
+        private readonly string _key;
+
+        internal PropertyValue(Dictionary<string, object> values, string key)
+        {
+            _values = values;
+            _key = key;
+        }
+
+        public object Value
+        {
+            get
+            {
+                object value;
+                return _values.TryGetValue(_key, out value) ? value : 0;
+            }
+            set { _values[_key] = value; }
+        }
+    }
+}
