@@ -559,8 +559,8 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.PrintSettings.PageSetup.Margins.Bottom <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Bottom = NewValue
       QueueRefresh()
-      AddInModule.ShowFooters = False
     End If
+    AddInModule.ShowFooters = False
   End Sub
   Private Sub OnMarginLeftChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
@@ -568,8 +568,8 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.PrintSettings.PageSetup.Margins.Left <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Left = NewValue
       QueueRefresh()
-      AddInModule.ShowFooters = False
     End If
+    AddInModule.ShowFooters = False
   End Sub
   Private Sub OnMarginRightChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
@@ -577,8 +577,8 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.PrintSettings.PageSetup.Margins.Right <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Right = NewValue
       QueueRefresh()
-      AddInModule.ShowFooters = False
     End If
+    AddInModule.ShowFooters = False
   End Sub
   Private Sub OnMarginTopChanged(NewValue As Decimal)
     If AddInModule.ShowFooters Then Return
@@ -586,8 +586,8 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.PrintSettings.PageSetup.Margins.Top <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Top = NewValue
       QueueRefresh()
-      AddInModule.ShowFooters = False
     End If
+    AddInModule.ShowFooters = False
   End Sub
   Private Sub cboMarginUnits_ValuesChanged(sender As Object, e As EventArgs)
     Dim objItem As ComboItem
