@@ -37,3 +37,26 @@ Public Class LicenceTests
     Assert.False(AddInModule.IsCollated)
   End Sub
 End Class
+
+Public Class DecryptionTests
+
+  <Fact>
+  Public Sub TextDecryptsOnlyWithTheKeyItWasEncryptedWith()
+    Dim key As Byte() = Enumerable.Range(1, 32).Select(Function(i) CByte(i)).ToArray()
+    Dim iv As String = "0123456789abcdef"
+    Dim cipher As String
+    Using aes As New Security.Cryptography.RijndaelManaged() With {.Mode = Security.Cryptography.CipherMode.CBC}
+      Dim plain As Byte() = Text.Encoding.UTF8.GetBytes("licensed to Jane Doe")
+      cipher = Convert.ToBase64String(aes.CreateEncryptor(key, Text.Encoding.ASCII.GetBytes(iv)).TransformFinalBlock(plain, 0, plain.Length))
+    End Using
+
+    Assert.Equal("licensed to Jane Doe", VScodePrint2015.clsEandD.Decrypt(cipher, key, "salt", iv))
+    Dim otherKey As Byte() = key.Reverse().ToArray()
+    Dim decrypted As String = Nothing
+    Try
+      decrypted = VScodePrint2015.clsEandD.Decrypt(cipher, otherKey, "salt", iv)
+    Catch ex As Security.Cryptography.CryptographicException
+    End Try
+    Assert.NotEqual("licensed to Jane Doe", decrypted)
+  End Sub
+End Class
