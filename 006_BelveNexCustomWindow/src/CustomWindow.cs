@@ -1,41 +1,10 @@
 using System.Windows;
-using System.Windows.Input;
 
 namespace MyCustomControls
 {
-    /// <summary>The base of the program's windows: caption, size and start position as plain settings, and OK / Cancel / load-complete events.</summary>
+    /// <summary>The base of the program's windows: caption, size and start position as plain settings.</summary>
     public class CustomWindow : Window
     {
-        public static readonly RoutedEvent OkSelectedEvent =
-            EventManager.RegisterRoutedEvent("OkSelected", RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(CustomWindow));
-        public static readonly RoutedEvent CancelSelectedEvent =
-            EventManager.RegisterRoutedEvent("CancelSelected", RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(CustomWindow));
-        public static readonly RoutedEvent LoadCompleteEvent =
-            EventManager.RegisterRoutedEvent("LoadComplete", RoutingStrategy.Bubble, typeof(RoutedEventHandler), typeof(CustomWindow));
-
-        public CustomWindow()
-        {
-            Loaded += delegate { RaiseEvent(new RoutedEventArgs(LoadCompleteEvent)); };
-        }
-
-        public event RoutedEventHandler OkSelected
-        {
-            add { AddHandler(OkSelectedEvent, value); }
-            remove { RemoveHandler(OkSelectedEvent, value); }
-        }
-
-        public event RoutedEventHandler CancelSelected
-        {
-            add { AddHandler(CancelSelectedEvent, value); }
-            remove { RemoveHandler(CancelSelectedEvent, value); }
-        }
-
-        public event RoutedEventHandler LoadComplete
-        {
-            add { AddHandler(LoadCompleteEvent, value); }
-            remove { RemoveHandler(LoadCompleteEvent, value); }
-        }
-
         public string Caption
         {
             get
@@ -100,19 +69,5 @@ namespace MyCustomControls
         public bool DropShadow { get; set; }
         public bool ShowTitleBar { get; set; }
         public double OpacityDuringDrag { get; set; }
-
-        // Enter selects OK and Escape selects Cancel, unless a control has already used the key
-        protected override void OnKeyDown(KeyEventArgs e)
-        {
-            base.OnKeyDown(e);
-            if (e.Key == Key.Enter)
-            {
-                RaiseEvent(new RoutedEventArgs(OkSelectedEvent));
-            }
-            else if (e.Key == Key.Escape)
-            {
-                RaiseEvent(new RoutedEventArgs(CancelSelectedEvent));
-            }
-        }
     }
 }

@@ -2,7 +2,6 @@
 // It holds only the members the project calls, as a plain document model that keeps
 // what code puts into it so a run can read it back. Nothing is laid out or rendered.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
@@ -16,23 +15,19 @@ namespace C1.C1Preview
     {
         Point,
         Millimeter,
-        Centimeter,
-        Inch,
         Twips
     }
 
     public enum SplitBehaviorEnum
     {
         Never,
-        Always,
         SplitIfNeeded,
         SplitIfLarge
     }
 
     public enum TableSizingModeEnum
     {
-        DefinedByContent,
-        Fixed
+        DefinedByContent
     }
 
     public enum AlignHorzEnum
@@ -60,6 +55,8 @@ namespace C1.C1Preview
     public class Unit
     {
         private readonly string mText;
+        private readonly double mValue;
+        private readonly UnitTypeEnum mUnits;
 
         public Unit(string text)
         {
@@ -68,13 +65,9 @@ namespace C1.C1Preview
             int i = 0;
             while (i < t.Length && (char.IsDigit(t[i]) || t[i] == '.' || t[i] == '-' || t[i] == '+'))
                 i++;
-            Value = double.Parse(t.Substring(0, i), CultureInfo.InvariantCulture);
-            Units = ParseUnits(t.Substring(i).Trim().ToLowerInvariant(), text);
+            mValue = double.Parse(t.Substring(0, i), CultureInfo.InvariantCulture);
+            mUnits = ParseUnits(t.Substring(i).Trim().ToLowerInvariant(), text);
         }
-
-        public double Value { get; }
-
-        public UnitTypeEnum Units { get; }
 
         public static implicit operator Unit(string s)
         {
@@ -84,7 +77,7 @@ namespace C1.C1Preview
         /// <summary>The length expressed in the given unit.</summary>
         public double ConvertUnit(UnitTypeEnum unitType)
         {
-            return Value * PointsPer(Units) / PointsPer(unitType);
+            return mValue * PointsPer(mUnits) / PointsPer(unitType);
         }
 
         public override string ToString()
@@ -98,22 +91,17 @@ namespace C1.C1Preview
             {
                 case "pt": return UnitTypeEnum.Point;
                 case "mm": return UnitTypeEnum.Millimeter;
-                case "cm": return UnitTypeEnum.Centimeter;
-                case "in": return UnitTypeEnum.Inch;
-                case "twips": return UnitTypeEnum.Twips;
                 default: throw new FormatException("Unknown unit in \"" + text + "\".");
             }
         }
 
-        // 1in = 25.4mm = 72pt = 1440 twips.
+        // 25.4mm = 72pt = 1440 twips.
         private static double PointsPer(UnitTypeEnum unitType)
         {
             switch (unitType)
             {
                 case UnitTypeEnum.Point: return 1.0;
                 case UnitTypeEnum.Millimeter: return 72.0 / 25.4;
-                case UnitTypeEnum.Centimeter: return 720.0 / 25.4;
-                case UnitTypeEnum.Inch: return 72.0;
                 case UnitTypeEnum.Twips: return 72.0 / 1440.0;
                 default: throw new ArgumentOutOfRangeException(nameof(unitType));
             }
@@ -124,8 +112,6 @@ namespace C1.C1Preview
     {
         public Unit Left { get; set; } = "0pt";
         public Unit Right { get; set; } = "0pt";
-        public Unit Top { get; set; } = "0pt";
-        public Unit Bottom { get; set; } = "0pt";
     }
 
     /// <summary>A line: its width and colour.</summary>
@@ -199,31 +185,22 @@ namespace C1.C1Preview
         }
     }
 
-    public class StyleCollection : IEnumerable<Style>
+    public class StyleCollection
     {
         private readonly Style mOwner;
-        private readonly List<Style> mItems = new List<Style>();
 
         internal StyleCollection(Style owner)
         {
             mOwner = owner;
         }
 
-        public int Count { get { return mItems.Count; } }
-
-        public Style this[int index] { get { return mItems[index]; } }
-
-        /// <summary>Creates a child style of the owning style and keeps it.</summary>
+        /// <summary>Creates a child style of the owning style.</summary>
         public Style Add()
         {
             Style s = new Style();
             s.Parent = mOwner;
-            mItems.Add(s);
             return s;
         }
-
-        public IEnumerator<Style> GetEnumerator() { return mItems.GetEnumerator(); }
-        IEnumerator IEnumerable.GetEnumerator() { return mItems.GetEnumerator(); }
     }
 
     public class RenderObject
@@ -262,7 +239,7 @@ namespace C1.C1Preview
             Style.Parent = style;
         }
 
-        public string Text { get; set; }
+        public string Text { get; }
     }
 
     /// <summary>A piece of a paragraph's text with its own style.</summary>
@@ -274,7 +251,7 @@ namespace C1.C1Preview
             Style = style;
         }
 
-        public string Text { get; set; }
+        public string Text { get; }
         public Style Style { get; }
     }
 
@@ -398,18 +375,7 @@ namespace C1.C1Preview
 
     public class TableRow
     {
-        private Style mStyle;
-
         public SplitBehaviorEnum SplitBehavior { get; set; }
-
-        public Style Style
-        {
-            get
-            {
-                if (mStyle == null) mStyle = new Style();
-                return mStyle;
-            }
-        }
     }
 
     public class TableRowCollection
@@ -538,9 +504,8 @@ namespace C1.C1Preview
 
     public class PageSettings
     {
-        // A4 portrait in millimetres. Width and Height are kept as set; Landscape does not swap them.
-        public Unit Width { get; set; } = "210mm";
-        public Unit Height { get; set; } = "297mm";
+        // A4 portrait in millimetres. Landscape does not swap the width.
+        public Unit Width { get; } = "210mm";
         public Unit LeftMargin { get; set; } = "25mm";
         public Unit RightMargin { get; set; } = "25mm";
         public Unit TopMargin { get; set; } = "25mm";
@@ -551,15 +516,15 @@ namespace C1.C1Preview
 
     public class PageLayout
     {
-        public PageSettings PageSettings { get; set; } = new PageSettings();
+        public PageSettings PageSettings { get; } = new PageSettings();
         public RenderObject PageHeader { get; set; }
         public RenderObject PageFooter { get; set; }
     }
 
     public class C1PrintDocument
     {
-        public Style Style { get; set; } = new Style();
-        public PageLayout PageLayout { get; set; } = new PageLayout();
+        public Style Style { get; } = new Style();
+        public PageLayout PageLayout { get; } = new PageLayout();
         public RenderObjectCollection Body { get; } = new RenderObjectCollection();
 
         /// <summary>Does nothing: the renderer and printer output are not rebuilt in this stand-in.</summary>

@@ -9,17 +9,9 @@ using System.Windows.Forms;
 
 namespace C1.Win.C1Preview
 {
-    /// <summary>Preview actions as bit flags; the project casts stored numbers to this type.</summary>
-    [Flags]
+    /// <summary>Preview actions; the project only casts stored numbers to this type and names no member.</summary>
     public enum C1PreviewActionFlags
     {
-        None = 0,
-        Open = 1,
-        Save = 2,
-        Print = 4,
-        PageSetup = 8,
-        Zoom = 16,
-        Navigation = 32
     }
 
     public enum ZoomModeEnum
@@ -122,7 +114,7 @@ namespace C1.Win.C1Preview
             return true;
         }
 
-        protected virtual void OnPropertyChanged(string propertyName)
+        private void OnPropertyChanged(string propertyName)
         {
             PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
         }

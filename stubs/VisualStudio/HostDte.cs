@@ -7,7 +7,7 @@ namespace VisualStudio.Host
 {
     /// <summary>
     /// Answers the DTE2 members the project's code calls: Solution, ActiveDocument, SelectedItems, Events,
-    /// Properties(category, page), MainWindow, StatusBar, Version, CommandBars, and QueryService for
+    /// Properties(category, page), MainWindow, StatusBar, Version, and QueryService for
     /// the code that asks the DTE itself for services.
     /// </summary>
     internal sealed class HostDte
@@ -39,9 +39,6 @@ namespace VisualStudio.Host
         public StatusBar StatusBar { get; }
 
         public string Version => "17.0";
-
-        /// <summary>Read only by Connect.MenuEnabled through ActiveDte, which is never given a DTE.</summary>
-        public object CommandBars => null;
 
         public Properties get_Properties(string Category, string Page)
         {

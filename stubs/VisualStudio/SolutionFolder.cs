@@ -65,8 +65,6 @@ namespace VisualStudio.Host
         public string FullName =>
             _folder == null ? "" : Directory.GetFiles(_folder, "*.sln").OrderBy(f => f, StringComparer.Ordinal).FirstOrDefault() ?? _folder;
 
-        public int Count => ProjectList.Count;
-
         public Projects Projects { get; }
 
         private static IEnumerable<string> FilesUnder(string folder)
@@ -97,7 +95,7 @@ namespace VisualStudio.Host
         {
             FullName = projectFile;
             Face = StandIn.Make<Project>(this);
-            Items = files.Select(f => new FileItem(solution, this, f)).ToList();
+            Items = files.Select(f => new FileItem(solution, f)).ToList();
             ProjectItems = StandIn.Make<ProjectItems>(new ItemList(Items.Select(i => (object)i.Face)));
         }
 
@@ -115,12 +113,10 @@ namespace VisualStudio.Host
     internal sealed class FileItem
     {
         private readonly SolutionFolder _solution;
-        private readonly ProjectFolder _project;
 
-        internal FileItem(SolutionFolder solution, ProjectFolder project, string path)
+        internal FileItem(SolutionFolder solution, string path)
         {
             _solution = solution;
-            _project = project;
             Path = path;
             Face = StandIn.Make<ProjectItem>(this);
             ProjectItems = StandIn.Make<ProjectItems>(new ItemList(Enumerable.Empty<object>()));
@@ -142,8 +138,6 @@ namespace VisualStudio.Host
         public Document Document => _solution.ActiveItem == this ? _solution.ActiveDocument.Face : null;
 
         public string Kind => Constants.vsProjectItemKindPhysicalFile;
-
-        public Project ContainingProject => _project.Face;
     }
 
     /// <summary>Answers Projects, ProjectItems and SelectedItems: Count, Item(1-based index), enumeration.</summary>
@@ -176,7 +170,7 @@ namespace VisualStudio.Host
         public ProjectItem ProjectItem => _item.Face;
     }
 
-    /// <summary>Answers EnvDTE.Document for the active document: its names, language, item and text.</summary>
+    /// <summary>Answers EnvDTE.Document for the active document: its full name, item and text.</summary>
     internal sealed class OpenDocument
     {
         private readonly FileItem _item;
@@ -191,23 +185,6 @@ namespace VisualStudio.Host
         internal Document Face { get; }
 
         public string FullName { get; }
-
-        public string Name => Path.GetFileName(FullName);
-
-        /// <summary>The language name of the file's extension; "Plain Text" for other files.</summary>
-        public string Language
-        {
-            get
-            {
-                switch (Path.GetExtension(FullName).ToLowerInvariant())
-                {
-                    case ".vb": return "Basic";
-                    case ".cs": return "CSharp";
-                    case ".c": case ".cpp": case ".cc": case ".cxx": case ".h": case ".hpp": return "C/C++";
-                    default: return "Plain Text";
-                }
-            }
-        }
 
         /// <summary>The project item of the file; null when no project holds it.</summary>
         public ProjectItem ProjectItem => _item?.Face;
