@@ -210,6 +210,16 @@ Namespace Support
       If text.StartsWith(prefix, StringComparison.Ordinal) Then Return text.Substring(prefix.Length)
       Return text
     End Function
+
+    ''' <summary>
+    ''' The first of the stored values that is not blank, "" when all are.
+    ''' </summary>
+    Friend Function FirstStored(ParamArray values As String()) As String
+      For Each value As String In values
+        If Not String.IsNullOrWhiteSpace(value) Then Return value.Trim()
+      Next
+      Return ""
+    End Function
 #End Region
 
 #Region " Host helpers "
@@ -411,8 +421,6 @@ Namespace Support
 
     Friend Enum Alignment
       Left
-      Center
-      Right
     End Enum
 
     Friend Enum HeaderStyle

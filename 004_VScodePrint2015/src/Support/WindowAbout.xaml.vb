@@ -127,16 +127,6 @@ Partial Friend Class RegistrationWindow
     Private Sub m_CheckRegistration_RegisteredDate(ByRef RegisteredDate As String) Handles m_CheckRegistration.RegisteredDate
         mstrRegisteredDate = RegisteredDate
     End Sub
-
-    ''' <summary>
-    ''' The first of the stored values that is not blank, "" when all are.
-    ''' </summary>
-    Private Shared Function FirstStored(ParamArray values As String()) As String
-        For Each value As String In values
-            If Not String.IsNullOrWhiteSpace(value) Then Return value.Trim()
-        Next
-        Return ""
-    End Function
 #End Region
 End Class
 End Namespace

@@ -173,7 +173,7 @@ Namespace Support
         End Function
 
         Private Shared Function IsSimple(ByVal type As Type) As Boolean
-            Return type.IsPrimitive OrElse type.IsEnum OrElse type Is GetType(String) OrElse type Is GetType(Decimal) OrElse type Is GetType(Date) OrElse type Is GetType(System.Drawing.Color)
+            Return type.IsPrimitive OrElse type.IsEnum OrElse type Is GetType(String) OrElse type Is GetType(Decimal) OrElse type Is GetType(System.Drawing.Color)
         End Function
 
         Private Shared Function IsOwnClass(ByVal type As Type) As Boolean
@@ -183,14 +183,12 @@ Namespace Support
         Private Shared Function ToText(ByVal value As Object) As String
             If value Is Nothing Then Return ""
             If TypeOf value Is System.Drawing.Color Then Return DirectCast(value, System.Drawing.Color).ToArgb().ToString(Globalization.CultureInfo.InvariantCulture)
-            If TypeOf value Is Date Then Return DirectCast(value, Date).ToString("o", Globalization.CultureInfo.InvariantCulture)
             If TypeOf value Is [Enum] Then Return value.ToString()
             Return Convert.ToString(value, Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Private Shared Function FromText(ByVal text As String, ByVal type As Type) As Object
             If type Is GetType(System.Drawing.Color) Then Return System.Drawing.Color.FromArgb(Integer.Parse(text, Globalization.CultureInfo.InvariantCulture))
-            If type Is GetType(Date) Then Return Date.Parse(text, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.RoundtripKind)
             If type.IsEnum Then Return [Enum].Parse(type, text)
             Return Convert.ChangeType(text, type, Globalization.CultureInfo.InvariantCulture)
         End Function

@@ -106,7 +106,7 @@ Partial Friend Class EmailNoticeWindow
         If Not mailTo.StartsWith(Uri.UriSchemeMailto & ":", StringComparison.OrdinalIgnoreCase) Then
             mailTo = Uri.UriSchemeMailto & ":?body=" & mailTo
         End If
-        Dim client As Process = Process.Start(New ProcessStartInfo(mailTo) With {.UseShellExecute = True})
+        Process.Start(New ProcessStartInfo(mailTo) With {.UseShellExecute = True})
         Return True
     End Function
 #End Region

@@ -151,15 +151,5 @@ Partial Class RegistrationWindow2
         If Not isUpgrade Then AddInModule.IsCollated = AddInModule.IsAppDateOk()
         cjr()
     End Sub
-
-    ''' <summary>
-    ''' The first of the stored values that is not blank, "" when all are.
-    ''' </summary>
-    Private Shared Function FirstStored(ParamArray values As String()) As String
-        For Each value As String In values
-            If Not String.IsNullOrWhiteSpace(value) Then Return value.Trim()
-        Next
-        Return ""
-    End Function
 End Class
 End Namespace
