@@ -138,6 +138,14 @@ namespace VisualStudio.Host
         public Document Document => _solution.ActiveItem == this ? _solution.ActiveDocument.Face : null;
 
         public string Kind => Constants.vsProjectItemKindPhysicalFile;
+
+        /// <summary>Only the active document is open, in any view.</summary>
+        public bool get_IsOpen(string ViewKind) => _solution.ActiveItem == this;
+
+        /// <summary>A file holds no project and, without a code model, no code elements.</summary>
+        public Project SubProject => null;
+
+        public FileCodeModel FileCodeModel => null;
     }
 
     /// <summary>Answers Projects, ProjectItems and SelectedItems: Count, Item(1-based index), enumeration.</summary>
