@@ -24,6 +24,9 @@ namespace VisualStudio.Host
             Events = StandIn.Make<Events>(new HostEvents());
             MainWindow = StandIn.Make<Window>(new MainWindowOfHost());
             StatusBar = StandIn.Make<StatusBar>(new StatusLine());
+            _propertyValues["FontsAndColors|TextEditor|FontFamily"] = "Consolas";
+            _propertyValues["FontsAndColors|TextEditor|FontSize"] = (short)10;
+            _propertyValues["FontsAndColors|TextEditor|FontsAndColorsItems"] = StandIn.Make<FontsAndColorsItems>(new EditorColors());
         }
 
         public Solution Solution => _solution.Face;
@@ -92,7 +95,7 @@ namespace VisualStudio.Host
         }
     }
 
-    /// <summary>Answers Property.Value: what was set, 0 before that.</summary>
+    /// <summary>Answers Property.Value (and Property.Object with the same): what was set, 0 before that.</summary>
     internal sealed class PropertyValue
     {
         private readonly Dictionary<string, object> _values;
@@ -113,5 +116,34 @@ namespace VisualStudio.Host
             }
             set { _values[_key] = value; }
         }
+
+        public object Object => Value;
+    }
+
+    /// <summary>
+    /// Answers FontsAndColorsItems.Item(name) of the text editor with a plain light scheme: the display
+    /// item's Foreground and Background as OLE colours (0x00BBGGRR) and Bold.
+    /// </summary>
+    internal sealed class EditorColors
+    {
+        private static readonly Dictionary<string, uint> Foregrounds = new Dictionary<string, uint>
+        {
+            { "Plain Text", 0x000000 }, { "Keyword", 0xFF0000 }, { "Comment", 0x008000 }, { "String", 0x1515A3 }, { "Line Number", 0xAF912B }
+        };
+
+        public ColorableItems Item(object index)
+        {
+            return StandIn.Make<ColorableItems>(new ColorItem { Foreground = Foregrounds[(string)index] });
+        }
+    }
+
+    /// <summary>One display item's colours: on white, not bold.</summary>
+    internal sealed class ColorItem
+    {
+        public uint Foreground { get; set; }
+
+        public uint Background { get; } = 0xFFFFFF;
+
+        public bool Bold => false;
     }
 }

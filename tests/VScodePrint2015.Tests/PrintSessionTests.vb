@@ -82,4 +82,22 @@ Public Class PrintSessionTests
     Assert.Equal({"    1 class C {", "    2   // one", "    1   void F() {", "    2   }", "    3 }"}, IO.File.ReadAllLines(file))
     IO.File.Delete(file)
   End Sub
+
+  <Fact>
+  Public Sub TheColorLayoutPrintsTheEditorItemsColoursAndTheStandardLayoutBlack()
+    Dim options As New PrintSettings()
+    options.SourceOptions.OutputComments = True
+    For Each layout In {AddInModule.ZoomLevel.Color, AddInModule.ZoomLevel.Standard}
+      For Each custom In {False, True}
+        If custom Then options.ResetCustomColors() Else options.ResetEditorFonts()
+        options.PageSetup.Zoom = layout
+        Dim code = DirectCast(New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, Nothing, {"return ""s""; // c"}).Body.Single(), S1RenderSourceCode)
+        Dim texts = DirectCast(code.Children.Single(), RenderArea).Children.Cast(Of RenderParagraph).Single().Content
+        Dim colourOf = Function(text As String) texts.First(Function(t) t.Text = text).Style.TextColor.ToArgb()
+        Dim inColour As Boolean = layout = AddInModule.ZoomLevel.Color
+        Assert.Equal({If(inColour, Color.Blue, Color.Black).ToArgb(), If(inColour, Color.Green, Color.Black).ToArgb(), If(inColour, Color.DarkRed, Color.Black).ToArgb()},
+                     {colourOf("return"), colourOf("// c"), colourOf("""s""")})
+      Next
+    Next
+  End Sub
 End Class

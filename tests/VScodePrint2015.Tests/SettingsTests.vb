@@ -31,6 +31,23 @@ Public Class SettingsTests
   End Sub
 
   <Fact>
+  Public Sub FontItemsComeBackFromTheFile()
+    Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+    Dim saved As New PrintSettings() With {.SettingsFile = file}
+    saved.ResetCustomColors()
+    saved.FontOptions.CustomFontItems("Keyword").Foreground = "#123456"
+    saved.FontOptions.CustomFontItems("Keyword").Bold = True
+    saved.SaveOptions("", "")
+
+    Dim read As New PrintSettings() With {.SettingsFile = file}
+    read.ReadSettings()
+    Assert.Equal(BelveNex.PrintPreview.enColorUsing.CustomColors, read.FontOptions.ColorUsing)
+    Assert.Equal(5, read.FontOptions.CurrentFontItems.Count)
+    Assert.Equal("#123456", read.FontOptions.CurrentFontItems("Keyword").Foreground)
+    Assert.True(read.FontOptions.CurrentFontItems("Keyword").Bold)
+  End Sub
+
+  <Fact>
   Public Sub TheStoreKeepsOtherEntriesAndReportsChanges()
     Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
     Dim store As New XmlAttributeStore() With {.FileName = file}

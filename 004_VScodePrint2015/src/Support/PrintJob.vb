@@ -104,7 +104,8 @@ Namespace Support
 
     ''' <summary>
     ''' Colour only in the Color layout, grey in the Grayscale layout; line numbers, collapsed
-    ''' outlines, the procedure divider and alternative line colours from the options.
+    ''' outlines, the procedure divider, alternative line colours and the font items of the colour
+    ''' mode (each span kind under its display item) from the options.
     ''' </summary>
     Friend Sub Configure(code As S1RenderSourceCode)
       code.OutputInColor = Layout = AddInModule.ZoomLevel.Color
@@ -119,6 +120,10 @@ Namespace Support
       End With
       code.UseAlternativeColors = Options.AlternativeLineOptions.UseAlternativeColors
       code.AlternativeBackColor = Options.AlternativeLineOptions.BackColor
+      For Each kind As enSpanKind In [Enum].GetValues(GetType(enSpanKind))
+        Dim item As clsFontItem = Options.FontOptions.CurrentFontItems.Font(PrintSettings.EditorItems(kind))
+        If item IsNot Nothing Then code.KindFonts(kind) = item
+      Next
     End Sub
 
     ''' <summary>

@@ -51,21 +51,63 @@ Namespace Support
     End Property
 
     ''' <summary>
-    ''' The three colour modes: the editor's colours, no colour, the user's colours.
+    ''' The host editor's display items that print code, in the order of enSpanKind, and their
+    ''' usual colours in the editor for when there is no host.
+    ''' </summary>
+    Friend Shared ReadOnly EditorItems As String() = {"Plain Text", "Keyword", "Comment", "String", "Line Number"}
+    Private Shared ReadOnly EditorColors As Color() = {Color.Black, Color.Blue, Color.Green, Color.DarkRed, Color.Teal}
+
+    ''' <summary>
+    ''' The three colour modes: the editor's colours, no colour, the user's colours (which start
+    ''' from the editor's).
     ''' </summary>
     Friend Sub ResetEditorFonts()
       _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.WinWordSourceCodeEditor
       _fonts.OutputInColor = True
+      FillFontItems(_fonts.EditorFontItems, True)
     End Sub
 
     Friend Sub ResetNoColor()
       _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.NoColor
       _fonts.OutputInColor = False
+      FillFontItems(_fonts.EditorFontItems, False)
     End Sub
 
     Friend Sub ResetCustomColors()
       _fonts.ColorUsing = BelveNex.PrintPreview.enColorUsing.CustomColors
       _fonts.OutputInColor = True
+      If _fonts.CustomFontItems.Count = 0 Then FillFontItems(_fonts.CustomFontItems, True)
+    End Sub
+
+    ''' <summary>
+    ''' Fills items with the editor's display items: font and colours from the host editor's Fonts
+    ''' and Colors page (OLE colours), the usual ones without a host; black on white without colour.
+    ''' </summary>
+    Private Shared Sub FillFontItems(items As BelveNex.PrintPreview.clsFontItems, inColor As Boolean)
+      Dim page As EnvDTE.Properties = Nothing
+      Dim colors As EnvDTE.FontsAndColorsItems = Nothing
+      If AddInModule.HostApplication IsNot Nothing Then
+        page = AddInModule.HostApplication.Properties("FontsAndColors", "TextEditor")
+        colors = CType(page.Item("FontsAndColorsItems").Object, EnvDTE.FontsAndColorsItems)
+      End If
+      items.Clear()
+      For i As Integer = 0 To EditorItems.Length - 1
+        Dim item As New BelveNex.PrintPreview.clsFontItem With {.ID = CStr(i), .FontFor = EditorItems(i), .DisplayName = EditorItems(i), .Name = "Consolas", .Size = 10,
+                                                              .AllowColorMaintenance = True, .isCodeFont = i <> BelveNex.PrintPreview.enSpanKind.LineNumber}
+        Dim fore As Color = EditorColors(i)
+        Dim back As Color = Color.White
+        If page IsNot Nothing Then
+          Dim colorable As EnvDTE.ColorableItems = colors.Item(EditorItems(i))
+          item.Name = CStr(page.Item("FontFamily").Value)
+          item.Size = CInt(page.Item("FontSize").Value)
+          item.Bold = colorable.Bold
+          fore = ColorTranslator.FromOle(CInt(colorable.Foreground))
+          back = ColorTranslator.FromOle(CInt(colorable.Background))
+        End If
+        item.Foreground = ColorTranslator.ToHtml(If(inColor, fore, Color.Black))
+        item.Background = ColorTranslator.ToHtml(If(inColor, back, Color.White))
+        items.Add(item)
+      Next
     End Sub
 
     Friend ReadOnly Property DividerDisplay(index As Integer) As DividerSettings
@@ -93,7 +135,7 @@ Namespace Support
         {"AlternativeLineOptions", AlternativeLineOptions}, {"BitmapOptions", BitmapOptions}, {"ConnectingLineOptions", ConnectingLineOptions},
         {"CoversheetOptions", CoversheetOptions}, {"Current", Current}, {"Settings", Settings}, {"rtSln", rtSln}, {"License", License},
         {"PageSetup", PageSetup}, {"XmlPrefs", XmlPrefs}, {"IntfOptionsOutput", IntfOptionsOutput}, {"IntfOptionsPreview", IntfOptionsPreview},
-        {"DividerLines", DividerLines}, {"General", General}, {"IndexOptions", IndexOptions}, {"_outline", _outline}}
+        {"DividerLines", DividerLines}, {"General", General}, {"IndexOptions", IndexOptions}, {"_outline", _outline}, {"FontOptions", _fonts}}
       For i As Integer = 0 To m_dividers.Length - 1
         groups.Add("DividerDisplay" & i, m_dividers(i))
       Next
@@ -102,9 +144,12 @@ Namespace Support
 
     ''' <summary>
     ''' Reads the settings file; without one the settings keep their values. Either way the
-    ''' settings count as valid afterwards.
+    ''' settings count as valid afterwards. Font items not there yet start from the editor's, so
+    ''' that the stored ones have items to be read into.
     ''' </summary>
     Friend Sub ReadSettings()
+      If _fonts.EditorFontItems.Count = 0 Then FillFontItems(_fonts.EditorFontItems, True)
+      If _fonts.CustomFontItems.Count = 0 Then FillFontItems(_fonts.CustomFontItems, True)
       Dim store As New XmlAttributeStore
       store.LoadFromFile(SettingsFile, OptionGroups())
       _isReady = True

@@ -126,7 +126,7 @@ Namespace Support
 
         ''' <summary>
         ''' A dictionary names its values; any other object is walked through its fields. Fields of
-        ''' simple types become the entries "prefix.field", fields holding a class of this assembly
+        ''' simple types become the entries "prefix.field", fields holding an own class (IsOwnClass)
         ''' are walked in turn.
         ''' </summary>
         Private Sub WriteMembers(ByVal prefix As String, ByVal source As Object)
@@ -176,8 +176,11 @@ Namespace Support
             Return type.IsPrimitive OrElse type.IsEnum OrElse type Is GetType(String) OrElse type Is GetType(Decimal) OrElse type Is GetType(System.Drawing.Color)
         End Function
 
+        ''' <summary>
+        ''' A class of this assembly, or of BelveNex.PrintPreview (the font settings).
+        ''' </summary>
         Private Shared Function IsOwnClass(ByVal type As Type) As Boolean
-            Return type.IsClass AndAlso type.Assembly Is GetType(XmlAttributeStore).Assembly
+            Return type.IsClass AndAlso (type.Assembly Is GetType(XmlAttributeStore).Assembly OrElse type.Assembly Is GetType(BelveNex.PrintPreview.clsFonts).Assembly)
         End Function
 
         Private Shared Function ToText(ByVal value As Object) As String
