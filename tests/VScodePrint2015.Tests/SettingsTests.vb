@@ -69,4 +69,62 @@ Public Class SettingsTests
     Assert.True(again.Process_File(file, copy))
     Assert.Equal("2", New XmlAttributeStore() With {.FileName = copy}.ReadValue("Stored"))
   End Sub
+
+  <Fact>
+  Public Sub RestartKeepsTheSettingsHeldAndForgetsTheLastCommandsValues()
+    Dim settings As New PrintSettings() With {.SettingsFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")}
+    settings.ReadSettings()
+    settings.Settings.LastZoomFactor = 1.5
+    settings.SetValue("temp", "x")
+
+    settings.Restart()
+
+    Assert.Equal(1.5, settings.Settings.LastZoomFactor)
+    Assert.Equal(0, settings._cache.Count)
+  End Sub
+
+  ' ExecuteCommandPrint writes the snapshot before the options window opens and stores the settings
+  ' when it is confirmed; Cancel (DiscardChanges) reads the snapshot back and stores it.
+  <Fact>
+  Public Sub TheOptionsWindowKeepsConfirmedEditsAndRestoresCancelledOnes()
+    Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+    Dim snapshot As String = file & ".tmp"
+    Dim settings As New PrintSettings() With {.SettingsFile = file}
+    AddInModule.ActiveCommandHandler = settings
+    settings.License.LicenseKey = "stored key"
+
+    settings.SaveOptions("", snapshot)
+    settings.LineNumberOptions.Interval = 7
+    settings.ApplyOptions()
+    settings.Restart()
+    Assert.Equal(7D, settings.LineNumberOptions.Interval)
+    Assert.Equal("7", settings.ReadSettings("LineNumberOptions", "Interval", 0, 0, 0))
+
+    settings.SaveOptions("", snapshot)
+    settings.LineNumberOptions.Interval = 3
+    settings.License.LicenseKey = "new key"
+    Dim serializer As New XmlAttributeStore
+    serializer.Deserialize(snapshot, AddInModule.GetOptions())
+    settings.ApplyOptions()
+    Assert.Equal(7D, settings.LineNumberOptions.Interval)
+    Assert.Equal("7", settings.ReadSettings("LineNumberOptions", "Interval", 0, 0, 0))
+    Assert.Equal("new key", settings.License.LicenseKey)
+  End Sub
+
+  <Fact>
+  Public Sub TheShippedDefaultsRestoreTheOptionsAndLeaveTheLicenceAlone()
+    Dim settings As New PrintSettings()
+    AddInModule.ActiveCommandHandler = settings
+    settings.LineNumberOptions.Interval = 9
+    settings.SourceOptions.OutputComments = True
+    settings.License.LicenseKey = "stored key"
+    settings.XmlPrefs.RegisteredName = "user"
+
+    Assert.True(New XmlAttributeStore().LoadFromFile(AddInModule.GetDefaultOptionsFile(), AddInModule.GetOptionsRoot()))
+
+    Assert.Equal(1D, settings.LineNumberOptions.Interval)
+    Assert.False(settings.SourceOptions.OutputComments)
+    Assert.Equal("stored key", settings.License.LicenseKey)
+    Assert.Equal("user", settings.XmlPrefs.RegisteredName)
+  End Sub
 End Class

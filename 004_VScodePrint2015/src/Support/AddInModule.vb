@@ -184,11 +184,11 @@ Namespace Support
     End Function
 
     Friend Function GetOptions() As Object
-      Return ActiveCommandHandler.OptionGroups()
+      Return ActiveCommandHandler.OptionsFileGroups()
     End Function
 
     Friend Function GetOptionsRoot() As Object
-      Return ActiveCommandHandler.OptionGroups()
+      Return ActiveCommandHandler.OptionsFileGroups()
     End Function
 #End Region
 

@@ -245,7 +245,7 @@ Namespace Support
       TypeScript = 8
       [Default] = 9
       autoColor = 10
-      VisualBasic = 11
+      VisualBasic = 0
       VBScript = 12
       FSharp = 13
       Aspx = 14

@@ -143,6 +143,17 @@ Namespace Support
     End Function
 
     ''' <summary>
+    ''' The option groups an options file carries: all but the registration and licence values.
+    ''' </summary>
+    Friend Function OptionsFileGroups() As Dictionary(Of String, Object)
+      Dim groups As Dictionary(Of String, Object) = OptionGroups()
+      groups.Remove("License")
+      groups.Remove("_outline")
+      groups.Remove("XmlPrefs")
+      Return groups
+    End Function
+
+    ''' <summary>
     ''' Reads the settings file; without one the settings keep their values. Either way the
     ''' settings count as valid afterwards. Font items not there yet start from the editor's, so
     ''' that the stored ones have items to be read into.
@@ -191,12 +202,16 @@ Namespace Support
     End Sub
 
     ''' <summary>
-    ''' Writes the settings to fileName, or to SettingsFile when fileName is empty. mode is not
-    ''' read.
+    ''' Writes the settings to SettingsFile when fileName is empty, else the options to the options
+    ''' file fileName. mode is not read.
     ''' </summary>
     Friend Sub SaveOptions(mode As String, fileName As String)
       Dim store As New XmlAttributeStore
-      store.Serialize(If(String.IsNullOrEmpty(fileName), SettingsFile, fileName), OptionGroups())
+      If String.IsNullOrEmpty(fileName) Then
+        store.Serialize(SettingsFile, OptionGroups())
+      Else
+        store.Serialize(fileName, OptionsFileGroups())
+      End If
     End Sub
 
     ''' <summary>
@@ -209,10 +224,11 @@ Namespace Support
     End Function
 
     ''' <summary>
-    ''' Each command starts from the stored settings.
+    ''' Each command starts without the values SetValue kept for the one before; the settings keep
+    ''' what they hold.
     ''' </summary>
     Friend Sub Restart()
-      ReadSettings()
+      _cache.Clear()
     End Sub
 
     Protected Overridable Sub Dispose(disposing As Boolean)
@@ -239,7 +255,7 @@ Namespace Support
     End Class
 
     Friend Class LineNumberSettings
-      Friend Interval As Decimal
+      Friend Interval As Decimal = 1
       Friend OutputLineNumbers As Boolean
       Friend ResetScope As AddInModule.SearchScope
     End Class

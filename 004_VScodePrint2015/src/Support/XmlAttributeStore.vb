@@ -59,12 +59,17 @@ Namespace Support
         End Function
 
         ''' <summary>
-        ''' Copies the entries of fileName into the file iniName; False when fileName does not
-        ''' exist.
+        ''' Copies the entries of fileName into the file iniName, keeping the other entries iniName
+        ''' holds; False when fileName does not exist.
         ''' </summary>
         Friend Function Process_File(ByVal fileName As String, ByVal iniName As String) As Boolean
-            If Not LoadFromFile(fileName, Nothing) Then Return False
-            ms_FileName = iniName
+            Dim source As New XmlAttributeStore
+            If Not source.LoadFromFile(fileName, Nothing) Then Return False
+            Me.FileName = iniName
+            EnsureLoaded()
+            For Each entry As System.Xml.XmlElement In source.objXmlDocument.DocumentElement.SelectNodes(EntryName)
+                SetEntry(entry.GetAttribute(NameAttribute), entry.GetAttribute(ValueAttribute))
+            Next
             Save()
             Return True
         End Function

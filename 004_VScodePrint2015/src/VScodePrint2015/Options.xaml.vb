@@ -268,8 +268,6 @@ Partial Friend Class PrintOptionsWindow
                 Me.chkFontBold = CType(target, System.Windows.Controls.CheckBox)
             Case 22
                 Me.chkOutputInColor = CType(target, System.Windows.Controls.CheckBox)
-                AddHandler Me.chkOutputInColor.Checked, New System.Windows.RoutedEventHandler(AddressOf Me.chkOutputInColor_CheckedChanged)
-                AddHandler Me.chkOutputInColor.Unchecked, New System.Windows.RoutedEventHandler(AddressOf Me.chkOutputInColor_CheckedChanged)
             Case 23
                 Me.pnlOutputInColor = CType(target, System.Windows.Controls.StackPanel)
             Case 24

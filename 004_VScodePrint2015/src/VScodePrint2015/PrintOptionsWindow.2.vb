@@ -232,7 +232,7 @@ Partial Friend Class PrintOptionsWindow
 
                     Me.pnlDividerLine.Visibility = System.Windows.Visibility.Visible
 
-                    Me.cboDividerLineThickness.SelectedIndex = .LineItem.LineThickness
+                    Me.cboDividerLineThickness.SelectedIndex = .LineItem.LineThickness - 1
                     Me.clrDividerLineColor.Color = .LineItem.LineColor
 
                 ElseIf .Kind = AddInModule.BorderSide.PageBreak Then
@@ -278,7 +278,7 @@ Partial Friend Class PrintOptionsWindow
         mc = System.Windows.Media.Color.FromArgb(cl.A, cl.R, cl.G, cl.B)
 
         ' Six entries for thicknesses 1 to 6, each painted with the selected divider's colour. The
-        ' combo index runs from 0 to 5.
+        ' combo index runs from 0 to 5, one less than the thickness.
         oThicknesses = New LineThicknessCollection
         With oThicknesses.Source
             .Add(New ColorEntry(CStr(1), New System.Windows.Media.SolidColorBrush(mc)))
@@ -292,7 +292,7 @@ Partial Friend Class PrintOptionsWindow
         ' The collection becomes the DataContext of the whole window, not only of the combo box.
         MyBase.DataContext = oThicknesses
         cboDividerLineThickness.ItemsSource = oThicknesses.Source
-        cboDividerLineThickness.SelectedIndex = AddInModule.ActiveCommandHandler.DividerDisplay(CInt(oItem.Value)).LineItem.LineThickness
+        cboDividerLineThickness.SelectedIndex = AddInModule.ActiveCommandHandler.DividerDisplay(CInt(oItem.Value)).LineItem.LineThickness - 1
 
     End Sub
 

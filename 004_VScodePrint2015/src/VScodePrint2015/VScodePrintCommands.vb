@@ -646,9 +646,10 @@ Namespace VScodePrint2015
                 oWin = New PrintOptionsWindow
                 SetOwnerWindow(oWin) 'set the parent form
                 ' The temp path is built from the assembly name and stored in the command handler
-                ' before the dialog opens.
+                ' before the dialog opens, with a snapshot of the options there for Cancel.
                 tempPath = Path.Combine(Path.GetTempPath(), String.Concat(My.Application.Info.AssemblyName, ResourceLoader.GetString(19489)))
                 AddInModule.ActiveCommandHandler.SetValue(ResourceLoader.GetString(36722), tempPath)
+                AddInModule.ActiveCommandHandler.SaveOptions("", tempPath)
 
                 Dim r = oWin.ShowDialog()
 
@@ -657,8 +658,8 @@ Namespace VScodePrint2015
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(36868))
                     AddInModule.ActiveCommandHandler.SetValue(ResourceLoader.GetString(36967), "")
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(37068))
-                    ' Only a confirmed dialog marks the settings as saved.
-                    AddInModule.SettingsSaved = True
+                    ' Only a confirmed dialog stores the settings and marks them as saved.
+                    AddInModule.SettingsSaved = AddInModule.ActiveCommandHandler.ApplyOptions()
                 Else
                     ' Otherwise the temp file is processed against the Visual Studio INI name.
                     Dim openIniCompileDefault = New XmlAttributeStore

@@ -373,7 +373,7 @@ Partial Friend Class PrintOptionsWindow
                 ' The dialog warns the user and stays open when the chosen folder does not exist.
                 .CheckPathExists = True
                 .FileName = ResourceLoader.GetString(6777)
-                If .ShowDialog() Then
+                If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     fichier = .FileName
                     ' The options are written only after a file name has been chosen.
                     AddInModule.ActiveCommandHandler.SaveOptions(ResourceLoader.GetString(58670), fichier)
