@@ -33,8 +33,8 @@ Public Class S1PrintPreviewControl
   Public Property ColorMode As Boolean
 
   ''' <summary>
-  ''' A S1PrintDocument set here becomes the PrintDocument and PreviewReady is raised; Nothing
-  ''' detaches the PrintDocument.
+  ''' The document is handed to the preview pane, which shows it. A S1PrintDocument set here
+  ''' becomes the PrintDocument and PreviewReady is raised; Nothing detaches the PrintDocument.
   ''' </summary>
   Public Property Document As Object
     Get
@@ -42,6 +42,7 @@ Public Class S1PrintPreviewControl
     End Get
     Set(value As Object)
       mDocument = value
+      mPreviewPane.Document = value
       If TypeOf value Is S1PrintDocument Then
         PrintDocument = CType(value, S1PrintDocument)
         RaiseEvent PreviewReady()
@@ -108,13 +109,20 @@ Public Class S1PrintPreviewControl
 
   ''' <summary>
   ''' Saves the PrintDocument to fileName. An empty fileName means ExportDirectory\ExportFileName;
-  ''' if that is not set either, or there is no document, nothing is saved.
+  ''' if that is not set either, the name is asked for. Without a document or a name nothing is
+  ''' saved.
   ''' </summary>
   Public Sub Save(fileName As String)
     If PrintDocument Is Nothing Then Return
     If String.IsNullOrEmpty(fileName) Then
-      If String.IsNullOrEmpty(ExportFileName) Then Return
-      fileName = Path.Combine(If(ExportDirectory, ""), ExportFileName)
+      If String.IsNullOrEmpty(ExportFileName) Then
+        Using dialog As New SaveFileDialog()
+          If dialog.ShowDialog() <> DialogResult.OK Then Return
+          fileName = dialog.FileName
+        End Using
+      Else
+        fileName = Path.Combine(If(ExportDirectory, ""), ExportFileName)
+      End If
     End If
     PrintDocument.Save(fileName)
   End Sub

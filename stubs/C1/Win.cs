@@ -14,13 +14,14 @@ namespace C1.Win.C1Preview
     {
     }
 
+    /// <summary>Numbered as the preview window reads a mode from its number.</summary>
     public enum ZoomModeEnum
     {
-        Custom,
-        ActualSize,
-        PageWidth,
-        WholePage,
-        TextWidth
+        ActualSize = 0,
+        PageWidth = 1,
+        TextWidth = 2,
+        WholePage = 3,
+        Custom = 4
     }
 
     public enum PageLayoutEnum
@@ -39,6 +40,9 @@ namespace C1.Win.C1Preview
         private bool mContinuous;
 
         public event PropertyChangedEventHandler PropertyChanged;
+
+        /// <summary>The document shown.</summary>
+        public object Document { get; set; }
 
         /// <summary>The pages shown; empty here, as nothing is rendered.</summary>
         public IList Pages { get { return mPages; } }

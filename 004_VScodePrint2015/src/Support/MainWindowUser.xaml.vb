@@ -28,8 +28,6 @@ Partial Friend Class SolutionExplorerWindow
     Private Root As String
     Private miErrors As Integer = 0
     Private mbSignToolFinished As Boolean = False
-    Private mbInitializing As Boolean
-    Private mbReady As Boolean
     Private mbTreeBuilt As Boolean = False
     Private mhtTriplets As New Hashtable
     Private moCodeProcessor As CodePrintSession
@@ -52,7 +50,6 @@ Partial Friend Class SolutionExplorerWindow
         ' The image list is filled before EnumerateSolution receives trwSolution.NodesImageList.
         InitializeImageList()
         m_SolutionHierarchy = New EnumerateSolution(AddInModule.HostApplication, trwSolution.NodesImageList, Root, False)
-        mbInitializing = False
         ConnectSolutionEvents()
         AddHandler m_SolutionHierarchy.Changed, AddressOf m_SolutionHierarchy_Changed
     End Sub
@@ -145,12 +142,6 @@ Partial Friend Class SolutionExplorerWindow
         Set(value As CodePrintSession)
             moCodeProcessor = value
         End Set
-    End Property
-
-    Friend ReadOnly Property isReady As Boolean
-        Get
-            Return mbReady
-        End Get
     End Property
 #End Region 'Window Move
 #Region "Event Handlers"
@@ -387,13 +378,7 @@ Partial Friend Class SolutionExplorerWindow
     ''' first time (and again once the solution changed or a refresh is asked for).
     ''' </summary>
     Friend Sub EnsureInitialized()
-        mbInitializing = True
-        Try
-            BuildSolutionExplorerTree()
-        Finally
-            mbInitializing = False
-        End Try
-        mbReady = True
+        BuildSolutionExplorerTree()
     End Sub
 
     ''' <summary>

@@ -609,11 +609,12 @@ Namespace VScodePrint2015
 
         Private Sub LoadSettingsManager()
             ' A minimized manager is only restored. Settings are reloaded and the window shown
-            ' only when it was not minimized.
+            ' only when it was not minimized; a loaded window reads the solution again only when it
+            ' changed.
             If m_printManager.WindowState = System.Windows.WindowState.Minimized Then
                 m_printManager.WindowState = System.Windows.WindowState.Normal
             Else
-                If m_printManager.IsLoaded Then
+                If m_printManager.IsLoaded AndAlso Not AddInModule.SolutionChanged Then
                 Else
                     m_printManager.EnsureInitialized()
                 End If
