@@ -52,7 +52,8 @@ Public Class S1RenderSourceCode
   Public Property LineNumber As Integer
 
   ''' <summary>
-  ''' The first line of each procedure: a divider goes before it and its lines are kept together.
+  ''' The first line of each procedure: a divider goes before it and its lines are kept together
+  ''' when they fit a page.
   ''' </summary>
   Public Property ProcedureStartLines As ICollection(Of Integer) = New List(Of Integer)
 
@@ -110,7 +111,7 @@ Public Class S1RenderSourceCode
   Private Function NewBlock(isProcedure As Boolean) As RenderArea
     Dim block As New RenderArea()
     If isProcedure Then
-      block.SplitVertBehavior = SplitBehaviorEnum.Never
+      block.SplitVertBehavior = SplitBehaviorEnum.SplitIfLarge
       If Divider = enDividerKind.PageBreak Then block.BreakBefore = BreakEnum.Page
       If Divider = enDividerKind.Line Then block.Style.Borders.Top = New LineDef(DividerThickness & "pt", DividerColor)
     End If

@@ -14,13 +14,12 @@ namespace C1.C1Preview
     public enum UnitTypeEnum
     {
         Point,
-        Millimeter,
+        Mm,
         Twips
     }
 
     public enum SplitBehaviorEnum
     {
-        Never,
         SplitIfNeeded,
         SplitIfLarge
     }
@@ -90,7 +89,7 @@ namespace C1.C1Preview
             switch (suffix)
             {
                 case "pt": return UnitTypeEnum.Point;
-                case "mm": return UnitTypeEnum.Millimeter;
+                case "mm": return UnitTypeEnum.Mm;
                 default: throw new FormatException("Unknown unit in \"" + text + "\".");
             }
         }
@@ -101,7 +100,7 @@ namespace C1.C1Preview
             switch (unitType)
             {
                 case UnitTypeEnum.Point: return 1.0;
-                case UnitTypeEnum.Millimeter: return 72.0 / 25.4;
+                case UnitTypeEnum.Mm: return 72.0 / 25.4;
                 case UnitTypeEnum.Twips: return 72.0 / 1440.0;
                 default: throw new ArgumentOutOfRangeException(nameof(unitType));
             }
@@ -242,8 +241,13 @@ namespace C1.C1Preview
         public string Text { get; }
     }
 
-    /// <summary>A piece of a paragraph's text with its own style.</summary>
-    public class ParagraphText
+    /// <summary>A piece of a paragraph with its own style.</summary>
+    public class ParagraphObject
+    {
+        public Style Style { get; protected set; }
+    }
+
+    public class ParagraphText : ParagraphObject
     {
         public ParagraphText(string text, Style style)
         {
@@ -252,13 +256,16 @@ namespace C1.C1Preview
         }
 
         public string Text { get; }
-        public Style Style { get; }
+    }
+
+    public class ParagraphObjectCollection : Collection<ParagraphObject>
+    {
     }
 
     /// <summary>Text made of pieces, each with its own style; saved as one line.</summary>
     public class RenderParagraph : RenderObject
     {
-        public Collection<ParagraphText> Content { get; } = new Collection<ParagraphText>();
+        public ParagraphObjectCollection Content { get; } = new ParagraphObjectCollection();
     }
 
     public class RenderArea : RenderObject
@@ -502,7 +509,7 @@ namespace C1.C1Preview
         }
     }
 
-    public class PageSettings
+    public class C1PageSettings
     {
         // A4 portrait in millimetres. Landscape does not swap the width.
         public Unit Width { get; } = "210mm";
@@ -516,16 +523,22 @@ namespace C1.C1Preview
 
     public class PageLayout
     {
-        public PageSettings PageSettings { get; } = new PageSettings();
+        public C1PageSettings PageSettings { get; } = new C1PageSettings();
         public RenderObject PageHeader { get; set; }
         public RenderObject PageFooter { get; set; }
+    }
+
+    /// <summary>The document's body: the render objects of the document, in order.</summary>
+    public class DocumentBody
+    {
+        public RenderObjectCollection Children { get; } = new RenderObjectCollection();
     }
 
     public class C1PrintDocument
     {
         public Style Style { get; } = new Style();
         public PageLayout PageLayout { get; } = new PageLayout();
-        public RenderObjectCollection Body { get; } = new RenderObjectCollection();
+        public DocumentBody Body { get; } = new DocumentBody();
 
         /// <summary>Does nothing: the renderer and printer output are not rebuilt in this stand-in.</summary>
         public void Print()
@@ -537,7 +550,7 @@ namespace C1.C1Preview
         public void Save(string fileName)
         {
             var sb = new StringBuilder();
-            foreach (RenderObject ro in Body)
+            foreach (RenderObject ro in Body.Children)
                 WriteText(sb, ro);
             File.WriteAllText(fileName, sb.ToString());
         }
@@ -550,8 +563,8 @@ namespace C1.C1Preview
             }
             else if (ro is RenderParagraph)
             {
-                foreach (ParagraphText pt in ((RenderParagraph)ro).Content)
-                    sb.Append(pt.Text);
+                foreach (ParagraphObject po in ((RenderParagraph)ro).Content)
+                    sb.Append(((ParagraphText)po).Text);
                 sb.AppendLine();
             }
             else if (ro is RenderTable)

@@ -12,7 +12,7 @@ Public Class S1RenderSourceCodeTests
   ''' </summary>
   Friend Shared Function Printed(code As S1RenderSourceCode) As String()
     Return code.Children.Cast(Of RenderArea).SelectMany(Function(b) b.Children.Cast(Of RenderParagraph)) _
-      .Select(Function(p) String.Concat(p.Content.Select(Function(t) t.Text))).ToArray()
+      .Select(Function(p) String.Concat(p.Content.Cast(Of ParagraphText).Select(Function(t) t.Text))).ToArray()
   End Function
 
   <Fact>
@@ -64,7 +64,7 @@ Public Class S1RenderSourceCodeTests
     code.RenderLines(Lines("a", "b", "c", "d"))
     Dim blocks = code.Children.Cast(Of RenderArea).ToArray()
     Assert.Equal({1, 2, 1}, blocks.Select(Function(b) b.Children.Count))
-    Assert.Equal({SplitBehaviorEnum.SplitIfNeeded, SplitBehaviorEnum.Never, SplitBehaviorEnum.Never}, blocks.Select(Function(b) b.SplitVertBehavior).ToArray())
+    Assert.Equal({SplitBehaviorEnum.SplitIfNeeded, SplitBehaviorEnum.SplitIfLarge, SplitBehaviorEnum.SplitIfLarge}, blocks.Select(Function(b) b.SplitVertBehavior).ToArray())
     Assert.Null(blocks(0).Style.Borders.Top)
     Assert.Equal({"2pt", "2pt"}, {blocks(1).Style.Borders.Top.Width.ToString(), blocks(2).Style.Borders.Top.Width.ToString()})
     Assert.Equal(Color.Blue, blocks(2).Style.Borders.Top.Color)

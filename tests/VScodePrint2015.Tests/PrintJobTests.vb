@@ -8,7 +8,7 @@ Public Class PrintJobTests
   Private Shared Function Build(parser As LineParser, code As S1RenderSourceCode, ParamArray source As String()) As S1PrintDocument
     Dim doc As New S1PrintDocument()
     code.RenderLines(source.Select(Function(l) parser.ParseLine(l)).ToList())
-    doc.Body.Add(code)
+    doc.Body.Children.Add(code)
     Return doc
   End Function
 
@@ -40,7 +40,7 @@ Public Class PrintJobTests
       code.KindFonts(enSpanKind.Keyword) = keyword
       Dim saved = SavedLines(Build(New SharpParser(), code, source))
       Assert.Equal({"using System;", "class C", "{", "    #region Helpers", "    /* note */ string S() => @""x"";", "}"}, saved)
-      Dim usingText = DirectCast(DirectCast(code.Children(0), RenderArea).Children(0), RenderParagraph).Content(0)
+      Dim usingText = DirectCast(DirectCast(DirectCast(code.Children(0), RenderArea).Children(0), RenderParagraph).Content(0), ParagraphText)
       Assert.Equal("using", usingText.Text)
       Assert.Equal(If(inColour, Color.Blue, Color.Black).ToArgb(), usingText.Style.TextColor.ToArgb())
     Next
@@ -58,7 +58,7 @@ Public Class PrintJobTests
     Assert.Equal({BreakEnum.None, BreakEnum.Page}, code.Children.Select(Function(b) b.BreakBefore).ToArray())
     ' The comment's second line is one piece in the comment's style.
     Dim first = DirectCast(code.Children(0), RenderArea).Children.Cast(Of RenderParagraph).ToArray()
-    Assert.Equal("   lines */", first(2).Content.Single().Text)
+    Assert.Equal("   lines */", DirectCast(first(2).Content.Single(), ParagraphText).Text)
     Assert.Same(first(1).Content.Single().Style, first(2).Content.Single().Style)
     Assert.Equal(7, SavedLines(doc).Length)
   End Sub

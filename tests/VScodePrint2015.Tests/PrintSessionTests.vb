@@ -33,7 +33,7 @@ Public Class PrintSessionTests
       Assert.Equal(layout = AddInModule.ZoomLevel.FitToPage, doc.FitToPage)
       Assert.Equal(layout = AddInModule.ZoomLevel.Preview, job.ToPreview())
       Dim margin As Double = If(layout = AddInModule.ZoomLevel.Borderless, 0, If(layout = AddInModule.ZoomLevel.Draft, 10, 25))
-      Assert.Equal(margin, doc.PageLayout.PageSettings.LeftMargin.ConvertUnit(UnitTypeEnum.Millimeter), 6)
+      Assert.Equal(margin, doc.PageLayout.PageSettings.LeftMargin.ConvertUnit(UnitTypeEnum.Mm), 6)
     Next
   End Sub
 
@@ -74,7 +74,7 @@ Public Class PrintSessionTests
     options.HeaderFooterOptions.oHeaderStringsIn.oRight.sText = "#1"
     Dim items As New SortedList From {{3, New AddInModule.OutlineItem With {.StartLine = 3, .EndLine = 4, .Kind = EnvDTE.vsCMElement.vsCMElementFunction}}}
     Dim doc = New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, items, {"class C {", "  // one", "  void F() {", "  }", "}"})
-    Dim code = DirectCast(doc.Body.Single(), S1RenderSourceCode)
+    Dim code = DirectCast(doc.Body.Children.Single(), S1RenderSourceCode)
     Assert.Equal({False, True}, code.Children.Select(Function(block) block.Style.Borders.Top IsNot Nothing).ToArray())
     Assert.Equal("#1", DirectCast(DirectCast(doc.PageLayout.PageHeader, RenderTable).Cells(0, 2).RenderObject, RenderText).Text)
     Dim file As String = IO.Path.GetTempFileName()
@@ -91,8 +91,8 @@ Public Class PrintSessionTests
       For Each custom In {False, True}
         If custom Then options.ResetCustomColors() Else options.ResetEditorFonts()
         options.PageSetup.Zoom = layout
-        Dim code = DirectCast(New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, Nothing, {"return ""s""; // c"}).Body.Single(), S1RenderSourceCode)
-        Dim texts = DirectCast(code.Children.Single(), RenderArea).Children.Cast(Of RenderParagraph).Single().Content
+        Dim code = DirectCast(New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, Nothing, {"return ""s""; // c"}).Body.Children.Single(), S1RenderSourceCode)
+        Dim texts = DirectCast(code.Children.Single(), RenderArea).Children.Cast(Of RenderParagraph).Single().Content.Cast(Of ParagraphText)
         Dim colourOf = Function(text As String) texts.First(Function(t) t.Text = text).Style.TextColor.ToArgb()
         Dim inColour As Boolean = layout = AddInModule.ZoomLevel.Color
         Assert.Equal({If(inColour, Color.Blue, Color.Black).ToArgb(), If(inColour, Color.Green, Color.Black).ToArgb(), If(inColour, Color.DarkRed, Color.Black).ToArgb()},

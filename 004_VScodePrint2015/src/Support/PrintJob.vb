@@ -169,7 +169,7 @@ Namespace Support
           render(fileName)
         End If
       Next
-      doc.Body.Add(code)
+      doc.Body.Children.Add(code)
       Return doc
     End Function
 
