@@ -14,7 +14,9 @@ namespace C1.C1Preview
     public enum UnitTypeEnum
     {
         Point,
+        Inch,
         Mm,
+        Cm,
         Twips
     }
 
@@ -68,6 +70,13 @@ namespace C1.C1Preview
             mUnits = ParseUnits(t.Substring(i).Trim().ToLowerInvariant(), text);
         }
 
+        public Unit(double value, UnitTypeEnum units)
+        {
+            mValue = value;
+            mUnits = units;
+            mText = value.ToString(CultureInfo.InvariantCulture) + units.ToString().ToLowerInvariant();
+        }
+
         public static implicit operator Unit(string s)
         {
             return new Unit(s);
@@ -94,13 +103,15 @@ namespace C1.C1Preview
             }
         }
 
-        // 25.4mm = 72pt = 1440 twips.
+        // 1in = 2.54cm = 25.4mm = 72pt = 1440 twips.
         private static double PointsPer(UnitTypeEnum unitType)
         {
             switch (unitType)
             {
                 case UnitTypeEnum.Point: return 1.0;
+                case UnitTypeEnum.Inch: return 72.0;
                 case UnitTypeEnum.Mm: return 72.0 / 25.4;
+                case UnitTypeEnum.Cm: return 72.0 / 2.54;
                 case UnitTypeEnum.Twips: return 72.0 / 1440.0;
                 default: throw new ArgumentOutOfRangeException(nameof(unitType));
             }

@@ -19,21 +19,29 @@ Public Class PrintSessionTests
   End Sub
 
   <Fact>
-  Public Sub TheLayoutSetsColourGreyOrientationMarginsDuplexFitAndPreview()
+  Public Sub TheOptionsSetPaperOrientationMarginsAndColourAndALayoutOverridesOnlyItsOwnPart()
     Dim options As New PrintSettings()
-    For Each layout As AddInModule.ZoomLevel In [Enum].GetValues(GetType(AddInModule.ZoomLevel))
-      options.PageSetup.Zoom = layout
-      Dim job As New PrintJob(options)
-      Dim code As New S1RenderSourceCode()
-      Dim doc = job.Build({}, code, Nothing)
-      Assert.Equal(layout = AddInModule.ZoomLevel.Color, code.OutputInColor)
-      Assert.Equal(layout = AddInModule.ZoomLevel.Grayscale, code.Grayscale)
-      Assert.Equal(layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.Landscape)
-      Assert.Equal(layout = AddInModule.ZoomLevel.Duplex, doc.Duplex)
-      Assert.Equal(layout = AddInModule.ZoomLevel.FitToPage, doc.FitToPage)
-      Assert.Equal(layout = AddInModule.ZoomLevel.Preview, job.ToPreview())
-      Dim margin As Double = If(layout = AddInModule.ZoomLevel.Borderless, 0, If(layout = AddInModule.ZoomLevel.Draft, 10, 25))
-      Assert.Equal(margin, doc.PageLayout.PageSettings.LeftMargin.ConvertUnit(UnitTypeEnum.Mm), 6)
+    options.PageSetup.PaperKind = Printing.PaperKind.Letter
+    options.PageSetup.Margins.Unit = ResourceLoader.kr(29552)
+    options.PageSetup.Margins.Left = 2
+    For Each chosen In {False, True}
+      options.PageSetup.Orientation = If(chosen, AddInModule.Orientation.Landscape, AddInModule.Orientation.Portrait)
+      options.FontOptions.OutputInColor = chosen
+      For Each layout As AddInModule.ZoomLevel In [Enum].GetValues(GetType(AddInModule.ZoomLevel))
+        options.PageSetup.Zoom = layout
+        Dim job As New PrintJob(options)
+        Dim code As New S1RenderSourceCode()
+        Dim doc = job.Build({}, code, Nothing)
+        Assert.Equal(layout = AddInModule.ZoomLevel.Color OrElse (chosen AndAlso layout <> AddInModule.ZoomLevel.Grayscale), code.OutputInColor)
+        Assert.Equal(layout = AddInModule.ZoomLevel.Grayscale, code.Grayscale)
+        Assert.Equal(chosen OrElse layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.Landscape)
+        Assert.Equal(Printing.PaperKind.Letter, doc.PageLayout.PageSettings.PaperKind)
+        Assert.Equal(layout = AddInModule.ZoomLevel.Duplex, doc.Duplex)
+        Assert.Equal(layout = AddInModule.ZoomLevel.FitToPage, doc.FitToPage)
+        Assert.Equal(layout = AddInModule.ZoomLevel.Preview, job.ToPreview())
+        Dim margin As Double = If(layout = AddInModule.ZoomLevel.Borderless, 0, If(layout = AddInModule.ZoomLevel.Draft, 10, 20))
+        Assert.Equal(margin, doc.PageLayout.PageSettings.LeftMargin.ConvertUnit(UnitTypeEnum.Mm), 6)
+      Next
     Next
   End Sub
 
@@ -90,6 +98,8 @@ Public Class PrintSessionTests
     For Each layout In {AddInModule.ZoomLevel.Color, AddInModule.ZoomLevel.Standard}
       For Each custom In {False, True}
         If custom Then options.ResetCustomColors() Else options.ResetEditorFonts()
+        ' The colour choice off: only the Color layout prints in colour.
+        options.FontOptions.OutputInColor = False
         options.PageSetup.Zoom = layout
         Dim code = DirectCast(New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, Nothing, {"return ""s""; // c"}).Body.Children.Single(), S1RenderSourceCode)
         Dim texts = DirectCast(code.Children.Single(), RenderArea).Children.Cast(Of RenderParagraph).Single().Content.Cast(Of ParagraphText)

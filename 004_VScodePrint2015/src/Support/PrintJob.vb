@@ -1,4 +1,5 @@
 Imports BelveNex.PrintPreview
+Imports C1.C1Preview
 
 Namespace Support
 
@@ -86,13 +87,16 @@ Namespace Support
     End Function
 
     ''' <summary>
-    ''' A document with the layout's page (landscape, margins: none when borderless, narrow for a
-    ''' draft), duplex and fit-to-page, and the header and footer texts of the options.
+    ''' A document with the paper, orientation and margins of the options, of which a layout
+    ''' overrides only its own part (Landscape the orientation, Borderless and Draft the margins),
+    ''' duplex and fit-to-page, and the header and footer texts of the options.
     ''' </summary>
     Friend Function NewDocument() As S1PrintDocument
       Dim doc As New S1PrintDocument()
-      Dim margin As String = If(Layout = AddInModule.ZoomLevel.Borderless, "0mm", If(Layout = AddInModule.ZoomLevel.Draft, "10mm", "25mm"))
-      doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.PaperKind, margin, margin, margin, margin)
+      With Options.PageSetup
+        doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape OrElse .Orientation = AddInModule.Orientation.Landscape, .PaperKind,
+                    Margin(.Margins.Left), Margin(.Margins.Top), Margin(.Margins.Right), Margin(.Margins.Bottom))
+      End With
       doc.Duplex = Layout = AddInModule.ZoomLevel.Duplex
       doc.FitToPage = Layout = AddInModule.ZoomLevel.FitToPage
       With Options.HeaderFooterOptions
@@ -103,12 +107,22 @@ Namespace Support
     End Function
 
     ''' <summary>
-    ''' Colour only in the Color layout, grey in the Grayscale layout; line numbers, collapsed
-    ''' outlines, the procedure divider, alternative line colours and the font items of the colour
-    ''' mode (each span kind under its display item) from the options.
+    ''' A margin of the options in their unit (centimetres or inches); none when borderless, narrow
+    ''' for a draft.
+    ''' </summary>
+    Private Function Margin(value As Decimal) As Unit
+      If Layout = AddInModule.ZoomLevel.Borderless Then Return "0mm"
+      If Layout = AddInModule.ZoomLevel.Draft Then Return "10mm"
+      Return New Unit(value, If(Options.PageSetup.Margins.Unit = ResourceLoader.kr(29552), UnitTypeEnum.Cm, UnitTypeEnum.Inch))
+    End Function
+
+    ''' <summary>
+    ''' Colour in the Color layout, grey in the Grayscale layout, else as the options' colour choice
+    ''' says; line numbers, collapsed outlines, the procedure divider, alternative line colours and
+    ''' the font items of the colour mode (each span kind under its display item) from the options.
     ''' </summary>
     Friend Sub Configure(code As S1RenderSourceCode)
-      code.OutputInColor = Layout = AddInModule.ZoomLevel.Color
+      code.OutputInColor = Layout = AddInModule.ZoomLevel.Color OrElse (Layout <> AddInModule.ZoomLevel.Grayscale AndAlso Options.FontOptions.OutputInColor)
       code.Grayscale = Layout = AddInModule.ZoomLevel.Grayscale
       code.OutputLineNumbers = Options.LineNumberOptions.OutputLineNumbers
       code.LineNumberInterval = Math.Max(1, CInt(Options.LineNumberOptions.Interval))
