@@ -27,6 +27,19 @@ Public Class S1PrintDocument
     PageLayout.PageFooter = ThreeColumns(left, center, right)
   End Sub
 
+  ''' <summary>
+  ''' Prints on the default printer: on both sides of the paper with Duplex, each page fitted to the
+  ''' paper's printable area with FitToPage.
+  ''' </summary>
+  Public Overloads Sub Print()
+    Dim settings As New System.Drawing.Printing.PrinterSettings()
+    If Duplex Then settings.Duplex = System.Drawing.Printing.Duplex.Vertical
+    Dim manager As New C1PrintManager()
+    manager.Document = Me
+    If FitToPage Then manager.PrintOptions.PageScaling = PageScalingEnum.FitToPrintableArea
+    manager.Print(settings)
+  End Sub
+
   Public Sub SetPage(landscape As Boolean, paper As System.Drawing.Printing.PaperKind, left As Unit, top As Unit, right As Unit, bottom As Unit)
     With PageLayout.PageSettings
       .Landscape = landscape

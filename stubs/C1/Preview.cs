@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
+using System.Drawing.Printing;
 using System.Globalization;
 using System.IO;
 using System.Text;
@@ -545,16 +546,42 @@ namespace C1.C1Preview
         public RenderObjectCollection Children { get; } = new RenderObjectCollection();
     }
 
+    public enum PageScalingEnum
+    {
+        ActualSize,
+        FitToPrintableArea
+    }
+
+    public class C1PrintOptions
+    {
+        public PageScalingEnum PageScaling { get; set; }
+    }
+
+    /// <summary>Prints a document with its print options on a printer's settings. Nothing is printed
+    /// here: Print keeps the settings and hands itself to the document's LastPrint.</summary>
+    public class C1PrintManager
+    {
+        public C1PrintDocument Document { get; set; }
+        public C1PrintOptions PrintOptions { get; } = new C1PrintOptions();
+
+        /// <summary>Stand-in only: the printer settings Print was given.</summary>
+        public PrinterSettings PrinterSettings { get; private set; }
+
+        public void Print(PrinterSettings printerSettings)
+        {
+            PrinterSettings = printerSettings;
+            Document.LastPrint = this;
+        }
+    }
+
     public class C1PrintDocument
     {
         public Style Style { get; } = new Style();
         public PageLayout PageLayout { get; } = new PageLayout();
         public DocumentBody Body { get; } = new DocumentBody();
 
-        /// <summary>Does nothing: the renderer and printer output are not rebuilt in this stand-in.</summary>
-        public void Print()
-        {
-        }
+        /// <summary>Stand-in only: the print manager that last printed the document.</summary>
+        public C1PrintManager LastPrint { get; internal set; }
 
         /// <summary>Writes the document's plain text: each RenderText's text on a line, each
         /// paragraph's pieces on one line, and each table row by row with cells separated by tabs.</summary>

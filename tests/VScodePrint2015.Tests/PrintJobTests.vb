@@ -62,4 +62,16 @@ Public Class PrintJobTests
     Assert.Same(first(1).Content.Single().Style, first(2).Content.Single().Style)
     Assert.Equal(7, SavedLines(doc).Length)
   End Sub
+
+  <Fact>
+  Public Sub DuplexAndFitToPageReachWhatIsPrinted()
+    Dim options As New PrintSettings()
+    For Each layout In {AddInModule.ZoomLevel.Duplex, AddInModule.ZoomLevel.FitToPage, AddInModule.ZoomLevel.Standard}
+      options.PageSetup.Zoom = layout
+      Dim doc = New PrintJob(options).Build({}, New S1RenderSourceCode(), Nothing)
+      doc.Print()
+      Assert.Equal(layout = AddInModule.ZoomLevel.Duplex, doc.LastPrint.PrinterSettings.Duplex = Printing.Duplex.Vertical)
+      Assert.Equal(layout = AddInModule.ZoomLevel.FitToPage, doc.LastPrint.PrintOptions.PageScaling = PageScalingEnum.FitToPrintableArea)
+    Next
+  End Sub
 End Class
