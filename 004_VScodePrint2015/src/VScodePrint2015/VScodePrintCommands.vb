@@ -276,9 +276,6 @@ Namespace VScodePrint2015
                 AddInModule.CurrentLine = AddInModule.PageCount
                 AddInModule.ActiveCommandHandler.Restart()
 
-                ' Ids without a case here (DuplexAll, DuplexSelected, PreviewAll, PreviewSelected)
-                ' leave kind at its default 0, which is CommandKind.Selected, and leave layout at
-                ' Custom.
                 Select Case cmdId
                     Case BorderlessCurrent
                         kind = CommandKind.Current
@@ -337,8 +334,20 @@ Namespace VScodePrint2015
                     Case DuplexCurrent
                         kind = CommandKind.Current
                         layout = PrintLayout.Duplex
+                    Case DuplexAll
+                        kind = CommandKind.All
+                        layout = PrintLayout.Duplex
+                    Case DuplexSelected
+                        kind = CommandKind.Selected
+                        layout = PrintLayout.Duplex
                     Case PreviewCurrent
                         kind = CommandKind.Current
+                        layout = PrintLayout.Preview
+                    Case PreviewAll
+                        kind = CommandKind.All
+                        layout = PrintLayout.Preview
+                    Case PreviewSelected
+                        kind = CommandKind.Selected
                         layout = PrintLayout.Preview
                     Case FitToPageCurrent
                         kind = CommandKind.Current
