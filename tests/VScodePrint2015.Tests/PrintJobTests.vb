@@ -1,8 +1,10 @@
 Imports Xunit
 
 ''' <summary>
-''' Documents built from a sample's lines through its language's parser.
+''' Documents built from a sample's lines through its language's parser, and the print jobs' files
+''' from a solution of the host stand-in.
 ''' </summary>
+<Collection("AddInModule.ExtensionsHelper")>
 Public Class PrintJobTests
 
   Private Shared Function Build(parser As LineParser, code As S1RenderSourceCode, ParamArray source As String()) As S1PrintDocument
@@ -61,6 +63,47 @@ Public Class PrintJobTests
     Assert.Equal("   lines */", DirectCast(first(2).Content.Single(), ParagraphText).Text)
     Assert.Same(first(1).Content.Single().Style, first(2).Content.Single().Style)
     Assert.Equal(7, SavedLines(doc).Length)
+  End Sub
+
+  ''' <summary>
+  ''' A folder of files (each name followed by its text) that the host stand-in takes as a solution.
+  ''' </summary>
+  Private Shared Function NewSolution(ParamArray files As String()) As String
+    Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+    For i As Integer = 0 To files.Length - 1 Step 2
+      Dim path As String = IO.Path.Combine(folder, files(i))
+      IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
+      IO.File.WriteAllText(path, files(i + 1))
+    Next
+    Return folder
+  End Function
+
+  ''' <summary>
+  ''' Runs test with the .VB and .CS files known as Visual Basic and C#.
+  ''' </summary>
+  Friend Shared Sub WithVbAndCs(test As Action)
+    AddInModule.ExtensionsHelper = New VScodePrint2015.clsFleExtensions()
+    Try
+      AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.StageKind.VisualBasic)
+      AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.StageKind.CSharp)
+      test()
+    Finally
+      AddInModule.ExtensionsHelper = Nothing
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub TheSolutionWalkCollectsTheNestedCodeFilesAndPrintsThem()
+    Dim folder = NewSolution("App/App.vbproj", "", "App/Module1.vb", "Module M" & vbLf, "App/readme.txt", "read me", "App/Forms/Form1.vb", "Class F" & vbLf,
+                             "App/Lib/Lib.csproj", "", "App/Lib/C.cs", "class C { }")
+    Dim files As New Dictionary(Of String, EnvDTE.ProjectItem)
+    PrintJob.AddFiles(New VisualStudio.Host.HostServiceProvider(folder).Dte.Solution, files)
+    WithVbAndCs(Sub()
+                  PrintJob.KeepCodeFiles(files)
+                  Assert.Equal({"Module1.vb", "Form1.vb", "C.cs"}, files.Keys.Select(AddressOf IO.Path.GetFileName))
+                  Assert.Equal({"Module M", "Class F", "class C { }"}, SavedLines(New PrintJob(New PrintSettings()).Build(files.Keys, New S1RenderSourceCode(), Nothing)))
+                End Sub)
+    IO.Directory.Delete(folder, True)
   End Sub
 
   <Fact>

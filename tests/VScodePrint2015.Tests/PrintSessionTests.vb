@@ -4,6 +4,7 @@ Imports Xunit
 ''' The print jobs' rules (which files go in, what the layout sets) and the jobs that run here: a
 ''' file list exported and the options window's sample.
 ''' </summary>
+<Collection("AddInModule.ExtensionsHelper")>
 Public Class PrintSessionTests
 
   <Fact>
@@ -59,17 +60,10 @@ Public Class PrintSessionTests
     options.LineNumberOptions.Interval = 1
     options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProjectItem
     options.ExcludeFilesAndFolders = "*.txt"
-    AddInModule.ExtensionsHelper = New VScodePrint2015.clsFleExtensions()
-    Try
-      AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.StageKind.VisualBasic)
-      AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.StageKind.CSharp)
-      Dim export As String = IO.Path.Combine(folder, "export.txt")
-      Call New PrintJob(options).Build(files, New S1RenderSourceCode(), Nothing).Save(export)
-      Assert.Equal({"    1 Module M ", "    2 End Module", "    1 ", "    2 class C { }", "    3  int y;"}, IO.File.ReadAllLines(export))
-    Finally
-      AddInModule.ExtensionsHelper = Nothing
-      IO.Directory.Delete(folder, True)
-    End Try
+    Dim export As String = IO.Path.Combine(folder, "export.txt")
+    PrintJobTests.WithVbAndCs(Sub() Call New PrintJob(options).Build(files, New S1RenderSourceCode(), Nothing).Save(export))
+    Assert.Equal({"    1 Module M ", "    2 End Module", "    1 ", "    2 class C { }", "    3  int y;"}, IO.File.ReadAllLines(export))
+    IO.Directory.Delete(folder, True)
   End Sub
 
   <Fact>

@@ -12,8 +12,8 @@ Namespace Support
 
         ''' <summary>
         ''' The print commands: Normal prints the active document, High every code file of the
-        ''' solution, Low the items selected in Solution Explorer. The Preview layout shows the
-        ''' document in the preview window; the other layouts print it.
+        ''' solution, Low the code files of the items selected in Solution Explorer (the solution's
+        ''' node stands for the whole solution).
         ''' </summary>
         Friend Sub PrintCodeToPrinter(ByVal quality As AddInModule.PrintQuality, ByVal window As SolutionExplorerWindow)
             m_jobItems.Clear()
@@ -22,15 +22,23 @@ Namespace Support
                     Dim doc As EnvDTE.Document = AddInModule.HostApplication.ActiveDocument
                     If doc IsNot Nothing Then m_jobItems(doc.FullName) = doc.ProjectItem
                 Case AddInModule.PrintQuality.High
-                    AddFiles(AddInModule.HostApplication.Solution)
-                    For Each fileName As String In m_jobItems.Keys.ToArray()
-                        If PrintJob.ParserFor(PrintJob.KindOf(fileName), IO.Path.GetExtension(fileName)) Is Nothing Then m_jobItems.Remove(fileName)
-                    Next
+                    PrintJob.AddFiles(AddInModule.HostApplication.Solution, m_jobItems)
                 Case AddInModule.PrintQuality.Low
                     For Each selected As EnvDTE.SelectedItem In AddInModule.HostApplication.SelectedItems
-                        AddFiles(If(selected.ProjectItem, CObj(selected.Project)))
+                        PrintJob.AddFiles(If(selected.ProjectItem, If(CObj(selected.Project), AddInModule.HostApplication.Solution)), m_jobItems)
                     Next
             End Select
+            PrintFiles(m_jobItems, quality <> AddInModule.PrintQuality.Normal, window)
+        End Sub
+
+        ''' <summary>
+        ''' Prints the files, only those that have a parser when codeOnly; the Range commands hand
+        ''' in the files of SmartFormatter's walk of the solution. The Preview layout shows the
+        ''' document in the preview window; the other layouts print it.
+        ''' </summary>
+        Friend Sub PrintFiles(ByVal files As Dictionary(Of String, EnvDTE.ProjectItem), ByVal codeOnly As Boolean, ByVal window As SolutionExplorerWindow)
+            m_jobItems = files
+            If codeOnly Then PrintJob.KeepCodeFiles(files)
             Dim document As S1PrintDocument = BuildDocument(window)
             If m_job.ToPreview() Then
                 ShowPreview(document)
@@ -45,7 +53,7 @@ Namespace Support
         Friend Sub Execute(ByVal quality As AddInModule.PrintQuality, ByVal window As SolutionExplorerWindow)
             m_jobItems.Clear()
             For Each item As Object In window.CheckedItems()
-                AddFiles(item)
+                PrintJob.AddFiles(item, m_jobItems)
             Next
             Dim document As S1PrintDocument = BuildDocument(window)
             Select Case quality
@@ -67,32 +75,6 @@ Namespace Support
         Friend Function jp(ByVal language As ParseContext.ContextStyle, ByVal items As SortedList, ByVal lines As Microsoft.VisualBasic.Collection) As S1PrintDocument
             Return New PrintJob(AddInModule.PrintSettings).Sample(language, items, lines.Cast(Of Object).Select(Function(line) CStr(line)))
         End Function
-
-        ''' <summary>
-        ''' Adds the physical files below a solution, project, project item or code element.
-        ''' </summary>
-        Private Sub AddFiles(ByVal item As Object)
-            If TypeOf item Is EnvDTE.Solution Then
-                For Each project As EnvDTE.Project In CType(item, EnvDTE.Solution).Projects
-                    AddFiles(project)
-                Next
-            ElseIf TypeOf item Is EnvDTE.Project AndAlso CType(item, EnvDTE.Project).ProjectItems IsNot Nothing Then
-                For Each child As EnvDTE.ProjectItem In CType(item, EnvDTE.Project).ProjectItems
-                    AddFiles(child)
-                Next
-            ElseIf TypeOf item Is EnvDTE.ProjectItem Then
-                Dim projectItem As EnvDTE.ProjectItem = CType(item, EnvDTE.ProjectItem)
-                If projectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then m_jobItems(projectItem.FileNames(1)) = projectItem
-                If projectItem.SubProject IsNot Nothing Then AddFiles(projectItem.SubProject)
-                If projectItem.ProjectItems IsNot Nothing Then
-                    For Each child As EnvDTE.ProjectItem In projectItem.ProjectItems
-                        AddFiles(child)
-                    Next
-                End If
-            ElseIf TypeOf item Is EnvDTE.CodeElement Then
-                AddFiles(CType(item, EnvDTE.CodeElement).ProjectItem)
-            End If
-        End Sub
 
         ''' <summary>
         ''' The document of the job's files, each rendered by the renderer of its language, while

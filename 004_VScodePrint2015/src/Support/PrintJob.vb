@@ -87,6 +87,42 @@ Namespace Support
     End Function
 
     ''' <summary>
+    ''' Adds to files the physical files below a solution, project, project item or code element,
+    ''' each with its project item.
+    ''' </summary>
+    Friend Shared Sub AddFiles(item As Object, files As IDictionary(Of String, EnvDTE.ProjectItem))
+      If TypeOf item Is EnvDTE.Solution Then
+        For Each project As EnvDTE.Project In CType(item, EnvDTE.Solution).Projects
+          AddFiles(project, files)
+        Next
+      ElseIf TypeOf item Is EnvDTE.Project AndAlso CType(item, EnvDTE.Project).ProjectItems IsNot Nothing Then
+        For Each child As EnvDTE.ProjectItem In CType(item, EnvDTE.Project).ProjectItems
+          AddFiles(child, files)
+        Next
+      ElseIf TypeOf item Is EnvDTE.ProjectItem Then
+        Dim projectItem As EnvDTE.ProjectItem = CType(item, EnvDTE.ProjectItem)
+        If projectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then files(projectItem.FileNames(1)) = projectItem
+        If projectItem.SubProject IsNot Nothing Then AddFiles(projectItem.SubProject, files)
+        If projectItem.ProjectItems IsNot Nothing Then
+          For Each child As EnvDTE.ProjectItem In projectItem.ProjectItems
+            AddFiles(child, files)
+          Next
+        End If
+      ElseIf TypeOf item Is EnvDTE.CodeElement Then
+        AddFiles(CType(item, EnvDTE.CodeElement).ProjectItem, files)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Leaves out the files that have no parser: a walk of the solution prints code files only.
+    ''' </summary>
+    Friend Shared Sub KeepCodeFiles(files As IDictionary(Of String, EnvDTE.ProjectItem))
+      For Each fileName As String In files.Keys.ToArray()
+        If ParserFor(KindOf(fileName), IO.Path.GetExtension(fileName)) Is Nothing Then files.Remove(fileName)
+      Next
+    End Sub
+
+    ''' <summary>
     ''' A document with the paper, orientation and margins of the options, of which a layout
     ''' overrides only its own part (Landscape the orientation, Borderless and Draft the margins),
     ''' duplex and fit-to-page, and the header and footer texts of the options.

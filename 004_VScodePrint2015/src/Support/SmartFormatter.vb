@@ -8,7 +8,7 @@ Namespace Support
         ''' <summary>
         ''' Both lists and the builder start empty, and m_ln and m_nextLevel start at zero.
         ''' </summary>
-        Private m_sl As List(Of String) = New List(Of String)()
+        Private m_sl As New Dictionary(Of String, EnvDTE.ProjectItem)(StringComparer.OrdinalIgnoreCase)
 
         Private m_SQLCode As Text.StringBuilder = New Text.StringBuilder()
 
@@ -21,11 +21,13 @@ Namespace Support
         Private m_tokens As List(Of String) = New List(Of String)()
 
         ''' <summary>
-        ''' Reads the file names of the solution's projects into m_sl, project after project, while
-        ''' the progress window shows the solution's and the current project's progress; Abort
-        ''' there stops after the item in hand. m_ln counts the projects, m_nextLevel the items.
+        ''' Reads the files of the solution's projects, with their project items, into m_sl, project
+        ''' after project and item after item (with the folders and projects below it), while the
+        ''' progress window shows the solution's and the current project's progress; Abort there
+        ''' stops after the item in hand. m_ln counts the projects, m_nextLevel the items. Returns
+        ''' m_sl, the files a Range command prints.
         ''' </summary>
-        Friend Sub InitPrjSettings()
+        Friend Function InitPrjSettings() As Dictionary(Of String, EnvDTE.ProjectItem)
             Dim aborted As Boolean = False
             Dim solution As EnvDTE.Solution = AddInModule.HostApplication.Solution
             m_sl.Clear()
@@ -39,16 +41,16 @@ Namespace Support
                     m_ProgressWindow.UpdateSolutionProgress(solution.FullName, m_ln, solution.Projects.Count)
                     If project.ProjectItems Is Nothing Then Continue For
                     For m_nextLevel = 1 To project.ProjectItems.Count
-                        Dim item As EnvDTE.ProjectItem = project.ProjectItems.Item(m_nextLevel)
-                        If item.FileCount > 0 Then m_sl.Add(item.FileNames(1))
+                        PrintJob.AddFiles(project.ProjectItems.Item(m_nextLevel), m_sl)
                         m_ProgressWindow.UpdateProjectProgress(project.Name, m_nextLevel, project.ProjectItems.Count)
-                        If aborted Then Return
+                        If aborted Then Return m_sl
                     Next
                 Next
             Finally
                 m_ProgressWindow.Close()
             End Try
-        End Sub
+            Return m_sl
+        End Function
     End Class 'SmartFormatter
 
 End Namespace

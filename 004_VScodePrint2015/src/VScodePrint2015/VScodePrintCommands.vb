@@ -424,7 +424,8 @@ Namespace VScodePrint2015
                         sMsg = ResourceLoader.GetString(36099)
                         If m_isRegistered Then
                             Dim SCV As New SmartFormatter
-                            SCV.InitPrjSettings()
+                            m_printManager.EnsureInitialized()
+                            m_printSession.PrintFiles(SCV.InitPrjSettings(), True, m_printManager)
 
                         Else
                             Dim ci = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
