@@ -107,6 +107,16 @@ Public Class PrintJobTests
   End Sub
 
   <Fact>
+  Public Sub AFileOpenInTheEditorGivesTheLinesOfTheSavedFile()
+    Dim folder = NewSolution("App.vbproj", "", "Module1.vb", "Module M" & vbCrLf & "End Module" & vbCrLf)
+    Dim file As String = IO.Path.Combine(folder, "Module1.vb")
+    Dim item As EnvDTE.ProjectItem = New VisualStudio.Host.HostServiceProvider(folder, file).Dte.ActiveDocument.ProjectItem
+    Assert.True(AddInModule.fnProjectItemIsAnOpenDoc(item))
+    Assert.Equal(IO.File.ReadAllLines(file), PrintJob.LinesOf(file, item))
+    IO.Directory.Delete(folder, True)
+  End Sub
+
+  <Fact>
   Public Sub DuplexAndFitToPageReachWhatIsPrinted()
     Dim options As New PrintSettings()
     For Each layout In {AddInModule.ZoomLevel.Duplex, AddInModule.ZoomLevel.FitToPage, AddInModule.ZoomLevel.Standard}

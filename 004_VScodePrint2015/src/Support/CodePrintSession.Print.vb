@@ -106,22 +106,17 @@ Namespace Support
         ''' </summary>
         Private Sub RenderItem(ByVal fileName As String, ByVal window As SolutionExplorerWindow)
             Dim item As EnvDTE.ProjectItem = m_jobItems(fileName)
-            Dim lines As String() = Nothing
             Dim members As SortedList = Nothing
             Dim outlines As SortedList = Nothing
             If AddInModule.fnProjectItemIsAnOpenDoc(item) AndAlso item.Document IsNot Nothing Then
-                Dim text As EnvDTE.TextDocument = CType(item.Document.Object("TextDocument"), EnvDTE.TextDocument)
-                lines = text.StartPoint.CreateEditPoint().GetText(text.EndPoint).Split({vbCrLf, vbLf}, StringSplitOptions.None)
                 outlines = New BelveNex.Outlines.Outlines().GetCollapsedRegions(fileName, AddInModule.HostApplication)
                 If CodeItems IsNot Nothing AndAlso item.FileCodeModel IsNot Nothing Then
                     AddInModule.ActiveProjectItem = item
                     CodeItems.ScanProjectItem(item, window)
                     members = CodeItems.Items
                 End If
-            Else
-                lines = IO.File.ReadAllLines(fileName)
             End If
-            RendererFor(PrintJob.KindOf(fileName), IO.Path.GetExtension(fileName)).Render(m_job, lines, members, outlines)
+            RendererFor(PrintJob.KindOf(fileName), IO.Path.GetExtension(fileName)).Render(m_job, PrintJob.LinesOf(fileName, item), members, outlines)
         End Sub
 
         ''' <summary>

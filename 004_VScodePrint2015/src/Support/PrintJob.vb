@@ -123,6 +123,24 @@ Namespace Support
     End Sub
 
     ''' <summary>
+    ''' A file's lines: its text in the editor when it is open there, else on disk; both split as
+    ''' File.ReadAllLines splits, so a last line break gives no further line.
+    ''' </summary>
+    Friend Shared Function LinesOf(fileName As String, item As EnvDTE.ProjectItem) As String()
+      If Not AddInModule.fnProjectItemIsAnOpenDoc(item) OrElse item.Document Is Nothing Then Return IO.File.ReadAllLines(fileName)
+      Dim text As EnvDTE.TextDocument = CType(item.Document.Object("TextDocument"), EnvDTE.TextDocument)
+      Dim lines As New List(Of String)
+      Using reader As New IO.StringReader(text.StartPoint.CreateEditPoint().GetText(text.EndPoint))
+        Dim line As String = reader.ReadLine()
+        Do While line IsNot Nothing
+          lines.Add(line)
+          line = reader.ReadLine()
+        Loop
+      End Using
+      Return lines.ToArray()
+    End Function
+
+    ''' <summary>
     ''' A document with the paper, orientation and margins of the options, of which a layout
     ''' overrides only its own part (Landscape the orientation, Borderless and Draft the margins),
     ''' duplex and fit-to-page, and the header and footer texts of the options.
