@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
+using System.Drawing.Printing;
 using System.Globalization;
 using System.IO;
 using System.Text;
@@ -14,13 +15,14 @@ namespace C1.C1Preview
     public enum UnitTypeEnum
     {
         Point,
-        Millimeter,
+        Inch,
+        Mm,
+        Cm,
         Twips
     }
 
     public enum SplitBehaviorEnum
     {
-        Never,
         SplitIfNeeded,
         SplitIfLarge
     }
@@ -69,6 +71,13 @@ namespace C1.C1Preview
             mUnits = ParseUnits(t.Substring(i).Trim().ToLowerInvariant(), text);
         }
 
+        public Unit(double value, UnitTypeEnum units)
+        {
+            mValue = value;
+            mUnits = units;
+            mText = value.ToString(CultureInfo.InvariantCulture) + units.ToString().ToLowerInvariant();
+        }
+
         public static implicit operator Unit(string s)
         {
             return new Unit(s);
@@ -90,18 +99,20 @@ namespace C1.C1Preview
             switch (suffix)
             {
                 case "pt": return UnitTypeEnum.Point;
-                case "mm": return UnitTypeEnum.Millimeter;
+                case "mm": return UnitTypeEnum.Mm;
                 default: throw new FormatException("Unknown unit in \"" + text + "\".");
             }
         }
 
-        // 25.4mm = 72pt = 1440 twips.
+        // 1in = 2.54cm = 25.4mm = 72pt = 1440 twips.
         private static double PointsPer(UnitTypeEnum unitType)
         {
             switch (unitType)
             {
                 case UnitTypeEnum.Point: return 1.0;
-                case UnitTypeEnum.Millimeter: return 72.0 / 25.4;
+                case UnitTypeEnum.Inch: return 72.0;
+                case UnitTypeEnum.Mm: return 72.0 / 25.4;
+                case UnitTypeEnum.Cm: return 72.0 / 2.54;
                 case UnitTypeEnum.Twips: return 72.0 / 1440.0;
                 default: throw new ArgumentOutOfRangeException(nameof(unitType));
             }
@@ -242,8 +253,13 @@ namespace C1.C1Preview
         public string Text { get; }
     }
 
-    /// <summary>A piece of a paragraph's text with its own style.</summary>
-    public class ParagraphText
+    /// <summary>A piece of a paragraph with its own style.</summary>
+    public class ParagraphObject
+    {
+        public Style Style { get; protected set; }
+    }
+
+    public class ParagraphText : ParagraphObject
     {
         public ParagraphText(string text, Style style)
         {
@@ -252,13 +268,16 @@ namespace C1.C1Preview
         }
 
         public string Text { get; }
-        public Style Style { get; }
+    }
+
+    public class ParagraphObjectCollection : Collection<ParagraphObject>
+    {
     }
 
     /// <summary>Text made of pieces, each with its own style; saved as one line.</summary>
     public class RenderParagraph : RenderObject
     {
-        public Collection<ParagraphText> Content { get; } = new Collection<ParagraphText>();
+        public ParagraphObjectCollection Content { get; } = new ParagraphObjectCollection();
     }
 
     public class RenderArea : RenderObject
@@ -502,7 +521,7 @@ namespace C1.C1Preview
         }
     }
 
-    public class PageSettings
+    public class C1PageSettings
     {
         // A4 portrait in millimetres. Landscape does not swap the width.
         public Unit Width { get; } = "210mm";
@@ -516,28 +535,60 @@ namespace C1.C1Preview
 
     public class PageLayout
     {
-        public PageSettings PageSettings { get; } = new PageSettings();
+        public C1PageSettings PageSettings { get; } = new C1PageSettings();
         public RenderObject PageHeader { get; set; }
         public RenderObject PageFooter { get; set; }
+    }
+
+    /// <summary>The document's body: the render objects of the document, in order.</summary>
+    public class DocumentBody
+    {
+        public RenderObjectCollection Children { get; } = new RenderObjectCollection();
+    }
+
+    public enum PageScalingEnum
+    {
+        ActualSize,
+        FitToPrintableArea
+    }
+
+    public class C1PrintOptions
+    {
+        public PageScalingEnum PageScaling { get; set; }
+    }
+
+    /// <summary>Prints a document with its print options on a printer's settings. Nothing is printed
+    /// here: Print keeps the settings and hands itself to the document's LastPrint.</summary>
+    public class C1PrintManager
+    {
+        public C1PrintDocument Document { get; set; }
+        public C1PrintOptions PrintOptions { get; } = new C1PrintOptions();
+
+        /// <summary>Stand-in only: the printer settings Print was given.</summary>
+        public PrinterSettings PrinterSettings { get; private set; }
+
+        public void Print(PrinterSettings printerSettings)
+        {
+            PrinterSettings = printerSettings;
+            Document.LastPrint = this;
+        }
     }
 
     public class C1PrintDocument
     {
         public Style Style { get; } = new Style();
         public PageLayout PageLayout { get; } = new PageLayout();
-        public RenderObjectCollection Body { get; } = new RenderObjectCollection();
+        public DocumentBody Body { get; } = new DocumentBody();
 
-        /// <summary>Does nothing: the renderer and printer output are not rebuilt in this stand-in.</summary>
-        public void Print()
-        {
-        }
+        /// <summary>Stand-in only: the print manager that last printed the document.</summary>
+        public C1PrintManager LastPrint { get; internal set; }
 
         /// <summary>Writes the document's plain text: each RenderText's text on a line, each
         /// paragraph's pieces on one line, and each table row by row with cells separated by tabs.</summary>
         public void Save(string fileName)
         {
             var sb = new StringBuilder();
-            foreach (RenderObject ro in Body)
+            foreach (RenderObject ro in Body.Children)
                 WriteText(sb, ro);
             File.WriteAllText(fileName, sb.ToString());
         }
@@ -550,8 +601,8 @@ namespace C1.C1Preview
             }
             else if (ro is RenderParagraph)
             {
-                foreach (ParagraphText pt in ((RenderParagraph)ro).Content)
-                    sb.Append(pt.Text);
+                foreach (ParagraphObject po in ((RenderParagraph)ro).Content)
+                    sb.Append(((ParagraphText)po).Text);
                 sb.AppendLine();
             }
             else if (ro is RenderTable)

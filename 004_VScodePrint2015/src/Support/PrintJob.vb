@@ -1,4 +1,5 @@
 Imports BelveNex.PrintPreview
+Imports C1.C1Preview
 
 Namespace Support
 
@@ -86,13 +87,70 @@ Namespace Support
     End Function
 
     ''' <summary>
-    ''' A document with the layout's page (landscape, margins: none when borderless, narrow for a
-    ''' draft), duplex and fit-to-page, and the header and footer texts of the options.
+    ''' Adds to files the physical files below a solution, project, project item or code element,
+    ''' each with its project item.
+    ''' </summary>
+    Friend Shared Sub AddFiles(item As Object, files As IDictionary(Of String, EnvDTE.ProjectItem))
+      If TypeOf item Is EnvDTE.Solution Then
+        For Each project As EnvDTE.Project In CType(item, EnvDTE.Solution).Projects
+          AddFiles(project, files)
+        Next
+      ElseIf TypeOf item Is EnvDTE.Project AndAlso CType(item, EnvDTE.Project).ProjectItems IsNot Nothing Then
+        For Each child As EnvDTE.ProjectItem In CType(item, EnvDTE.Project).ProjectItems
+          AddFiles(child, files)
+        Next
+      ElseIf TypeOf item Is EnvDTE.ProjectItem Then
+        Dim projectItem As EnvDTE.ProjectItem = CType(item, EnvDTE.ProjectItem)
+        If projectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then files(projectItem.FileNames(1)) = projectItem
+        If projectItem.SubProject IsNot Nothing Then AddFiles(projectItem.SubProject, files)
+        If projectItem.ProjectItems IsNot Nothing Then
+          For Each child As EnvDTE.ProjectItem In projectItem.ProjectItems
+            AddFiles(child, files)
+          Next
+        End If
+      ElseIf TypeOf item Is EnvDTE.CodeElement Then
+        AddFiles(CType(item, EnvDTE.CodeElement).ProjectItem, files)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Leaves out the files that have no parser: a walk of the solution prints code files only.
+    ''' </summary>
+    Friend Shared Sub KeepCodeFiles(files As IDictionary(Of String, EnvDTE.ProjectItem))
+      For Each fileName As String In files.Keys.ToArray()
+        If ParserFor(KindOf(fileName), IO.Path.GetExtension(fileName)) Is Nothing Then files.Remove(fileName)
+      Next
+    End Sub
+
+    ''' <summary>
+    ''' A file's lines: its text in the editor when it is open there, else on disk; both split as
+    ''' File.ReadAllLines splits, so a last line break gives no further line.
+    ''' </summary>
+    Friend Shared Function LinesOf(fileName As String, item As EnvDTE.ProjectItem) As String()
+      If Not AddInModule.fnProjectItemIsAnOpenDoc(item) OrElse item.Document Is Nothing Then Return IO.File.ReadAllLines(fileName)
+      Dim text As EnvDTE.TextDocument = CType(item.Document.Object("TextDocument"), EnvDTE.TextDocument)
+      Dim lines As New List(Of String)
+      Using reader As New IO.StringReader(text.StartPoint.CreateEditPoint().GetText(text.EndPoint))
+        Dim line As String = reader.ReadLine()
+        Do While line IsNot Nothing
+          lines.Add(line)
+          line = reader.ReadLine()
+        Loop
+      End Using
+      Return lines.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A document with the paper, orientation and margins of the options, of which a layout
+    ''' overrides only its own part (Landscape the orientation, Borderless and Draft the margins),
+    ''' duplex and fit-to-page, and the header and footer texts of the options.
     ''' </summary>
     Friend Function NewDocument() As S1PrintDocument
       Dim doc As New S1PrintDocument()
-      Dim margin As String = If(Layout = AddInModule.ZoomLevel.Borderless, "0mm", If(Layout = AddInModule.ZoomLevel.Draft, "10mm", "25mm"))
-      doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape, doc.PageLayout.PageSettings.PaperKind, margin, margin, margin, margin)
+      With Options.PageSetup
+        doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape OrElse .Orientation = AddInModule.Orientation.Landscape, .PaperKind,
+                    Margin(.Margins.Left), Margin(.Margins.Top), Margin(.Margins.Right), Margin(.Margins.Bottom))
+      End With
       doc.Duplex = Layout = AddInModule.ZoomLevel.Duplex
       doc.FitToPage = Layout = AddInModule.ZoomLevel.FitToPage
       With Options.HeaderFooterOptions
@@ -103,12 +161,22 @@ Namespace Support
     End Function
 
     ''' <summary>
-    ''' Colour only in the Color layout, grey in the Grayscale layout; line numbers, collapsed
-    ''' outlines, the procedure divider, alternative line colours and the font items of the colour
-    ''' mode (each span kind under its display item) from the options.
+    ''' A margin of the options in their unit (centimetres or inches); none when borderless, narrow
+    ''' for a draft.
+    ''' </summary>
+    Private Function Margin(value As Decimal) As Unit
+      If Layout = AddInModule.ZoomLevel.Borderless Then Return "0mm"
+      If Layout = AddInModule.ZoomLevel.Draft Then Return "10mm"
+      Return New Unit(value, If(Options.PageSetup.Margins.Unit = ResourceLoader.kr(29552), UnitTypeEnum.Cm, UnitTypeEnum.Inch))
+    End Function
+
+    ''' <summary>
+    ''' Colour in the Color layout, grey in the Grayscale layout, else as the options' colour choice
+    ''' says; line numbers, collapsed outlines, the procedure divider, alternative line colours and
+    ''' the font items of the colour mode (each span kind under its display item) from the options.
     ''' </summary>
     Friend Sub Configure(code As S1RenderSourceCode)
-      code.OutputInColor = Layout = AddInModule.ZoomLevel.Color
+      code.OutputInColor = Layout = AddInModule.ZoomLevel.Color OrElse (Layout <> AddInModule.ZoomLevel.Grayscale AndAlso Options.FontOptions.OutputInColor)
       code.Grayscale = Layout = AddInModule.ZoomLevel.Grayscale
       code.OutputLineNumbers = Options.LineNumberOptions.OutputLineNumbers
       code.LineNumberInterval = Math.Max(1, CInt(Options.LineNumberOptions.Interval))
@@ -169,7 +237,7 @@ Namespace Support
           render(fileName)
         End If
       Next
-      doc.Body.Add(code)
+      doc.Body.Children.Add(code)
       Return doc
     End Function
 
