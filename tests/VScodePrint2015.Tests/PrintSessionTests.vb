@@ -22,6 +22,9 @@ Public Class PrintSessionTests
   <Fact>
   Public Sub TheOptionsSetPaperOrientationMarginsAndColourAndALayoutOverridesOnlyItsOwnPart()
     Dim options As New PrintSettings()
+    Dim unset = New PrintJob(options).NewDocument().PageLayout.PageSettings
+    Assert.Equal(New S1PrintDocument().PageLayout.PageSettings.PaperKind, unset.PaperKind)
+    Assert.Equal(12.7, unset.LeftMargin.ConvertUnit(UnitTypeEnum.Mm), 6)
     options.PageSetup.PaperKind = Printing.PaperKind.Letter
     options.PageSetup.Margins.Unit = ResourceLoader.kr(29552)
     options.PageSetup.Margins.Left = 2

@@ -39,7 +39,7 @@ Namespace Support
         Friend Sub PrintFiles(ByVal files As Dictionary(Of String, EnvDTE.ProjectItem), ByVal codeOnly As Boolean, ByVal window As SolutionExplorerWindow)
             m_jobItems = files
             If codeOnly Then PrintJob.KeepCodeFiles(files)
-            Dim document As S1PrintDocument = BuildDocument(window)
+            Dim document As S1PrintDocument = BuildDocument(window, AddInModule.PrintSettings.PageSetup.Zoom)
             If m_job.ToPreview() Then
                 ShowPreview(document)
             Else
@@ -48,14 +48,15 @@ Namespace Support
         End Sub
 
         ''' <summary>
-        ''' The solution-tree window's Preview, Print and Export of the files of the checked nodes.
+        ''' The solution-tree window's Preview, Print and Export of the files of the checked nodes,
+        ''' in the layout the window chose (PrintSettings.Current.Zoom).
         ''' </summary>
         Friend Sub Execute(ByVal quality As AddInModule.PrintQuality, ByVal window As SolutionExplorerWindow)
             m_jobItems.Clear()
             For Each item As Object In window.CheckedItems()
                 PrintJob.AddFiles(item, m_jobItems)
             Next
-            Dim document As S1PrintDocument = BuildDocument(window)
+            Dim document As S1PrintDocument = BuildDocument(window, AddInModule.PrintSettings.Current.Zoom)
             Select Case quality
                 Case AddInModule.PrintQuality.Preview
                     ShowPreview(document)
@@ -77,11 +78,12 @@ Namespace Support
         End Function
 
         ''' <summary>
-        ''' The document of the job's files, each rendered by the renderer of its language, while
-        ''' the progress window shows; Abort there leaves the remaining files out.
+        ''' The document of the job's files in the layout, each rendered by the renderer of its
+        ''' language, while the progress window shows the file in hand; Abort there leaves the
+        ''' remaining files out.
         ''' </summary>
-        Private Function BuildDocument(ByVal window As SolutionExplorerWindow) As S1PrintDocument
-            m_job = New PrintJob(AddInModule.PrintSettings)
+        Private Function BuildDocument(ByVal window As SolutionExplorerWindow, ByVal layout As AddInModule.ZoomLevel) As S1PrintDocument
+            m_job = New PrintJob(AddInModule.PrintSettings) With {.Layout = layout}
             m_sourceRender = New S1RenderSourceCode()
             m_renderBasic = New RenderBasic(window, m_sourceRender, New SortedList(), m_indexCache, New SortedList())
             m_renderCpp = New RenderCpp(window, m_sourceRender, New SortedList(), m_indexCache, New SortedList())
@@ -93,12 +95,22 @@ Namespace Support
             m_progressWindow = New GenerateProgressWindow()
             m_progressWindow.Show()
             Try
-                m_docBody = m_job.Build(m_jobItems.Keys.ToArray(), m_sourceRender, Sub(fileName) If Not m_progressWindow.IsAborted Then RenderItem(fileName, window))
+                m_docBody = m_job.Build(m_jobItems.Keys.ToArray(), m_sourceRender, Sub(fileName) RenderNext(fileName, window))
             Finally
                 m_progressWindow.Close()
             End Try
             Return m_docBody
         End Function
+
+        ''' <summary>
+        ''' Shows the file in the progress window and lets the window handle its input, Abort
+        ''' included, before the file is rendered.
+        ''' </summary>
+        Private Sub RenderNext(ByVal fileName As String, ByVal window As SolutionExplorerWindow)
+            m_progressWindow.txtStatus.Text = fileName
+            AddInModule.DoEvents()
+            If Not m_progressWindow.IsAborted Then RenderItem(fileName, window)
+        End Sub
 
         ''' <summary>
         ''' Renders one file: its text from the editor when it is open, else from disk; its members
@@ -142,7 +154,8 @@ Namespace Support
 
         ''' <summary>
         ''' Shows the document in the preview window, in the layout's orientation and colour, the
-        ''' whole page for FitToPage.
+        ''' whole page for FitToPage. The window's last bounds, zoom and tab width are stored when it
+        ''' has closed, so that the next preview opens as this one closed.
         ''' </summary>
         Private Sub ShowPreview(ByVal document As S1PrintDocument)
             m_frmPreview = New VScodePrint2015.winPrintPreview()
@@ -150,9 +163,19 @@ Namespace Support
                 .Landscape = document.PageLayout.PageSettings.Landscape
                 .ColorMode = m_job.Layout = AddInModule.ZoomLevel.Color
                 If document.FitToPage Then .ZoomMode = C1.Win.C1Preview.ZoomModeEnum.WholePage
-                .Document = document
             End With
+            VScodePrint2015.VScodePrintCommands.SetOwnerWindow(m_frmPreview)
             m_frmPreview.ShowDialog()
+            Dim store As New XmlAttributeStore
+            store.Serialize(AddInModule.PrintSettings.SettingsFile, New Dictionary(Of String, Object) From {{"Settings", AddInModule.PrintSettings.Settings}})
+        End Sub
+
+        ''' <summary>
+        ''' The preview window attaches to its preview control when its content is rendered; the
+        ''' document is shown from then on, so that the control's PreviewReady reaches the window.
+        ''' </summary>
+        Private Sub m_frmPreview_ContentRendered(ByVal sender As Object, ByVal e As EventArgs) Handles m_frmPreview.ContentRendered
+            m_frmPreview.PrintPreviewControl.S1PrintPreviewControl.Document = m_docBody
         End Sub
 
     End Class

@@ -143,12 +143,14 @@ Namespace Support
     ''' <summary>
     ''' A document with the paper, orientation and margins of the options, of which a layout
     ''' overrides only its own part (Landscape the orientation, Borderless and Draft the margins),
-    ''' duplex and fit-to-page, and the header and footer texts of the options.
+    ''' duplex and fit-to-page, and the header and footer texts of the options. Without a paper in
+    ''' the options (Custom) the new document keeps its own.
     ''' </summary>
     Friend Function NewDocument() As S1PrintDocument
       Dim doc As New S1PrintDocument()
       With Options.PageSetup
-        doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape OrElse .Orientation = AddInModule.Orientation.Landscape, .PaperKind,
+        Dim paper As System.Drawing.Printing.PaperKind = If(.PaperKind = System.Drawing.Printing.PaperKind.Custom, doc.PageLayout.PageSettings.PaperKind, .PaperKind)
+        doc.SetPage(Layout = AddInModule.ZoomLevel.Landscape OrElse .Orientation = AddInModule.Orientation.Landscape, paper,
                     Margin(.Margins.Left), Margin(.Margins.Top), Margin(.Margins.Right), Margin(.Margins.Bottom))
       End With
       doc.Duplex = Layout = AddInModule.ZoomLevel.Duplex

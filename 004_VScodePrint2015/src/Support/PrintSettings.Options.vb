@@ -375,13 +375,13 @@ Namespace Support
 
     ''' <summary>
     ''' The four page margins, in the unit whose code Unit holds (inches or centimetres, the codes
-    ''' of the options window's unit list).
+    ''' of the options window's unit list); half an inch unless set, as the options window puts them.
     ''' </summary>
     Friend Class MarginSettings
-      Friend Top As Decimal
-      Friend Bottom As Decimal
-      Friend Left As Decimal
-      Friend Right As Decimal
+      Friend Top As Decimal = 0.5D
+      Friend Bottom As Decimal = 0.5D
+      Friend Left As Decimal = 0.5D
+      Friend Right As Decimal = 0.5D
       Friend Unit As String
     End Class
 
