@@ -54,10 +54,25 @@ namespace VisualStudio.Host
         }
     }
 
-    /// <summary>Answers Events.GetObject: the host raises no events, so there is no events object.</summary>
+    /// <summary>
+    /// Answers Events.GetObject with no object (the host raises no project events) and Events.SolutionEvents.
+    /// </summary>
     internal sealed class HostEvents
     {
         public object GetObject(string Name) => null;
+
+        public SolutionEvents SolutionEvents { get; } = StandIn.Make<SolutionEvents>(new SolutionEventSource());
+    }
+
+    /// <summary>
+    /// The solution events the package attaches to. The host's solution is open from the start and stays
+    /// open, so neither is raised.
+    /// </summary>
+    internal sealed class SolutionEventSource
+    {
+        public event _dispSolutionEvents_OpenedEventHandler Opened;
+
+        public event _dispSolutionEvents_AfterClosingEventHandler AfterClosing;
     }
 
     /// <summary>The host has no window of its own.</summary>
