@@ -28,18 +28,23 @@ Module Program
   End Function
 
   ''' <summary>
-  ''' Shows the status of each command the package registered and invokes the named ones.
+  ''' Shows the status of each command the package registered and invokes the named ones. As the
+  ''' host does, it queries a command's status (OleStatus raises BeforeQueryStatus) before it shows
+  ''' the command and before it invokes it, and invokes only an enabled command.
   ''' </summary>
   Private Sub ShowAndInvoke(commands As OleMenuCommandService, names As IEnumerable(Of String))
     For Each id As Integer In CommandIds()
       Dim command = TryCast(commands.FindCommand(New CommandID(VScodePrint2015.VScodePrintCommands.MenuGroup, id)), OleMenuCommand)
       If command IsNot Nothing Then
+        Dim status As Integer = command.OleStatus
         Console.WriteLine("{0:X3} supported={1} enabled={2} visible={3} {4}", id, command.Supported, command.Enabled, command.Visible, command.Text)
       End If
     Next
     For Each name As String In names
       Dim id As Integer = Convert.ToInt32(name, 16)
-      Console.WriteLine("invoke {0:X3}: {1}", id, commands.GlobalInvoke(New CommandID(VScodePrint2015.VScodePrintCommands.MenuGroup, id)))
+      Dim command = commands.FindCommand(New CommandID(VScodePrint2015.VScodePrintCommands.MenuGroup, id))
+      Dim enabled As Boolean = command IsNot Nothing AndAlso (command.OleStatus And OLE.Interop.OLECMDF.OLECMDF_ENABLED) <> 0
+      Console.WriteLine("invoke {0:X3}: {1}", id, enabled AndAlso commands.GlobalInvoke(command.CommandID))
     Next
   End Sub
 
