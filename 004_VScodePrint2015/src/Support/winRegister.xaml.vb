@@ -117,7 +117,8 @@ Partial Class RegistrationWindow2
     ''' Applies the typed name and key. clsChabiWala raises its events only for a key that
     ''' validates for the name; only then are name and keys stored, under both sets of names the
     ''' checks read. A key for the upgrade product needs the previous key as well. A full key
-    ''' counts at once under the start-up rule, an upgrade key from the next start-up check on.
+    ''' counts at once under the start-up rule (Connect's check of the stored keys: the reject
+    ''' list, the key's version and the trial date), an upgrade key from the next start-up on.
     ''' </summary>
     Private Sub bay()
         Dim name As String = txtRegisteredName.Text.Trim()
@@ -148,7 +149,7 @@ Partial Class RegistrationWindow2
         settings.License.LicenseKey = key
         settings.License.ExtensionKey = previousKey
         settings.SaveOptions("", "")
-        If Not isUpgrade Then AddInModule.IsCollated = AddInModule.IsAppDateOk()
+        If Not isUpgrade Then Call New Connect().CheckIfRegistrationIsFine()
         cjr()
     End Sub
 End Class

@@ -216,7 +216,7 @@ Namespace VScodePrint2015
 		''' IsCollated starts False, so every path that does not assign it, including an empty
 		''' masked key or an unmatched level, leaves it False.
 		''' </summary>
-		Private Sub CheckIfRegistrationIsFine()
+		Friend Sub CheckIfRegistrationIsFine()
 			Dim sCKey As String = ""
 			Dim sMKey As String = ""
 			AddInModule.IsCollated = False
