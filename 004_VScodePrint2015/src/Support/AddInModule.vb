@@ -108,10 +108,11 @@ Namespace Support
       Return "Software\" & My.Application.Info.AssemblyName
     End Function
 
+    ''' <summary>
+    ''' Whether the store that ReadValue and UpdateVariable use holds a value under keyName.
+    ''' </summary>
     Friend Function KeyExists(keyName As String) As Boolean
-      Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(RegistryPath(), False)
-        Return key IsNot Nothing AndAlso key.GetValue(keyName) IsNot Nothing
-      End Using
+      Return New XmlAttributeStore().ReadValue(keyName) <> ""
     End Function
 
     ''' <summary>
