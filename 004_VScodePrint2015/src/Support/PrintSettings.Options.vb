@@ -228,7 +228,7 @@ Namespace Support
     ''' what they hold.
     ''' </summary>
     Friend Sub Restart()
-      _cache.Clear()
+      ClearHistory("", "")
     End Sub
 
     Protected Overridable Sub Dispose(disposing As Boolean)
