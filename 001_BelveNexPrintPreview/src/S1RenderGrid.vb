@@ -78,7 +78,7 @@ Public Class S1RenderGrid
         TextString = TextString & CellSeparator & _s
       End If
     Next
-    Dim Cells() As String = TextString.Split("|"c)
+    Dim Cells() As String = TextString.Split(CellSeparator)
     Dim i As Integer
     Dim x As C1.C1Preview.RenderText = Nothing
     For i = 0 To Cells.Length - 1
@@ -128,7 +128,7 @@ Public Class S1RenderGrid
       If ColumnFormat = "" Then
         ColumnFormat = _s
       Else
-        ColumnFormat = ColumnFormat & "|" & _s
+        ColumnFormat = ColumnFormat & CellSeparator & _s
       End If
     Next
     Me.ColumnFormats(ColumnFormat)
@@ -267,7 +267,7 @@ Public Class S1RenderGrid
     ' New rows are numbered from the existing row count. Afterwards the cursor is on the last row
     ' written, one column past its last cell.
     For i = prevcount To prevcount + arows.Length - 1
-      _s = arows(i - prevcount).Split("|"c)
+      _s = arows(i - prevcount).Split(CellSeparator)
       For j = 0 To _s.Length - 1
         rt = New C1.C1Preview.RenderText(_s(j), TextStyle)
         If Me.Cells(i, j).Style.TextAlignHorz = AlignHorzEnum.Left Then

@@ -90,4 +90,16 @@ Public Class S1RenderGridTests
     grid.MoveToNextCell() : grid.MoveToNextCell() : grid.MoveToNextCell()
     Assert.Equal(2, grid.CurrentColumnIndex)
   End Sub
+
+  <Fact>
+  Public Sub AnotherColumnSeparatorSplitsFormatsAndCells()
+    Dim grid = NewGrid()
+    grid.ColumnSeparator = ";"c
+    grid.ColumnFormats("<20", ">10")
+    grid.FillCells("1;2")
+    grid.AppendCellText("x", "y")
+
+    Assert.Equal({"20mm", "10mm"}, {grid(0).Width.ToString(), grid(1).Width.ToString()})
+    Assert.Equal({"1", "2", "y"}, {CellText(grid, 1, 0), CellText(grid, 1, 1), CellText(grid, 1, 3)})
+  End Sub
 End Class
