@@ -132,6 +132,7 @@ Partial Friend Class PrintOptionsWindow
             End If
 
             Me.pnlDividerLine.Visibility = System.Windows.Visibility.Collapsed
+            If Me.rbtnDividerKindDrawLine.IsChecked Then Me.pnlDividerLine.Visibility = System.Windows.Visibility.Visible
 
             RefreshThicknessOptions()
 
@@ -241,7 +242,7 @@ Partial Friend Class PrintOptionsWindow
                     Me.rbtnDividerKindNone.IsChecked = False
                 Else
                     Me.rbtnDividerKindDrawLine.IsChecked = False
-                    Me.rbtnDividerKindPageBreak.IsChecked = True
+                    Me.rbtnDividerKindPageBreak.IsChecked = False
                     Me.rbtnDividerKindNone.IsChecked = True
                 End If
             End With
@@ -435,7 +436,7 @@ Partial Friend Class PrintOptionsWindow
         ' selected item changes, but only in the custom set.
         If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
             oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-            oData = CType(oItem3.Content, ComboItem)
+            If oItem3 IsNot Nothing Then oData = CType(oItem3.Content, ComboItem)
             If oData Is Nothing Then
             Else
                 oItem = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oData.Value)
@@ -454,7 +455,7 @@ Partial Friend Class PrintOptionsWindow
             ' Only the last item changed in the loop decides whether code fonts are kept in step.
             ' If it is a code font, every item named in _excludeCollection that is also a code
             ' font gets the same name.
-            If oItem.isCodeFont Then
+            If oItem IsNot Nothing AndAlso oItem.isCodeFont Then
                 For intI As Integer = 1 To _excludeCollection.Count
                     ' Each FontFor key is read through CallByName as a property get, using the
                     ' property named by resource string 34351.
@@ -506,7 +507,7 @@ Partial Friend Class PrintOptionsWindow
             ' selected item in the custom set inside it.
             If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
                 oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-                oItem = CType(oItem3.Content, ComboItem)
+                If oItem3 IsNot Nothing Then oItem = CType(oItem3.Content, ComboItem)
                 If oItem Is Nothing Then
                 Else
                     oFont = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oItem.Value)
@@ -526,7 +527,7 @@ Partial Friend Class PrintOptionsWindow
 
                 ' As with font names, only the last item changed decides whether the size is
                 ' copied to every code-font item named in _excludeCollection.
-                If oFont.isCodeFont Then
+                If oFont IsNot Nothing AndAlso oFont.isCodeFont Then
                     For intI = 1 To _excludeCollection.Count
                         oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _excludeCollection(intI)), clsFontItem)
                         If oItemChange.isCodeFont Then
@@ -927,6 +928,7 @@ Partial Friend Class PrintOptionsWindow
                 End Try
             Next
         End With
+        fc.Dispose()
     End Sub
 
 #End Region
