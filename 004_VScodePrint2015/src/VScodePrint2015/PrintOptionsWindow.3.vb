@@ -395,7 +395,7 @@ Partial Friend Class PrintOptionsWindow
       For Each objPaperSize In objPrinterSettings.PaperSizes
         ' Only sizes whose kind is defined in PaperKind are kept, so printer-specific raw kinds
         ' are dropped. For every listed item, RawKind equals the PaperKind value.
-        If [Enum].IsDefined(objPaperSize.Kind.GetType, objPaperSize.Kind) Then
+        If [Enum].IsDefined(GetType(Printing.PaperKind), objPaperSize.RawKind) Then
           ' RawKind is also the collection key, so a repeated kind keeps only its first entry.
           If Not colPaperSizes.Contains(objPaperSize.RawKind) Then colPaperSizes.Add(objPaperSize, objPaperSize.RawKind)
         End If
@@ -437,11 +437,8 @@ Partial Friend Class PrintOptionsWindow
       Select Case AddInModule.PrintSettings.PageSetup.Margins.Unit
         Case ResourceLoader.kr(1811)
           ' Switching to this unit converts centimetres to inches, capped at 5. For example, 2.00
-          ' becomes 2.00 × 0.394 = 0.788.
-          txtMarginTop.Maximum = 5
-          txtMarginBottom.Maximum = 5
-          txtMarginLeft.Maximum = 5
-          txtMarginRight.Maximum = 5
+          ' becomes 2.00 × 0.394 = 0.788. The cap is lowered after the values are scaled, so 6.00
+          ' becomes 2.36 and is not cut to 5 first.
           ' If the control rejects a converted value, that margin falls back to Minimum instead of
           ' stopping the remaining conversions.
           Try
@@ -464,6 +461,10 @@ Partial Friend Class PrintOptionsWindow
           Catch
             txtMarginRight.Value = txtMarginRight.Minimum
           End Try
+          txtMarginTop.Maximum = 5
+          txtMarginBottom.Maximum = 5
+          txtMarginLeft.Maximum = 5
+          txtMarginRight.Maximum = 5
         Case ResourceLoader.kr(29552)
           ' Switching to this unit converts inches to centimetres. The cap is 12.7, which is the
           ' old 5-inch cap × 2.54. The cap is raised before the values are scaled, so a 5.00 value
