@@ -287,8 +287,9 @@ Partial Friend Class PrintOptionsWindow
     ''' <param name="e">Evenements de type ComponentModel.CancelEventArgs</param>
     ''' <remarks></remarks>
     Private Sub winOptions_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
-        ' This runs on every close, including the title-bar button, and sets the result to True.
-        DialogResult = True
+        ' This runs on every close. A close without a result, such as the title-bar button, sets it
+        ' to True; Cancel keeps its False.
+        If Not DialogResult.HasValue Then DialogResult = True
     End Sub
 
 #Region "btn Click"
@@ -340,7 +341,9 @@ Partial Friend Class PrintOptionsWindow
 
             AddInModule.ActiveCommandHandler.SaveOptions(ResourceLoader.GetString(58525), "")
 
-            Cursor = System.Windows.Input.Cursors.None
+            Cursor = Nothing
+            btnCancel.IsEnabled = True
+            btnDone.IsEnabled = True
 
         Catch ex As Exception
 
