@@ -326,8 +326,9 @@ Friend Class winPrintPreview
         Dim boxItem As ComboBoxItem
         If AddInModule.PrintSettings.Settings.LastZoomMode = ZoomModeEnum.Custom Then
             For Each boxItem In cboZoom.Items
-                ' Late-bound comparison; the first matching item wins.
-                If boxItem.Tag = AddInModule.PrintSettings.Settings.LastZoomFactor Then
+                ' Late-bound comparison of the factor entries only, as a mode's number can equal a
+                ' factor; the first matching item wins.
+                If Not TypeOf boxItem.Tag Is ZoomModeEnum AndAlso boxItem.Tag = AddInModule.PrintSettings.Settings.LastZoomFactor Then
                     cboZoom.SelectedItem = boxItem
                     blnIsExist = True
                     Exit For
@@ -390,7 +391,7 @@ Friend Class winPrintPreview
 
         Else
             For Each boxItem In cboZoom.Items
-                If boxItem.Tag = AddInModule.PrintSettings.Settings.LastZoomMode Then
+                If TypeOf boxItem.Tag Is ZoomModeEnum AndAlso boxItem.Tag = AddInModule.PrintSettings.Settings.LastZoomMode Then
                     cboZoom.SelectedItem = boxItem
                     blnIsExist = True
                     Exit For
