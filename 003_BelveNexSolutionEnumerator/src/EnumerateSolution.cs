@@ -475,7 +475,7 @@ namespace BelveNex.SolutionEnumerator
                 {
                     LogTrace(string.Format("Get Extension for {0}", Name));
                     int pos = Name.LastIndexOf(".");
-                    if (pos > 1)
+                    if (pos > Name.LastIndexOfAny(new char[] { '\\', '/' }))
                     {
                         Extension = Name.Substring(pos + 1);
                     }

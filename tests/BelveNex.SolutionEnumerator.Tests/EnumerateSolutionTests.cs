@@ -33,4 +33,26 @@ public class EnumerateSolutionTests
         Assert.Equal(new[] { "Form1.vb", "Module1.vb" }, project.Nodes.Select(n => n.Text).OrderBy(t => t));
         Assert.All(project.Nodes, n => Assert.Equal(2, n.Level));
     }
+
+    [Fact]
+    public void LoadSolutionTakesTheBlankImageForAFileWithoutExtensionInAFolderWithADot()
+    {
+        string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "My.App");
+        Directory.CreateDirectory(folder);
+        File.WriteAllText(Path.Combine(folder, "My.App.vbproj"), "<Project />");
+        File.WriteAllText(Path.Combine(folder, "README"), "");
+
+        var host = new VisualStudio.Host.HostServiceProvider(Path.GetDirectoryName(folder));
+        var nodes = new List<TreeNode>();
+        var images = new SortedList { { "_blank__Closed", "blank.gif" } };
+        var enumerator = new EnumerateSolution(host.Dte, images, Path.GetTempPath(), false);
+        enumerator.Changed += (TreeNode parent, out TreeNode node, object item, string name) =>
+        {
+            node = new TreeNode { Text = name };
+            nodes.Add(node);
+        };
+        enumerator.LoadSolution(false, true);
+
+        Assert.Equal("blank.gif", nodes.Single(n => n.Text == "README").ImageFilename);
+    }
 }
