@@ -173,7 +173,7 @@ namespace BelveNex.SolutionEnumerator
                     if ((pVar is int && (int)pVar == -1) || (pVar is uint && (uint)pVar == VSITEMID_NIL))
                         break;
 
-                    nextItemId = Convert.ToUInt32(pVar);
+                    nextItemId = GetItemId(pVar);
                     //recursion for child items
                     ParentNode = ProcessHierarchyNodeRecursively(hierarchy, nextItemId, recursionLevel, hierIsSolution, NewParentNode, HarvestIcons,visibleNodesOnly);
                     _traceIndent = _traceIndent - 2;

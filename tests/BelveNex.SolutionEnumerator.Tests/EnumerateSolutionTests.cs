@@ -2,8 +2,13 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
 using BelveNex.Controls;
 using BelveNex.SolutionEnumerator;
+using Microsoft.VisualStudio;
+using Microsoft.VisualStudio.Shell.Interop;
 using Xunit;
 
 public class EnumerateSolutionTests
@@ -54,5 +59,48 @@ public class EnumerateSolutionTests
         enumerator.LoadSolution(false, true);
 
         Assert.Equal("blank.gif", nodes.Single(n => n.Text == "README").ImageFilename);
+    }
+
+    [Fact]
+    public void LoadSolutionTakesChildItemIdsBoxedAsNegativeInts()
+    {
+        string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "App");
+        Directory.CreateDirectory(folder);
+        File.WriteAllText(Path.Combine(folder, "App.vbproj"), "<Project />");
+
+        var host = new VisualStudio.Host.HostServiceProvider(Path.GetDirectoryName(folder));
+        var solution = (IVsHierarchy)new HighItemIds((IVsHierarchy)host.GetService(typeof(SVsSolution))).GetTransparentProxy();
+        var names = new List<string>();
+        var enumerator = new EnumerateSolution(host.Dte, new SortedList(), Path.GetTempPath(), false);
+        enumerator.Changed += (TreeNode parent, out TreeNode node, object item, string name) =>
+        {
+            node = new TreeNode { Text = name };
+            names.Add(name);
+        };
+        typeof(EnumerateSolution).GetMethod("ProcessHierarchy", BindingFlags.NonPublic | BindingFlags.Instance)
+            .Invoke(enumerator, new object[] { solution, null, false, true });
+
+        Assert.Contains("App", names);
+    }
+
+    // The solution's hierarchy handing its child item ids boxed as ints with the high bit set, as ids that are addresses are.
+    private sealed class HighItemIds : RealProxy
+    {
+        private readonly IVsHierarchy _hierarchy;
+
+        internal HighItemIds(IVsHierarchy hierarchy) : base(typeof(IVsHierarchy))
+        {
+            _hierarchy = hierarchy;
+        }
+
+        public override IMessage Invoke(IMessage msg)
+        {
+            var call = (IMethodCallMessage)msg;
+            object[] args = call.Args;
+            if (args[0] is uint id && id > 0x80000000u && id < VSConstants.VSITEMID_ROOT) args[0] = id - 0x80000000u;
+            object result = call.MethodBase.Invoke(_hierarchy, args);
+            if (call.MethodName == "GetProperty" && args[2] is uint child && child != VSConstants.VSITEMID_NIL) args[2] = (int)(child + 0x80000000u);
+            return new ReturnMessage(result, args, args.Length, call.LogicalCallContext, call);
+        }
     }
 }
