@@ -26,6 +26,7 @@ namespace BelveNex.SolutionEnumerator
             _DTE = dte;
             _imageListPath = imageListPath;
             _imageList = ImageList;
+            _trace = trace;
         }
 
         #endregion
