@@ -548,6 +548,7 @@ namespace BelveNex.SolutionEnumerator
             {
                 LogTrace(string.Format("Stage={0}. Error={1}", Stage, ex.ToString()));
             }
+            if (bmp != null) bmp.Dispose();
             return ImagePath;
 
         }
