@@ -183,7 +183,7 @@ namespace BelveNex.Outlines
                     }
                 }
             }
-            return null;
+            return new ICollapsed[0];
         }
 
         private IEnumerable<ICollapsible> GetAllRegions(string filePath)
