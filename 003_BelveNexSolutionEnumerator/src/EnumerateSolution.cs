@@ -26,6 +26,7 @@ namespace BelveNex.SolutionEnumerator
             _DTE = dte;
             _imageListPath = imageListPath;
             _imageList = ImageList;
+            _trace = trace;
         }
 
         #endregion
@@ -173,7 +174,7 @@ namespace BelveNex.SolutionEnumerator
                     if ((pVar is int && (int)pVar == -1) || (pVar is uint && (uint)pVar == VSITEMID_NIL))
                         break;
 
-                    nextItemId = Convert.ToUInt32(pVar);
+                    nextItemId = GetItemId(pVar);
                     //recursion for child items
                     ParentNode = ProcessHierarchyNodeRecursively(hierarchy, nextItemId, recursionLevel, hierIsSolution, NewParentNode, HarvestIcons,visibleNodesOnly);
                     _traceIndent = _traceIndent - 2;
@@ -475,7 +476,7 @@ namespace BelveNex.SolutionEnumerator
                 {
                     LogTrace(string.Format("Get Extension for {0}", Name));
                     int pos = Name.LastIndexOf(".");
-                    if (pos > 1)
+                    if (pos > Name.LastIndexOfAny(new char[] { '\\', '/' }))
                     {
                         Extension = Name.Substring(pos + 1);
                     }
@@ -547,6 +548,7 @@ namespace BelveNex.SolutionEnumerator
             {
                 LogTrace(string.Format("Stage={0}. Error={1}", Stage, ex.ToString()));
             }
+            if (bmp != null) bmp.Dispose();
             return ImagePath;
 
         }
