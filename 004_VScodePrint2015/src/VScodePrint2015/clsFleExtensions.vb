@@ -17,7 +17,7 @@ Namespace VScodePrint2015
         ''' key's subkeys build a list from each subkey's default value to that subkey's name. For
         ''' each subkey of the second key, its default value is looked up in that list, and on a hit
         ''' the subkey's name is mapped to the name found. Any exception switches to the fixed list
-        ''' in the Catch, and entries mapped before the failure are kept.
+        ''' in the Catch, which first drops the entries mapped before the failure.
         ''' </summary>
         Friend Sub ScanUserRegistry()
             Dim RegItems() As String
@@ -59,11 +59,13 @@ Namespace VScodePrint2015
                 If Not ContainsKey(ResourceLoader.kr(18517)) Then MapExtension(ResourceLoader.kr(18517), ResourceLoader.kr(18526))
                 If Not ContainsKey(ResourceLoader.kr(18535)) Then MapExtension(ResourceLoader.kr(18535), ResourceLoader.kr(15686))
                 If Not ContainsKey(ResourceLoader.kr(18548)) Then MapExtension(ResourceLoader.kr(18548), ResourceLoader.kr(15900))
-                If Not ContainsKey(ResourceLoader.kr(18557)) Then MapExtension(ResourceLoader.kr(18568), ResourceLoader.kr(15619))
+                If Not ContainsKey(ResourceLoader.kr(18568)) Then MapExtension(ResourceLoader.kr(18568), ResourceLoader.kr(15619))
                 If Not ContainsKey(ResourceLoader.kr(18579)) Then MapExtension(ResourceLoader.kr(18579), ResourceLoader.kr(15686))
             Catch ex As Exception
                 ' Fixed list used when the registry read fails. Each MapExtension call throws on a
-                ' key already in the map, so no key may appear twice here.
+                ' key already in the map, so the map is emptied first and no key may appear twice
+                ' here.
+                Clear()
                 MapExtension(ResourceLoader.kr(18596), ResourceLoader.kr(15686))
                 MapExtension(ResourceLoader.kr(18609), ResourceLoader.kr(15619))
                 MapExtension(ResourceLoader.kr(18618), ResourceLoader.kr(15619))
