@@ -38,7 +38,9 @@ Namespace VScodePrint2015
                     If CStr(subKey.GetValue("", "")) <> "" Then
                         slItems.Add(CStr(subKey.GetValue("", "")), RegItems(i))
                     End If
+                    subKey.Close()
                 Next
+                encryptedItems.Close()
 
                 encryptedItems = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18361), langid), False)
                 DllIDs = encryptedItems.GetSubKeyNames
@@ -53,7 +55,9 @@ Namespace VScodePrint2015
                             MapExtension(DllIDs(i), CStr(slItems(DllID)))
                         End If
                     End If
+                    subKey.Close()
                 Next
+                encryptedItems.Close()
                 ' These defaults are added only when the registry gave no mapping, because
                 ' MapExtension throws on a key already present.
                 If Not ContainsKey(ResourceLoader.kr(18517)) Then MapExtension(ResourceLoader.kr(18517), ResourceLoader.kr(18526))
