@@ -845,8 +845,12 @@ Public Class clsMessages : Implements IDisposable
         LoadDocument = False
         Exit Function
       Else
-        ' Only XDMessageText is loaded here, and Load replaces its whole content.
-        XDMessageText.Load(sFilename)
+        ' bLocal picks the document to load, and Load replaces its whole content.
+        If bLocal Then
+          XDMessageTextLocal.Load(sFilename)
+        Else
+          XDMessageText.Load(sFilename)
+        End If
       End If
 
     Catch ex As Exception
