@@ -761,7 +761,8 @@ Public Class clsMessages : Implements IDisposable
           If bInControl = True Then
             'Controls, die nicht in Meldungstexte angelegt werden müssen
           Else
-            ' Texts are looked up only for controls whose type is in neither list above.
+            ' Texts are looked up only for controls whose type is in neither list above. The
+            ' others keep their text.
             sLangLabel = GetTrimmedValue(sMsgClass, sValue)
           End If
 
@@ -779,7 +780,7 @@ Public Class clsMessages : Implements IDisposable
             Else
               If AddInModule.IsDebugMode() AndAlso Not bInControl Then
               End If
-              ctlControl.Text = sLangLabel
+              If Not bInControl Then ctlControl.Text = sLangLabel
             End If
           Catch
           End Try
