@@ -931,8 +931,8 @@ Public Class clsMessages : Implements IDisposable
           sBaseName = sBaseName.Replace(fiFile.Extension, "").Trim()
           eleEntry = XDMessageIndex.SelectSingleNode(String.Concat(ResourceLoader.kr(25866), sBaseName, ResourceLoader.kr(23873)))
           If eleEntry IsNot Nothing Then
-            ' SortedList.Add throws on a duplicate key. The outer Catch then ends the whole
-            ' listing, so nothing is added to the list view.
+            ' SortedList.Add throws on a duplicate key. The outer Catch then reports it and ends
+            ' the whole listing, so nothing is added to the list view.
             lstFound.Add(eleEntry.GetAttribute(ResourceLoader.kr(25925)), eleEntry)
           End If
         End If
@@ -965,7 +965,7 @@ Public Class clsMessages : Implements IDisposable
       End If
 
     Catch ex As Exception
-
+      AddInModule.HandleError(ex, "")
     End Try
 
   End Sub
