@@ -84,14 +84,14 @@ Namespace VScodePrint2015
                                         aClass.LanguageKind = AddInModule.fnCodeLanguage(AddInModule.fnProjectOfItem(aNamespace.ProjectItem), aCodeElement1)
                                         aClass.Codeelement = aNamespace
 
-                                        ' On a start-line collision, the element itself is not
-                                        ' added. A blank placeholder with StartLine -1 goes to a
-                                        ' text search instead, and is added only if the line it
+                                        ' On a start-line collision, the element's StartLine is
+                                        ' set to -1 and searched for by name and kind in the text
+                                        ' instead, and the element is added only if the line it
                                         ' ends with is still free. If the search finds nothing it
-                                        ' stays at -1, and only the first such placeholder is ever
+                                        ' stays at -1, and only the first such element is ever
                                         ' stored.
                                         If ms_Col.ContainsKey(aClass.StartLine) = True Then
-                                            Dim bClass As New AddInModule.OutlineItem
+                                            Dim bClass As AddInModule.OutlineItem = aClass
                                             bClass.StartLine = -1
                                             subFixCodeElementLineNumbers(bClass)
                                             If ms_Col.ContainsKey(bClass.StartLine) = False Then
@@ -141,7 +141,7 @@ Namespace VScodePrint2015
 
 
                                         If ms_Col.ContainsKey(ThisGlobalClass.StartLine) = True Then
-                                            Dim bClass As New AddInModule.OutlineItem
+                                            Dim bClass As AddInModule.OutlineItem = ThisGlobalClass
                                             bClass.StartLine = -1
                                             subFixCodeElementLineNumbers(bClass)
                                             If ms_Col.ContainsKey(bClass.StartLine) = False Then
@@ -169,7 +169,7 @@ Namespace VScodePrint2015
 
 
                                         If ms_Col.ContainsKey(ThingGlobalClass.StartLine) = True Then
-                                            Dim bClass As New AddInModule.OutlineItem
+                                            Dim bClass As AddInModule.OutlineItem = ThingGlobalClass
                                             bClass.StartLine = -1
                                             subFixCodeElementLineNumbers(bClass)
                                             If ms_Col.ContainsKey(bClass.StartLine) = False Then
@@ -232,7 +232,7 @@ Namespace VScodePrint2015
 
 
                                         If ms_Col.ContainsKey(aFunctionCode.StartLine) = True Then
-                                            Dim bFunctionCode As New AddInModule.OutlineItem
+                                            Dim bFunctionCode As AddInModule.OutlineItem = aFunctionCode
                                             bFunctionCode.StartLine = -1
 
                                             subFixCodeElementLineNumbers(bFunctionCode)
@@ -291,7 +291,7 @@ Namespace VScodePrint2015
                                         aFunctionCode.Codeelement = aProperty
 
                                         If ms_Col.ContainsKey(aFunctionCode.StartLine) = True Then
-                                            Dim bFunctionCode As New AddInModule.OutlineItem
+                                            Dim bFunctionCode As AddInModule.OutlineItem = aFunctionCode
                                             bFunctionCode.StartLine = -1
 
                                             subFixCodeElementLineNumbers(bFunctionCode)
