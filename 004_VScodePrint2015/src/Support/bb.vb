@@ -225,6 +225,7 @@ Namespace Support
 
             ' NewPictureList bleibt eine reine ReferenceListe
 
+            m_App = App
             m_RenderSource = rs
             m_PictureList = NewPictureList
             ' The caller's cache replaces the IndexCache created in the field initializer.
