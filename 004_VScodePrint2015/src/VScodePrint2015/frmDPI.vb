@@ -17,10 +17,11 @@ Namespace VScodePrint2015
 
         Public ReadOnly Property DPIX() As Integer
             Get
-                ' Every read creates a new Graphics object, and CInt rounds the DPI to a whole
-                ' number, for example 96.0 becomes 96.
+                ' Every read creates a new Graphics object and disposes it once read, and CInt
+                ' rounds the DPI to a whole number, for example 96.0 becomes 96.
                 g = Me.CreateGraphics
                 _dpix = CInt(g.DpiX)
+                g.Dispose()
                 Return _dpix
             End Get
         End Property
@@ -28,6 +29,7 @@ Namespace VScodePrint2015
             Get
                 g = Me.CreateGraphics
                 _dpiy = CInt(g.DpiY)
+                g.Dispose()
                 Return _dpiy
             End Get
         End Property
