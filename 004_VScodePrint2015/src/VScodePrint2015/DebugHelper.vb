@@ -22,10 +22,10 @@ Public NotInheritable Class DebugHelper
             Return
         End If
         ' Every assembly loaded in the domain is scanned, so one item can print several type
-        ' names.
+        ' names. Dynamic assemblies list no exported types and are passed over.
         Dim assemblies = AppDomain.CurrentDomain.GetAssemblies()
         For i = 0 To assemblies.Length - 1
-            IdentifyInternalObjectTypes(item, assemblies(i))
+            If Not assemblies(i).IsDynamic Then IdentifyInternalObjectTypes(item, assemblies(i))
         Next
     End Sub
     <Conditional("DEBUG")>
