@@ -761,7 +761,8 @@ Public Class clsMessages : Implements IDisposable
           If bInControl = True Then
             'Controls, die nicht in Meldungstexte angelegt werden müssen
           Else
-            ' Texts are looked up only for controls whose type is in neither list above.
+            ' Texts are looked up only for controls whose type is in neither list above. The
+            ' others keep their text.
             sLangLabel = GetTrimmedValue(sMsgClass, sValue)
           End If
 
@@ -779,7 +780,7 @@ Public Class clsMessages : Implements IDisposable
             Else
               If AddInModule.IsDebugMode() AndAlso Not bInControl Then
               End If
-              ctlControl.Text = sLangLabel
+              If Not bInControl Then ctlControl.Text = sLangLabel
             End If
           Catch
           End Try
@@ -845,8 +846,12 @@ Public Class clsMessages : Implements IDisposable
         LoadDocument = False
         Exit Function
       Else
-        ' Only XDMessageText is loaded here, and Load replaces its whole content.
-        XDMessageText.Load(sFilename)
+        ' bLocal picks the document to load, and Load replaces its whole content.
+        If bLocal Then
+          XDMessageTextLocal.Load(sFilename)
+        Else
+          XDMessageText.Load(sFilename)
+        End If
       End If
 
     Catch ex As Exception
@@ -926,8 +931,8 @@ Public Class clsMessages : Implements IDisposable
           sBaseName = sBaseName.Replace(fiFile.Extension, "").Trim()
           eleEntry = XDMessageIndex.SelectSingleNode(String.Concat(ResourceLoader.kr(25866), sBaseName, ResourceLoader.kr(23873)))
           If eleEntry IsNot Nothing Then
-            ' SortedList.Add throws on a duplicate key. The outer Catch then ends the whole
-            ' listing, so nothing is added to the list view.
+            ' SortedList.Add throws on a duplicate key. The outer Catch then reports it and ends
+            ' the whole listing, so nothing is added to the list view.
             lstFound.Add(eleEntry.GetAttribute(ResourceLoader.kr(25925)), eleEntry)
           End If
         End If
@@ -960,7 +965,7 @@ Public Class clsMessages : Implements IDisposable
       End If
 
     Catch ex As Exception
-
+      AddInModule.HandleError(ex, "")
     End Try
 
   End Sub
