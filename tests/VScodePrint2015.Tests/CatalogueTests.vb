@@ -5,7 +5,7 @@ Imports Xunit
 Public Class CatalogueTests
 
   <Fact>
-  Public Sub AMissingEntryYieldsItsFallbackText()
+  Public Sub AMissingEntryYieldsItsFallbackTextAndLocalTextsLoadIntoTheirOwnDocument()
     Dim catalogue As New VScodePrint2015.clsMessages()
     Dim file As String = Path.Combine(AddInModule.GetAppFolder(), String.Format(ResourceLoader.kr(25438), "Tests"))
     IO.File.WriteAllText(file, "<messages><class name=""Options""><entry key=""Title"" value=""Print options""/></class></messages>")
@@ -13,14 +13,7 @@ Public Class CatalogueTests
     Assert.True(catalogue.LoadDocument("Tests", False))
     Assert.Equal("Options" & ResourceLoader.kr(1064) & "Missing" & ResourceLoader.kr(24644), catalogue.GetEntryValue("Options", "Missing"))
     Assert.Equal(catalogue.GetEntryValue(ResourceLoader.kr(23352), "Missing"), catalogue.GetText("Missing"))
-  End Sub
 
-  <Fact>
-  Public Sub LocalTextsLoadIntoTheirOwnDocument()
-    Dim catalogue As New VScodePrint2015.clsMessages()
-    Dim file As String = Path.Combine(AddInModule.GetAppFolder(), String.Format(ResourceLoader.kr(25438), "Tests"))
-    IO.File.WriteAllText(file, "<messages><class name=""Options""><entry key=""Title"" value=""Print options""/></class></messages>")
-    Assert.True(catalogue.LoadDocument("Tests", False))
     IO.File.WriteAllText(file, "<messages><class name=""Options""><entry key=""Title"" value=""My title""/></class></messages>")
     Assert.True(catalogue.LoadDocument("Tests", True))
 
