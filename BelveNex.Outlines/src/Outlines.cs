@@ -214,20 +214,18 @@ namespace BelveNex.Outlines
             {
                 try
                 {
-                    Document doc = dte.ActiveDocument;
                     if( dte.ActiveDocument != null )
                     {
                         if( dte.ActiveDocument.FullName != null )
                         {
                             this.dte = dte;
 
-                            Outline oltmp;
+                            Outline outline;
 
                             ITextView textView = GetTextView( Filename );
                             if( textView != null )
                             {
-                                ITextBuffer theBuffer = textView.TextBuffer;
-                                ITextSnapshot snapshot = theBuffer.CurrentSnapshot;
+                                ITextSnapshot snapshot = textView.TextBuffer.CurrentSnapshot;
 
                                 // retrieve all regions
                                 IEnumerable<ICollapsible> regions = GetAllRegions(Filename);
@@ -246,17 +244,17 @@ namespace BelveNex.Outlines
                                     int endLine = line2.LineNumber;
                                     int endOffset = spanEnd - (int)line2.Start;
 
-                                    oltmp = new Outline( );
+                                    outline = new Outline( );
 
-                                    oltmp.StartLine = startLine + 1;
-                                    oltmp.EndLine = endLine + 1;
-                                    oltmp.StartLineOffset = offset;
-                                    oltmp.EndLineOffset = endOffset;
-                                    oltmp.BannerText = region.CollapsedForm.ToString();
-                                    oltmp.SpanText = region.CollapsedHintForm.ToString();
-                                    oltmp.IsExpanded = !region.IsCollapsed;
+                                    outline.StartLine = startLine + 1;
+                                    outline.EndLine = endLine + 1;
+                                    outline.StartLineOffset = offset;
+                                    outline.EndLineOffset = endOffset;
+                                    outline.BannerText = region.CollapsedForm.ToString();
+                                    outline.SpanText = region.CollapsedHintForm.ToString();
+                                    outline.IsExpanded = !region.IsCollapsed;
 
-                                    outlines.Add( oltmp.StartLine, oltmp );
+                                    outlines.Add( outline.StartLine, outline );
                                 }
                             }
                         }
@@ -281,13 +279,12 @@ namespace BelveNex.Outlines
                     {
                         this.dte = dte;
 
-                        Outline oltmp;
+                        Outline outline;
 
                         ITextView textView = GetTextView( Filename );
                         if( textView != null )
                         {
-                            ITextBuffer theBuffer = textView.TextBuffer;
-                            ITextSnapshot snapshot = theBuffer.CurrentSnapshot;
+                            ITextSnapshot snapshot = textView.TextBuffer.CurrentSnapshot;
 
                             // retrieve collapsed regions
                             IEnumerable<ICollapsed> regions = GetCollapsedRegions( Filename );
@@ -306,19 +303,19 @@ namespace BelveNex.Outlines
                                 int endLine = line2.LineNumber;
                                 int endOffset = spanEnd - (int)line2.Start;
 
-                                oltmp = new Outline( );
+                                outline = new Outline( );
 
-                                oltmp.StartLine = startLine + 1;
-                                oltmp.EndLine = endLine + 1;
-                                oltmp.StartLineOffset = offset;
-                                oltmp.EndLineOffset = endOffset;
-                                oltmp.BannerText = region.CollapsedForm.ToString();
-                                oltmp.SpanText = region.CollapsedHintForm.ToString();
-                                oltmp.StartRow = - 1;
-                                oltmp.EndRow = - 1;
-                                oltmp.IsExpanded = false;
+                                outline.StartLine = startLine + 1;
+                                outline.EndLine = endLine + 1;
+                                outline.StartLineOffset = offset;
+                                outline.EndLineOffset = endOffset;
+                                outline.BannerText = region.CollapsedForm.ToString();
+                                outline.SpanText = region.CollapsedHintForm.ToString();
+                                outline.StartRow = - 1;
+                                outline.EndRow = - 1;
+                                outline.IsExpanded = false;
 
-                                outlines.Add( oltmp.StartLine, oltmp );
+                                outlines.Add( outline.StartLine, outline );
                             } // foreach ICollapsible
                         } // textView != null
                     } // FullName != null
