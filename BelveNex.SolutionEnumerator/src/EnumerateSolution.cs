@@ -218,14 +218,14 @@ namespace BelveNex.SolutionEnumerator
             object Name = null;
             string fullPath = "";
             BelveNex.Controls.TreeNode ThisNode = null;
-            string imageIndexExpanded = "";
-            string imageIndex = "";
+            string imagePathExpanded = "";
+            string imagePath = "";
 
             try
             {
                 hr = hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_Name, out Name);
-                object objGuid;
-                hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_ExtObject, out objGuid);
+                object extObject;
+                hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_ExtObject, out extObject);
                 if (hr == VSConstants.S_OK && Name != null) fullPath = Name.ToString();
 
                 string canonicalName;
@@ -237,7 +237,7 @@ namespace BelveNex.SolutionEnumerator
 
                 //Callback to let the caller know
 
-                Changed(ParentNode, out ThisNode, objGuid, fullPath);
+                Changed(ParentNode, out ThisNode, extObject, fullPath);
                 //store the image path in the node
 
                 if (ThisNode == null) ThisNode = ParentNode;
@@ -250,53 +250,53 @@ namespace BelveNex.SolutionEnumerator
                         if (HarvestIcons)
                         {
                             hr = -1; //Not otherwise set for files
-                            //update image index for closed state
+                            //update image path for closed state
                             key = Extn + "_" + NodeStates.Closed;
                             //image already in the collection
                             if (_imageList.ContainsKey(key))
                             {
                                 LogTrace(string.Format("AddNodeToTreeView: Check if closed image already in the list for key = {0}", key));
-                                imageIndex = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
+                                imagePath = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
                             }
                             else //try and obtain the image
                             {
-                                LogTrace(string.Format("AddNodeToTreeView: call GetTreeNodeImageIndex for closed state"));
-                                imageIndex = GetTreeNodeImageIndex(hierarchy, itemId, NodeStates.Closed, canonicalName);
+                                LogTrace("AddNodeToTreeView: call GetTreeNodeImagePath for closed state");
+                                imagePath = GetTreeNodeImagePath(hierarchy, itemId, NodeStates.Closed, canonicalName);
                             }
-                            //update image index for open state
+                            //update image path for open state
                             key = Extn + "_" + NodeStates.Open;
                             //image already in the collection
                             if (_imageList.ContainsKey(key))
                             {
                                 LogTrace(string.Format("AddNodeToTreeView: Check if open image already in the list for key = {0}", key));
-                                imageIndexExpanded = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
+                                imagePathExpanded = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
                             }
                             else //try and obtain the image
                             {
-                                LogTrace(string.Format("AddNodeToTreeView: call GetTreeNodeImageIndex for open state"));
-                                imageIndexExpanded = GetTreeNodeImageIndex(hierarchy, itemId, NodeStates.Open, canonicalName);
+                                LogTrace("AddNodeToTreeView: call GetTreeNodeImagePath for open state");
+                                imagePathExpanded = GetTreeNodeImagePath(hierarchy, itemId, NodeStates.Open, canonicalName);
                             }
 
                         }
                         else  //If we are not harvesting icons, then just get the extension
                         {
                             //Save extension of node to display in grid
-                            if (imageIndex == "")
+                            if (imagePath == "")
                             {
 
                               
                                 LogTrace(string.Format("AddNodeToTreeView: Name = {0} CanonicalName = {1}", fullPath, canonicalName));
                                 key = Extn + "_" + NodeStates.Closed;
-                                if (_imageList.ContainsKey(key)) imageIndex = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
-                                LogTrace(string.Format("Closed Key = {0}. ImageIndex = {1}", key, imageIndex));
+                                if (_imageList.ContainsKey(key)) imagePath = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
+                                LogTrace(string.Format("Closed Key = {0}. ImagePath = {1}", key, imagePath));
 
                                 key = Extn + "_" + NodeStates.Open;
-                                if (_imageList.ContainsKey(key)) imageIndexExpanded = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
-                                LogTrace(string.Format("Open Key = {0}. ImageIndex = {1}", key, imageIndexExpanded));
+                                if (_imageList.ContainsKey(key)) imagePathExpanded = _imageList.GetByIndex(_imageList.IndexOfKey(key)).ToString();
+                                LogTrace(string.Format("Open Key = {0}. ImagePath = {1}", key, imagePathExpanded));
                             }
 
                         }
-                        ThisNode.ImageFilename = imageIndex;
+                        ThisNode.ImageFilename = imagePath;
 
                     }
                 return ThisNode;
@@ -330,33 +330,33 @@ namespace BelveNex.SolutionEnumerator
             return service;
         }
         //-------------------------------------------------------
-        // Based on state and imagelist, derive the image index to use as an image in the node
+        // Based on state and imagelist, derive the path of the image to use in the node
         //-------------------------------------------------------
-        private string GetTreeNodeImageIndex(IVsHierarchy hierarchy, uint itemId, NodeStates folderState, string canonicalName)
+        private string GetTreeNodeImagePath(IVsHierarchy hierarchy, uint itemId, NodeStates folderState, string canonicalName)
         {
-            string imageIndex = "";
+            string imagePath = "";
 
             if (hierarchy != null)
             {
                 if (itemId > 0 && itemId != VSITEMID_NIL)
                 {
                     // Try to get icons with the ImageList of the project first
-                    imageIndex = GetIconWithImageList(hierarchy, itemId, folderState, canonicalName);
+                    imagePath = GetIconWithImageList(hierarchy, itemId, folderState, canonicalName);
 
-                    if (imageIndex == "")
+                    if (imagePath == "")
                     {
                         // Otherwise, try to extract the bitmap without the ImageList
-                        imageIndex = GetIconWithoutImageList(hierarchy, itemId, folderState, canonicalName);
+                        imagePath = GetIconWithoutImageList(hierarchy, itemId, folderState, canonicalName);
                     }
 
-                    if (imageIndex == "")
+                    if (imagePath == "")
                     {
                         // Otherwise, try to obtain the bitmap from the shell
-                        imageIndex = GetIconFromShell(canonicalName, folderState);
+                        imagePath = GetIconFromShell(canonicalName, folderState);
                     }
                 }
             }
-            return imageIndex;
+            return imagePath;
         }
         //-------------------------------------------------------
         // Try and get an icon by using the project imagelist, from this obtain a bitmap version which can be added to the grid imagelist
@@ -366,41 +366,41 @@ namespace BelveNex.SolutionEnumerator
           
             string ImagePath = "";
             int hr;
-            object hrhandle = null;
+            object imageListValue = null;
             IntPtr imageListHandle = new IntPtr();
-            object openFolderIndex = null;
+            object iconIndexValue = null;
             int iconIndex = 0; // The index of the icon in the ImageList of the hierarchy
             IntPtr hIcon = IntPtr.Zero; // The output icon
 
             // Get the ImageList of the specified hierarchy
-            hr = hierarchy.GetProperty(VSITEMID_ROOT, (int)__VSHPROPID.VSHPROPID_IconImgList, out hrhandle);
+            hr = hierarchy.GetProperty(VSITEMID_ROOT, (int)__VSHPROPID.VSHPROPID_IconImgList, out imageListValue);
 
             if (hr == VSConstants.S_OK)
             {
-                if (hrhandle != null)
+                if (imageListValue != null)
                 {
-                    imageListHandle = new IntPtr(Convert.ToInt64(hrhandle));
+                    imageListHandle = new IntPtr(Convert.ToInt64(imageListValue));
 
                     // Get the index of the icon for the requested state of the specified hierarchy
                     hr = VSConstants.S_FALSE;
                     switch (NodeState)
                     {
                         case NodeStates.Closed:
-                            hr = hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_IconIndex, out openFolderIndex);
+                            hr = hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_IconIndex, out iconIndexValue);
                             break;
                         case NodeStates.Open:
-                            hr = hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_OpenFolderIconIndex, out openFolderIndex);
+                            hr = hierarchy.GetProperty(itemId, (int)__VSHPROPID.VSHPROPID_OpenFolderIconIndex, out iconIndexValue);
                             break;
                     }
 
                     if (hr == VSConstants.S_OK)
                     {
-                        iconIndex = Convert.ToInt32(openFolderIndex);
+                        iconIndex = Convert.ToInt32(iconIndexValue);
                         hIcon = ImageList_GetIcon(imageListHandle, iconIndex, 0); // ILD_NORMAL
 
                         if (hIcon != IntPtr.Zero)
                         {
-                            LogTrace(string.Format("GetIconWithImageList: Call AddImage"));
+                            LogTrace("GetIconWithImageList: Call AddImage");
                             ImagePath = AddImage(hIcon, ShouldDestroyIcon.Yes,canonicalName, NodeState);
                         }
                     }
@@ -435,7 +435,7 @@ namespace BelveNex.SolutionEnumerator
                 hIcon = new IntPtr(Convert.ToInt64(vsProperty));
                 if (hIcon != IntPtr.Zero)
                 {
-                    LogTrace(string.Format("GetIconWithoutImageList: Call AddImage"));
+                    LogTrace("GetIconWithoutImageList: Call AddImage");
                     ImagePath = AddImage(hIcon, ShouldDestroyIcon.No, canonicalName, folderState);
                 }
             }
@@ -456,7 +456,7 @@ namespace BelveNex.SolutionEnumerator
 
                 if (hIcon != IntPtr.Zero)
                 {
-                    LogTrace(string.Format("GetIconFromShell: Call AddImage"));
+                    LogTrace("GetIconFromShell: Call AddImage");
                     ImagePath = AddImage(hIcon, ShouldDestroyIcon.Yes,canonicalName, folderState);
                 }
             }
@@ -495,7 +495,7 @@ namespace BelveNex.SolutionEnumerator
         }
 
         //-------------------------------------------------------
-        // Create an image from an icon and add it to the image collection. This cannot be done in GetTreeNodeImageIndex as it uses the icon handle
+        // Create an image from an icon and add it to the image collection. This cannot be done in GetTreeNodeImagePath as it uses the icon handle
         // and therefore cannot add it to the imagelist for the treeview at this time
         //-------------------------------------------------------
         private string AddImage(IntPtr iconHandle, ShouldDestroyIcon shouldDestroyIcon, string Path, NodeStates folderState)
@@ -649,7 +649,7 @@ namespace BelveNex.SolutionEnumerator
             internal IntPtr hIcon;
             internal IntPtr iIcon;
             internal uint dwAttributes;
-            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 260)]
+            [MarshalAs(UnmanagedType.ByValTStr, SizeConst = MAX_PATH)]
             internal string szDisplayName;
             [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 80)]
             internal string szTypeName;
