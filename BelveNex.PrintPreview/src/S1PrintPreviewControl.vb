@@ -60,7 +60,7 @@ Public Class S1PrintPreviewControl
 
   Public Property NavigationPanel As Boolean
 
-  Public Property PaperKInd As PaperKind
+  Public Property PaperKind As PaperKind
 
   Public Property PreviewOutlineTabWidth As Integer
 

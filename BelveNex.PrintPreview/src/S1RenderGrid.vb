@@ -24,7 +24,7 @@ Public Class S1RenderGrid
 
   Private mHeaderStyle As Style
 
-  Private c_objOutputCanvas As S1RenderArea
+  Private mOutputCanvas As S1RenderArea
 
   Private mRowSeparator As Char
 
@@ -38,15 +38,15 @@ Public Class S1RenderGrid
   ''' Header and text styles are created as children of the document's root style, so they inherit
   ''' from it until changed.
   ''' </summary>
-  Sub New(objOutputCanvas As S1RenderArea)
-    c_objOutputCanvas = objOutputCanvas
+  Sub New(outputCanvas As S1RenderArea)
+    mOutputCanvas = outputCanvas
     mRowSeparator = vbLf
     CellSeparator = "|"c
     mCurrentColumn = 0
     mCurrentRow = 0
 
-    mHeaderStyle = c_objOutputCanvas.S1PrintDocument.Style.Children.Add()
-    mTextStyle = c_objOutputCanvas.S1PrintDocument.Style.Children.Add()
+    mHeaderStyle = mOutputCanvas.S1PrintDocument.Style.Children.Add()
+    mTextStyle = mOutputCanvas.S1PrintDocument.Style.Children.Add()
   End Sub
 
 
@@ -141,7 +141,7 @@ Public Class S1RenderGrid
     Dim swidth As String
     Dim c As Char
 
-    Dim sa() As String = ColumnFormat.Split(CellSeparator)
+    Dim formats() As String = ColumnFormat.Split(CellSeparator)
     swidth = ""
 
     ' Each call inserts a fresh row at index 0 for the headings and styles only that row with
@@ -150,35 +150,35 @@ Public Class S1RenderGrid
     Me.RowGroups(0, 1).Style.Parent = Me.HeaderStyle
     Me.RowGroups(0, 1).Style.AmbientParent = Me.HeaderStyle
     Dim _s As String
-    For i = 0 To sa.Length - 1
-      _s = sa(i)
+    For i = 0 To formats.Length - 1
+      _s = formats(i)
 
-      Dim tva As Style = Me.Cols(i).Style
+      Dim columnStyle As Style = Me.Cols(i).Style
 
       swidth = ""
-      tva.TextAlignVert = AlignVertEnum.Top
+      columnStyle.TextAlignVert = AlignVertEnum.Top
       ' Any character that is not a format code becomes part of the width. For example, ">25"
       ' gives right-aligned text and a width of "25mm", and "^12.5mm" gives centered text 12.5mm
       ' wide.
       For Each c In _s
         Select Case c
           Case "<"c
-            tva.TextAlignHorz = AlignHorzEnum.Left
+            columnStyle.TextAlignHorz = AlignHorzEnum.Left
           Case "^"c
-            tva.TextAlignHorz = AlignHorzEnum.Center
+            columnStyle.TextAlignHorz = AlignHorzEnum.Center
           Case ">"c
-            tva.TextAlignHorz = AlignHorzEnum.Right
+            columnStyle.TextAlignHorz = AlignHorzEnum.Right
           Case "="c
-            tva.TextAlignHorz = AlignHorzEnum.Justify
+            columnStyle.TextAlignHorz = AlignHorzEnum.Justify
           Case "+"c
-            tva.TextAlignVert = AlignVertEnum.Center
+            columnStyle.TextAlignVert = AlignVertEnum.Center
           Case "_"c
-            tva.TextAlignVert = AlignVertEnum.Bottom
+            columnStyle.TextAlignVert = AlignVertEnum.Bottom
           Case ":"c
-            tva.TextAlignHorz = AlignHorzEnum.Center
-            tva.TextAngle = 90
+            columnStyle.TextAlignHorz = AlignHorzEnum.Center
+            columnStyle.TextAngle = 90
           Case "~"c
-            tva.WordWrap = False
+            columnStyle.WordWrap = False
           Case "!"c
             blnNoBorder = True
           Case Else
@@ -195,37 +195,37 @@ Public Class S1RenderGrid
 
 
   Public Overloads Sub ColumnHeadings(ParamArray args() As String)
-    Dim ColumnColumnHeadings As String = ""
+    Dim Headings As String = ""
     For Each _s In args
-      If ColumnColumnHeadings = "" Then
-        ColumnColumnHeadings = _s
+      If Headings = "" Then
+        Headings = _s
       Else
-        ColumnColumnHeadings = ColumnColumnHeadings & CellSeparator & _s
+        Headings = Headings & CellSeparator & _s
       End If
     Next
-    Me.ColumnHeadings(ColumnColumnHeadings)
+    Me.ColumnHeadings(Headings)
   End Sub
 
-  Public Overloads Sub ColumnHeadings(ColumnColumnHeadings As String)
-    Dim bold As Boolean = False
+  Public Overloads Sub ColumnHeadings(Headings As String)
+    Dim rotated As Boolean = False
     Dim _s As String = ""
     Me.RowSizingMode = C1.C1Preview.TableSizingModeEnum.DefinedByContent
-    Dim sa() As String = ColumnColumnHeadings.Split(CellSeparator)
+    Dim headingTexts() As String = Headings.Split(CellSeparator)
 
     Dim i As Integer
-    For i = 0 To sa.Length - 1
-      _s = sa(i)
-      bold = False
+    For i = 0 To headingTexts.Length - 1
+      _s = headingTexts(i)
+      rotated = False
       ' A leading "*" is dropped from the heading text, and the heading is turned 90 degrees and
       ' centred vertically.
       If _s.StartsWith("*") Then
         _s = Mid(_s, 2)
-        bold = True
+        rotated = True
       End If
       Dim rt As New C1.C1Preview.RenderText(_s, HeaderStyle)
       Me.Cells(0, i).Style.TextAlignVert = AlignVertEnum.Bottom
 
-      If bold Then
+      If rotated Then
         rt.Style.TextAngle = 90
         Me.Cells(0, i).Style.TextAlignHorz = AlignHorzEnum.Left
         Me.Cells(0, i).Style.TextAlignVert = AlignVertEnum.Center
@@ -288,10 +288,10 @@ Public Class S1RenderGrid
   ''' Rows.Count, column 0.
   ''' </summary>
   Public Sub InsertRow()
-    Dim zeile As Integer
-    zeile = Me.Rows.Count - 1
-    Me.Rows.Insert(zeile, 1)
-    Me.Rows(zeile).SplitBehavior = C1.C1Preview.SplitBehaviorEnum.SplitIfLarge
+    Dim row As Integer
+    row = Me.Rows.Count - 1
+    Me.Rows.Insert(row, 1)
+    Me.Rows(row).SplitBehavior = C1.C1Preview.SplitBehaviorEnum.SplitIfLarge
     mCurrentRow = Me.Rows.Count
     mCurrentColumn = 0
   End Sub
