@@ -32,7 +32,7 @@ Namespace VScodePrint2015
         ''' Elements whose project item has a different name are skipped, together with everything
         ''' below them.
         ''' </summary>
-        Private Sub subRefreshPerProjectItem(ByVal aCodeElement1 As CodeElement, ByVal aProjectItemNamespace As EnvDTE.ProjectItem)
+        Private Sub subRefreshPerProjectItem(ByVal aCodeElement1 As CodeElement, ByVal aProjectItem As EnvDTE.ProjectItem)
 
             Dim methodName As String = ""
             Try
@@ -43,30 +43,30 @@ Namespace VScodePrint2015
                 Dim aProject As Project
                 Dim msIsVBNamespace As String
                 Dim namespaceName As String = ""
-                Dim ProjectItemNamespace As EnvDTE.ProjectItem = Nothing
+                Dim elementProjectItem As EnvDTE.ProjectItem = Nothing
                 Dim ErrMessage As Exception
-                Dim maxLines As Integer
+                Dim itemCount As Integer
 
 
                 If aCodeElement1 Is Nothing = False Then
                     Try
                         ' Reading ProjectItem can throw. On failure it stays Nothing and the
                         ' element is skipped.
-                        ProjectItemNamespace = aCodeElement1.ProjectItem
+                        elementProjectItem = aCodeElement1.ProjectItem
                     Catch ErrMessage
                     End Try
 
-                    If aProjectItemNamespace IsNot Nothing And ProjectItemNamespace IsNot Nothing Then
+                    If aProjectItem IsNot Nothing And elementProjectItem IsNot Nothing Then
 
-                        maxLines = ms_Col.Count
+                        itemCount = ms_Col.Count
 
                         ' The check uses the count before this element is added, so a line is
                         ' written at 0, 10, 20 and so on. Calls that add nothing leave the count
                         ' unchanged, so the same number can be written more than once.
-                        If maxLines Mod 10 = 0 Then
-                            m_Status.OutputWindowWriteLine(String.Format(ResourceLoader.Load_String_From_Text_File(33445), maxLines))
+                        If itemCount Mod 10 = 0 Then
+                            m_Status.OutputWindowWriteLine(String.Format(ResourceLoader.Load_String_From_Text_File(33445), itemCount))
                         End If
-                        If aProjectItemNamespace.Name = ProjectItemNamespace.Name Then
+                        If aProjectItem.Name = elementProjectItem.Name Then
                             Try
 
                                 Select Case aCodeElement1.Kind
@@ -105,7 +105,7 @@ Namespace VScodePrint2015
                                         For Each subcodeElement In members
                                             ' The same project item is passed down, so the name
                                             ' filter applies at every level.
-                                            subRefreshPerProjectItem(subcodeElement, aProjectItemNamespace)
+                                            subRefreshPerProjectItem(subcodeElement, aProjectItem)
                                         Next
 
 
@@ -153,35 +153,35 @@ Namespace VScodePrint2015
                                         members = aClass.Members
 
                                         For Each subcodeElement In members
-                                            subRefreshPerProjectItem(subcodeElement, aProjectItemNamespace)
+                                            subRefreshPerProjectItem(subcodeElement, aProjectItem)
                                         Next
                                     Case vsCMElement.vsCMElementModule
 
                                         Dim aModule As CodeClass = CType(aCodeElement1, CodeClass)
-                                        Dim ThingGlobalClass As New AddInModule.OutlineItem
+                                        Dim ThisGlobalModule As New AddInModule.OutlineItem
 
-                                        ThingGlobalClass.Name = aModule.Name
-                                        ThingGlobalClass.StartLine = aModule.StartPoint.Line
-                                        ThingGlobalClass.EndLine = aModule.EndPoint.Line
-                                        ThingGlobalClass.Kind = aModule.Kind
-                                        ThingGlobalClass.LanguageKind = AddInModule.fnCodeLanguage(AddInModule.fnProjectOfItem(aModule.ProjectItem), aCodeElement1)
-                                        ThingGlobalClass.Codeelement = aModule
+                                        ThisGlobalModule.Name = aModule.Name
+                                        ThisGlobalModule.StartLine = aModule.StartPoint.Line
+                                        ThisGlobalModule.EndLine = aModule.EndPoint.Line
+                                        ThisGlobalModule.Kind = aModule.Kind
+                                        ThisGlobalModule.LanguageKind = AddInModule.fnCodeLanguage(AddInModule.fnProjectOfItem(aModule.ProjectItem), aCodeElement1)
+                                        ThisGlobalModule.Codeelement = aModule
 
 
-                                        If ms_Col.ContainsKey(ThingGlobalClass.StartLine) = True Then
-                                            Dim bClass As AddInModule.OutlineItem = ThingGlobalClass
+                                        If ms_Col.ContainsKey(ThisGlobalModule.StartLine) = True Then
+                                            Dim bClass As AddInModule.OutlineItem = ThisGlobalModule
                                             bClass.StartLine = -1
                                             subFixCodeElementLineNumbers(bClass)
                                             If ms_Col.ContainsKey(bClass.StartLine) = False Then
                                                 ms_Col.Add(bClass.StartLine, bClass)
                                             End If
                                         Else
-                                            ms_Col.Add(ThingGlobalClass.StartLine, ThingGlobalClass)
+                                            ms_Col.Add(ThisGlobalModule.StartLine, ThisGlobalModule)
                                         End If
                                         members = aModule.Members
 
                                         For Each subcodeElement In members
-                                            subRefreshPerProjectItem(subcodeElement, aProjectItemNamespace)
+                                            subRefreshPerProjectItem(subcodeElement, aProjectItem)
                                         Next
 
                                     Case vsCMElement.vsCMElementFunction
@@ -203,7 +203,7 @@ Namespace VScodePrint2015
                                         Try
                                             Dim pt As TextPoint = aFunction.GetStartPoint(vsCMPart.vsCMPartHeaderWithAttributes)
                                             tempPoint2.MoveToPoint(pt)
-                                            beginLine = tempPoint2.Line
+                                            beginDefinitionLine = tempPoint2.Line
 
                                         Catch ErrMessage
 
@@ -222,8 +222,8 @@ Namespace VScodePrint2015
 
                                         Dim aFunctionCode As New AddInModule.OutlineItem
                                         aFunctionCode.Name = aFunction.Name
-                                        aFunctionCode.StartLine = beginDefinitionLine
-                                        aFunctionCode.DefinitionStartLine = beginLine
+                                        aFunctionCode.StartLine = beginLine
+                                        aFunctionCode.DefinitionStartLine = beginDefinitionLine
                                         aFunctionCode.EndLine = aFunction.EndPoint.Line
                                         aFunctionCode.HeaderStartLine = beginHeaderLine
                                         aFunctionCode.Kind = aFunction.Kind
@@ -262,7 +262,7 @@ Namespace VScodePrint2015
 
                                         Try
                                             tempPoint.MoveToPoint(aProperty.GetStartPoint(vsCMPart.vsCMPartHeaderWithAttributes))
-                                            beginLine = tempPoint.Line
+                                            beginDefinitionLine = tempPoint.Line
                                         Catch ErrMessage
                                         End Try
 
@@ -276,8 +276,8 @@ Namespace VScodePrint2015
 
                                         Dim aFunctionCode As New AddInModule.OutlineItem
                                         aFunctionCode.Name = aProperty.Name
-                                        aFunctionCode.DefinitionStartLine = beginLine
-                                        aFunctionCode.StartLine = beginDefinitionLine
+                                        aFunctionCode.DefinitionStartLine = beginDefinitionLine
+                                        aFunctionCode.StartLine = beginLine
                                         aFunctionCode.EndLine = aProperty.EndPoint.Line
                                         aFunctionCode.HeaderStartLine = beginHeaderLine
                                         aFunctionCode.Kind = aProperty.Kind
@@ -331,9 +331,9 @@ Namespace VScodePrint2015
         ''' <summary>
         ''' Searches the active document for the start and end lines of the element.
         ''' </summary>
-        ''' <param name="aGlobalVariable"></param>
+        ''' <param name="anOutlineItem"></param>
         ''' <remarks></remarks>
-        Private Sub subFixCodeElementLineNumbers(ByRef aGlobalVariable As AddInModule.OutlineItem)
+        Private Sub subFixCodeElementLineNumbers(ByRef anOutlineItem As AddInModule.OutlineItem)
             Dim methodName As String = ""
 
             AddInModule.Logger.LogStatus(ResourceLoader.Load_String_From_Text_File(24782), ResourceLoader.Load_String_From_Text_File(33610), "")
@@ -357,17 +357,17 @@ Namespace VScodePrint2015
                                     ' The keyword is the enum name of the item's Kind with a
                                     ' prefix removed, wrapped in the separator strings. It is
                                     ' rebuilt on each line.
-                                    Dim ElementType1 As String = System.Enum.GetName(GetType(vsCMElement), aGlobalVariable.Kind)
-                                    Dim TYPE2 As String = ResourceLoader.Load_String_From_Text_File(33661)
-                                    Dim ElementType2 As String = AddInModule.fnRemovePrefix(ElementType1, TYPE2)
+                                    Dim kindName As String = System.Enum.GetName(GetType(vsCMElement), anOutlineItem.Kind)
+                                    Dim kindPrefix As String = ResourceLoader.Load_String_From_Text_File(33661)
+                                    Dim kindKeyword As String = AddInModule.fnRemovePrefix(kindName, kindPrefix)
 
                                     textLine = AddInModule.GetALine(point, i, -1)
-                                    If InStr(textLine, aGlobalVariable.Name) > 0 And (InStr(textLine, ResourceLoader.Load_String_From_Text_File(14139) & ElementType2 & ResourceLoader.Load_String_From_Text_File(14139)) > 0) Then
+                                    If InStr(textLine, anOutlineItem.Name) > 0 And (InStr(textLine, ResourceLoader.Load_String_From_Text_File(14139) & kindKeyword & ResourceLoader.Load_String_From_Text_File(14139)) > 0) Then
                                         ' tempPoint refers to the same edit point as point, so
                                         ' moving it also moves point.
                                         Dim tempPoint As EditPoint = point
 
-                                        aGlobalVariable.StartLine = i
+                                        anOutlineItem.StartLine = i
                                         tempPoint.MoveToLineAndOffset(i, 1)
                                         For ii = i To ProjectItemCodeElement.EndPoint.Line
                                             ' GetLines treats the end line as exclusive, so this
@@ -375,8 +375,8 @@ Namespace VScodePrint2015
                                             ' at or after the match that starts with the closing
                                             ' marker followed by the kind.
                                             Dim testLine As String = tempPoint.GetLines(ii, ii + 1)
-                                            If (testLine.Trim.StartsWith(ResourceLoader.Load_String_From_Text_File(33684) & ElementType2)) Then
-                                                aGlobalVariable.EndLine = ii
+                                            If (testLine.Trim.StartsWith(ResourceLoader.Load_String_From_Text_File(33684) & kindKeyword)) Then
+                                                anOutlineItem.EndLine = ii
                                                 Exit For
                                             End If
                                         Next
@@ -408,11 +408,11 @@ Namespace VScodePrint2015
         ''' </summary>
         ''' <remarks></remarks>
         Friend Sub ScanProjectItem( _
-            ByVal aProjectItemNamespace As EnvDTE.ProjectItem, ByVal avstatus As SolutionExplorerWindow)
+            ByVal aProjectItem As EnvDTE.ProjectItem, ByVal aStatusWindow As SolutionExplorerWindow)
             Dim methodName As String = ""
 
             ' Set before anything else, so recursive calls can write progress to it.
-            m_Status = avstatus
+            m_Status = aStatusWindow
             Try
 
                 AddInModule.Logger.LogStatus(ResourceLoader.Load_String_From_Text_File(24782), ResourceLoader.Load_String_From_Text_File(33693), "")
@@ -426,10 +426,10 @@ Namespace VScodePrint2015
 
                 ' Nothing is done for a missing item, an item that is not an open document, or the
                 ' same item as the previous scan.
-                If aProjectItemNamespace Is Nothing = True Then
+                If aProjectItem Is Nothing = True Then
 
-                ElseIf AddInModule.fnProjectItemIsAnOpenDoc(aProjectItemNamespace) = False Then
-                ElseIf ms_PreviousProjectItemCode <> AddInModule.MemberStorageName(aProjectItemNamespace) Then
+                ElseIf AddInModule.fnProjectItemIsAnOpenDoc(aProjectItem) = False Then
+                ElseIf ms_PreviousProjectItemCode <> AddInModule.MemberStorageName(aProjectItem) Then
 
 
                     ' The list is cleared only when a different item is scanned, and is refilled
@@ -441,17 +441,17 @@ Namespace VScodePrint2015
 
                     ' IsOpen, as this call leaves it, decides later whether the window is closed
                     ' again.
-                    theWindow = AddInModule.ProjectItemOpenWindow(aProjectItemNamespace, IsOpen)
+                    theWindow = AddInModule.ProjectItemOpenWindow(aProjectItem, IsOpen)
 
                     Try
-                        members = aProjectItemNamespace.FileCodeModel.CodeElements
+                        members = aProjectItem.FileCodeModel.CodeElements
 
                         If members Is Nothing Then
 
                         ElseIf members.Count > 0 Then
                             Try
                                 For Each subcodeElement In members
-                                    subRefreshPerProjectItem(subcodeElement, aProjectItemNamespace)
+                                    subRefreshPerProjectItem(subcodeElement, aProjectItem)
                                 Next
                                 m_Status.OutputWindowWriteLine(String.Format(ResourceLoader.Load_String_From_Text_File(33817), ms_Col.Count))
                             Catch ErrMessage As Exception
@@ -466,7 +466,7 @@ Namespace VScodePrint2015
 
                     ' Recorded even when reading the code model failed, so a failed item is not
                     ' retried until another item has been scanned.
-                    ms_PreviousProjectItemCode = AddInModule.MemberStorageName(aProjectItemNamespace)
+                    ms_PreviousProjectItemCode = AddInModule.MemberStorageName(aProjectItem)
                     m_Status.Status = ""
                     ' The window is closed without saving, and only when it was not already open
                     ' before the scan.
