@@ -20,44 +20,44 @@ Namespace VScodePrint2015
         ''' in the Catch, which first drops the entries mapped before the failure.
         ''' </summary>
         Friend Sub ScanUserRegistry()
-            Dim RegItems() As String
-            Dim DllIDs() As String
-            Dim slItems As New SortedList
-            Dim langid As Integer = AddInModule.GetVsVersion()
+            Dim languageNames() As String
+            Dim extensionNames() As String
+            Dim languageById As New SortedList
+            Dim vsVersion As Integer = AddInModule.GetVsVersion()
             Try
                 ' If the key does not exist, OpenSubKey returns Nothing and the next line throws,
                 ' which sends control to the fixed list.
-                Dim encryptedItems As RegistryKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18201), langid), False)
-                RegItems = encryptedItems.GetSubKeyNames
+                Dim parentKey As RegistryKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18201), vsVersion), False)
+                languageNames = parentKey.GetSubKeyNames
                 Dim i As Integer
                 Dim subKey As RegistryKey
-                For i = 0 To encryptedItems.SubKeyCount - 1
-                    subKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18201), langid) & ResourceLoader.kr(1061) & RegItems(i), False)
+                For i = 0 To parentKey.SubKeyCount - 1
+                    subKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18201), vsVersion) & ResourceLoader.kr(1061) & languageNames(i), False)
                     ' Subkeys with an empty or absent default value are skipped. SortedList.Add
                     ' throws on a default value already seen, and that also ends in the Catch.
                     If CStr(subKey.GetValue("", "")) <> "" Then
-                        slItems.Add(CStr(subKey.GetValue("", "")), RegItems(i))
+                        languageById.Add(CStr(subKey.GetValue("", "")), languageNames(i))
                     End If
                     subKey.Close()
                 Next
-                encryptedItems.Close()
+                parentKey.Close()
 
-                encryptedItems = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18361), langid), False)
-                DllIDs = encryptedItems.GetSubKeyNames
-                For i = 0 To encryptedItems.SubKeyCount - 1
-                    subKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18361), langid) & ResourceLoader.kr(1061) & DllIDs(i), False)
+                parentKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18361), vsVersion), False)
+                extensionNames = parentKey.GetSubKeyNames
+                For i = 0 To parentKey.SubKeyCount - 1
+                    subKey = Registry.Users.OpenSubKey(String.Format(ResourceLoader.kr(18361), vsVersion) & ResourceLoader.kr(1061) & extensionNames(i), False)
 
                     Dim DllID As String = CStr(subKey.GetValue("", ""))
                     If DllID <> "" Then
                         ' Only subkeys whose default value matches one collected in the first pass
                         ' are mapped; the rest are dropped without notice.
-                        If slItems.ContainsKey(DllID) Then
-                            MapExtension(DllIDs(i), CStr(slItems(DllID)))
+                        If languageById.ContainsKey(DllID) Then
+                            MapExtension(extensionNames(i), CStr(languageById(DllID)))
                         End If
                     End If
                     subKey.Close()
                 Next
-                encryptedItems.Close()
+                parentKey.Close()
                 ' These defaults are added only when the registry gave no mapping, because
                 ' MapExtension throws on a key already present.
                 If Not ContainsKey(ResourceLoader.kr(18517)) Then MapExtension(ResourceLoader.kr(18517), ResourceLoader.kr(18526))
