@@ -58,11 +58,11 @@ Public Class clsMessages : Implements IDisposable
   ''' <summary>
   ''' Dictionary - Texts für Kontrollnamen - Userspezifisch 
   ''' </summary>
-  ''' <param name="sSprCod">Sprachkürzel</param>
+  ''' <param name="sKey">Key of the text</param>
   ''' <returns>Sprachtext</returns>
-  Friend Function GetText(ByVal sSprCod As String) As String
+  Friend Function GetText(ByVal sKey As String) As String
     '-----------------------------------------------------------------------
-    Return GetEntryValue(ResourceLoader.kr(23352), sSprCod)
+    Return GetEntryValue(ResourceLoader.kr(23352), sKey)
   End Function
 
   ''' <summary>
@@ -115,8 +115,8 @@ Public Class clsMessages : Implements IDisposable
   ''' <remarks>Es muss dafür gesorgt werden, dass Konstanten-Enumerator und ID in XML Daten sowie Eigenschaft Name übereinstimmen</remarks>
   Friend Overloads Sub LocalizeControls(ByVal sKonstEname As Object, ByVal ParamArray ctlControls() As Object)
     '-----------------------------------------------------------------------
-    For Each cButton As Object In ctlControls
-      LocalizeControl(sKonstEname, cButton)
+    For Each ctlControl As Object In ctlControls
+      LocalizeControl(sKonstEname, ctlControl)
     Next
   End Sub
 
@@ -790,7 +790,7 @@ Public Class clsMessages : Implements IDisposable
         ' Container rekursiv überprüfen.
         If ctlControl.Controls.Count > 0 Then
           ' Children are filled from the same message class. The Boolean result is not used.
-          Dim Temp As Boolean = Me.ApplyTextsToControls(sMsgClass, ctlControl, True)
+          Me.ApplyTextsToControls(sMsgClass, ctlControl, True)
         End If
       Next
 
