@@ -110,54 +110,54 @@ Public Class clsMessages : Implements IDisposable
   ''' <summary>
   ''' Setzt den Text eines Buttons
   ''' </summary>
-  ''' <param name="sKonstEname">Konstante des Enumerators aus Textedatei</param>
+  ''' <param name="owner">Object whose property gives the message class</param>
   ''' <param name="ctlControls">Liste der Controls</param>
   ''' <remarks>Es muss dafür gesorgt werden, dass Konstanten-Enumerator und ID in XML Daten sowie Eigenschaft Name übereinstimmen</remarks>
-  Friend Overloads Sub LocalizeControls(ByVal sKonstEname As Object, ByVal ParamArray ctlControls() As Object)
+  Friend Overloads Sub LocalizeControls(ByVal owner As Object, ByVal ParamArray ctlControls() As Object)
     '-----------------------------------------------------------------------
     For Each ctlControl As Object In ctlControls
-      LocalizeControl(sKonstEname, ctlControl)
+      LocalizeControl(owner, ctlControl)
     Next
   End Sub
 
   ''' <summary>
-  ''' The message class comes by late binding from a property of sKonstEname. The control's Name is
+  ''' The message class comes by late binding from a property of owner. The control's Name is
   ''' the key, so the XML id must equal Name. The lookup goes through AddInModule.MessageCatalog,
   ''' not this instance. Controls of any other type are left unchanged.
   ''' </summary>
-  Friend Overloads Sub LocalizeControl(ByVal sKonstEname As Object, ByVal ctlConrObj As Object)
+  Friend Overloads Sub LocalizeControl(ByVal owner As Object, ByVal ctlConrObj As Object)
     '-----------------------------------------------------------------------
     If TypeOf ctlConrObj Is WpfControls.Button Then
       Dim xButton As WpfControls.Button = ctlConrObj
-      xButton.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xButton.Name)
+      xButton.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xButton.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.CheckBox Then
       Dim xCheckBox As WpfControls.CheckBox = ctlConrObj
-      xCheckBox.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xCheckBox.Name)
+      xCheckBox.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xCheckBox.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.GroupBox Then
       Dim xGroupBox As WpfControls.GroupBox = ctlConrObj
-      xGroupBox.Header = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xGroupBox.Name)
+      xGroupBox.Header = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xGroupBox.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.Label Then
       Dim xLabel As WpfControls.Label = ctlConrObj
-      xLabel.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xLabel.Name)
+      xLabel.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xLabel.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.RadioButton Then
       Dim xRadioButton As WpfControls.RadioButton = ctlConrObj
-      xRadioButton.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xRadioButton.Name)
+      xRadioButton.Content = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xRadioButton.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.TextBox Then
       Dim xTextBox As WpfControls.TextBox = ctlConrObj
-      xTextBox.Text = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xTextBox.Name)
+      xTextBox.Text = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xTextBox.Name)
     ElseIf TypeOf ctlConrObj Is WpfControls.TextBlock Then
       Dim xTextBlock As WpfControls.TextBlock = ctlConrObj
-      xTextBlock.Text = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), xTextBlock.Name)
+      xTextBlock.Text = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), xTextBlock.Name)
     End If
   End Sub
 
   ''' <summary>
   ''' Setzt dem Text für den Tooltip eines Buttons oder Benutzerkontrolle vor
   ''' </summary>
-  ''' <param name="sKonstEname">Konstante in Textdatei</param>
+  ''' <param name="owner">Object whose property gives the message class</param>
   ''' <param name="Button">Button</param>
   ''' <remarks>Es muss dafür gesorgt werden, dass Konstanten-Enumerator und ID in XML Daten sowie Eigenschaft Name übereinstimmen</remarks>
-  Friend Sub SetControlToolTip(ByVal sKonstEname As Object, ByVal Button As Object)
+  Friend Sub SetControlToolTip(ByVal owner As Object, ByVal Button As Object)
     '-----------------------------------------------------------------------
 
     Dim oButton As WpfControls.Button = Button
@@ -166,7 +166,7 @@ Public Class clsMessages : Implements IDisposable
     ' comes from that entry's value attribute through GetTrimmedValue, not from the tooltip
     ' attribute.
     Dim sKey As String = String.Format(ResourceLoader.kr(23946), oButton.Name)
-    oButton.ToolTip = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(sKonstEname, ResourceLoader.kr(23937), CallType.Get)), sKey)
+    oButton.ToolTip = AddInModule.MessageCatalog.GetTrimmedValue(CStr(CallByName(owner, ResourceLoader.kr(23937), CallType.Get)), sKey)
 
   End Sub
 
@@ -177,7 +177,7 @@ Public Class clsMessages : Implements IDisposable
   ''' <param name="Node">Element</param>
   ''' <param name="SubNode">SubElement</param>
   ''' <returns></returns>
-  Friend Function GetAttributeValue(ByVal Key As String, ByVal Node As String, ByVal SubNode As String, ByVal bLokal As Boolean) As String
+  Friend Function GetAttributeValue(ByVal Key As String, ByVal Node As String, ByVal SubNode As String, ByVal bLocal As Boolean) As String
     '-----------------------------------------------------------------------
     Dim sText As String = ""
     Try
@@ -186,7 +186,7 @@ Public Class clsMessages : Implements IDisposable
       Dim eleSpr As XmlElement
       ' Returns "" when any of the three levels is missing or the lookup throws. Exit Try jumps
       ' past End Try to the Return.
-      If bLokal Then
+      If bLocal Then
         eleControl = XDMessageTextLocal.SelectSingleNode(ResourceLoader.kr(23802) & Key & ResourceLoader.kr(23873))
       Else
         eleControl = XDMessageText.SelectSingleNode(ResourceLoader.kr(23802) & Key & ResourceLoader.kr(23873))
@@ -551,13 +551,13 @@ Public Class clsMessages : Implements IDisposable
     Return GetEntryValue(sMsgClass, sKey.Trim())
   End Function
 
-  Friend Function FindEntryElement(ByVal sMsgClass As String, ByVal sKey As String, ByVal bLokal As Boolean) As XmlElement
+  Friend Function FindEntryElement(ByVal sMsgClass As String, ByVal sKey As String, ByVal bLocal As Boolean) As XmlElement
     '-----------------------------------------------------------------------
     Dim eleEntry As XmlElement = Nothing
 
     Try
       Dim eleControls As XmlElement
-      If bLokal Then
+      If bLocal Then
         eleControls = XDMessageTextLocal.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
       Else
         eleControls = XDMessageText.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
@@ -576,13 +576,13 @@ Public Class clsMessages : Implements IDisposable
 
   End Function
 
-  Friend Sub SetEntryValue(ByVal sMsgClass As String, ByVal sKey As String, ByVal sValue As String, ByVal bLokal As Boolean)
+  Friend Sub SetEntryValue(ByVal sMsgClass As String, ByVal sKey As String, ByVal sValue As String, ByVal bLocal As Boolean)
     '-----------------------------------------------------------------------
     Dim eleEntry As XmlElement = Nothing
 
     Try
       Dim eleControls As XmlElement
-      If bLokal Then
+      If bLocal Then
         eleControls = XDMessageTextLocal.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
       Else
         eleControls = XDMessageText.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
@@ -603,13 +603,13 @@ Public Class clsMessages : Implements IDisposable
 
   End Sub
 
-  Friend Sub SetEntryToolTip(ByVal sMsgClass As String, ByVal sKey As String, ByVal sToolTip As String, ByVal bLokal As Boolean)
+  Friend Sub SetEntryToolTip(ByVal sMsgClass As String, ByVal sKey As String, ByVal sToolTip As String, ByVal bLocal As Boolean)
     '-----------------------------------------------------------------------
     Dim eleEntry As XmlElement = Nothing
 
     Try
       Dim eleControls As XmlElement
-      If bLokal Then
+      If bLocal Then
         eleControls = XDMessageTextLocal.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
       Else
         eleControls = XDMessageText.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
@@ -628,14 +628,14 @@ Public Class clsMessages : Implements IDisposable
 
   End Sub
 
-  Friend Function GetEntryChildren(ByVal sMsgClass As String, ByVal bLokal As Boolean) As XmlNodeList
+  Friend Function GetEntryChildren(ByVal sMsgClass As String, ByVal bLocal As Boolean) As XmlNodeList
     '-----------------------------------------------------------------------
     Dim eleControls As XmlElement
     Dim nodControls As XmlNodeList = Nothing
 
     Try
 
-      If bLokal Then
+      If bLocal Then
         eleControls = XDMessageTextLocal.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
       Else
         eleControls = XDMessageText.SelectSingleNode(ResourceLoader.kr(23802) & sMsgClass & ResourceLoader.kr(23873))
