@@ -16,10 +16,10 @@ Namespace Support
         Private m_FieldTypes As Hashtable = New Hashtable()
 
         ''' <summary>
-        ''' Every property below reads or writes through m_XlDoc, so it must be assigned before any
+        ''' Every property below reads or writes through m_JobData, so it must be assigned before any
         ''' of them is used, or a NullReferenceException follows.
         ''' </summary>
-        Private m_XlDoc As PrintJobData
+        Private m_JobData As PrintJobData
 
         Private disposedValue As Boolean
 
@@ -29,25 +29,25 @@ Namespace Support
 
         Friend ReadOnly Property HasHeader() As Boolean
             Get
-                Return m_XlDoc.HasHeader
+                Return m_JobData.HasHeader
             End Get
         End Property
 
         Friend ReadOnly Property HasFooter() As Boolean
             Get
-                Return m_XlDoc.HasFooter
+                Return m_JobData.HasFooter
             End Get
         End Property
 
         Friend ReadOnly Property ShowLineNumbers() As Boolean
             Get
-                Return m_XlDoc.ShowLineNumbers
+                Return m_JobData.ShowLineNumbers
             End Get
         End Property
 
         Friend ReadOnly Property PrintBackground() As Boolean
             Get
-                Return m_XlDoc.PrintBackground
+                Return m_JobData.PrintBackground
             End Get
         End Property
 
@@ -57,33 +57,33 @@ Namespace Support
         ''' </summary>
         Friend Property KeywordList() As String()
             Get
-                Return m_XlDoc.KeywordList
+                Return m_JobData.KeywordList
             End Get
             Set(value As String())
-                m_XlDoc.KeywordList = value
+                m_JobData.KeywordList = value
             End Set
         End Property
 
         Friend Property PageNumber() As Long
             Get
-                Return m_XlDoc.PageNumber
+                Return m_JobData.PageNumber
             End Get
             Set(value As Long)
                 ' CInt throws OverflowException for values outside the Integer range, for example
                 ' 3,000,000,000.
-                m_XlDoc.PageNumber = CInt(value)
+                m_JobData.PageNumber = CInt(value)
             End Set
         End Property
 
         Friend ReadOnly Property TotalPages() As Long
             Get
-                Return m_XlDoc.TotalPages
+                Return m_JobData.TotalPages
             End Get
         End Property
 
         Friend ReadOnly Property IsColor() As Boolean
             Get
-                Return m_XlDoc.IsColor
+                Return m_JobData.IsColor
             End Get
         End Property
 
@@ -105,7 +105,7 @@ Namespace Support
                     m_Fields.Clear()
                     m_FieldTypes.Clear()
                 End If
-                m_XlDoc = Nothing
+                m_JobData = Nothing
                 disposedValue = True
             End If
         End Sub
