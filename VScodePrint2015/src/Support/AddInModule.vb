@@ -24,7 +24,7 @@ Namespace Support
     Friend MessageCatalog As Global.VScodePrint2015.clsMessages
     Friend ActiveCulture As Global.VScodePrint2015.clsCulture
     Friend ExtensionsHelper As Global.VScodePrint2015.clsFleExtensions
-    Friend ActiveParseOptions As New ParseFlags
+    Friend ActiveParseOptions As New HostFeatureFlags
     Friend Logger As New TraceLogger
     Friend ProgressItem As New ProgressLog
     Friend ControlBinder As New ControlLocalizer
@@ -56,7 +56,7 @@ Namespace Support
     Friend SourcePath As String
     Friend FooterText As String
     Friend HeaderText As String
-    Friend EmptyText As String
+    Friend DebugTraceFile As String
     Friend InvariantCultureInfo As CultureInfo = CultureInfo.InvariantCulture
 
     Friend ReadOnly Property IsDeveloper As Boolean
@@ -561,7 +561,7 @@ Namespace Support
   ''' <summary>
   ''' Which project kinds the host knows and which printer features are supported.
   ''' </summary>
-  Friend Class ParseFlags
+  Friend Class HostFeatureFlags
     Friend m_CSharp_sproj_present As Boolean
     Friend m_CSharp_csproj_present As Boolean
     Friend m_VB_sproj_present As Boolean

@@ -11,13 +11,13 @@ Namespace Support
         Private Shared strFileDirectoryName As String
         Private Shared strFileName As String
 
-        Private Shared outputWin As System.IO.FileStream
+        Private Shared logStream As System.IO.FileStream
 
         Friend Sub New()
             m_TraceSwitch = New BooleanSwitch(ResourceLoader.Load_String_From_Text_File(35041), ResourceLoader.Load_String_From_Text_File(35062))
             mo_TraceSwitch = New TraceSwitch(ResourceLoader.Load_String_From_Text_File(35147), ResourceLoader.Load_String_From_Text_File(35172))
             ' Now.Ticks makes the temporary file name differ on each construction.
-            AddInModule.EmptyText = System.IO.Path.Combine(System.IO.Path.GetTempPath(), My.Application.Info.AssemblyName & String.Format(ResourceLoader.Load_String_From_Text_File(35496), Now.Ticks))
+            AddInModule.DebugTraceFile = System.IO.Path.Combine(System.IO.Path.GetTempPath(), My.Application.Info.AssemblyName & String.Format(ResourceLoader.Load_String_From_Text_File(35496), Now.Ticks))
         End Sub
 
         ''' <summary>
@@ -54,9 +54,9 @@ Namespace Support
         ''' Closes the file opened before and opens fileName for appending.
         ''' </summary>
         Private Sub OpenLogFile(ByVal fileName As String)
-            If outputWin IsNot Nothing Then outputWin.Close()
+            If logStream IsNot Nothing Then logStream.Close()
             strFileDirectoryName = System.IO.Path.GetDirectoryName(fileName)
-            outputWin = New System.IO.FileStream(fileName, System.IO.FileMode.Append, System.IO.FileAccess.Write, System.IO.FileShare.Read)
+            logStream = New System.IO.FileStream(fileName, System.IO.FileMode.Append, System.IO.FileAccess.Write, System.IO.FileShare.Read)
         End Sub
 
     End Class

@@ -2,12 +2,12 @@ Namespace Support
     Friend Class TraceLogger
         Private Shared m_TraceSwitch As BooleanSwitch
         Private Shared mo_TraceSwitch As TraceSwitch
-        Private objWatchClass As System.Diagnostics.Stopwatch = New System.Diagnostics.Stopwatch
+        Private m_Stopwatch As System.Diagnostics.Stopwatch = New System.Diagnostics.Stopwatch
         ''' <summary>
         ''' Each instance creates a listener on a file in the temporary folder, named from the
         ''' assembly name plus a suffix.
         ''' </summary>
-        Private mtraceListner As System.Diagnostics.TextWriterTraceListener = New System.Diagnostics.TextWriterTraceListener(System.IO.Path.Combine(System.IO.Path.GetTempPath(), My.Application.Info.AssemblyName & ResourceLoader.Load_String_From_Text_File(25429)))
+        Private m_TraceListener As System.Diagnostics.TextWriterTraceListener = New System.Diagnostics.TextWriterTraceListener(System.IO.Path.Combine(System.IO.Path.GetTempPath(), My.Application.Info.AssemblyName & ResourceLoader.Load_String_From_Text_File(25429)))
 
         Friend Sub New()
 
@@ -30,7 +30,7 @@ Namespace Support
         ''' Lines reach the file only while the trace switch or DetailedLogging is on.
         ''' </summary>
         Friend Sub WriteLog(text As String)
-            If m_TraceSwitch.Enabled OrElse DetailedLogging Then mtraceListner.WriteLine(String.Format(AddInModule.InvariantCultureInfo, "{0:o} {1}", Now, text))
+            If m_TraceSwitch.Enabled OrElse DetailedLogging Then m_TraceListener.WriteLine(String.Format(AddInModule.InvariantCultureInfo, "{0:o} {1}", Now, text))
         End Sub
 
         Friend Sub WriteSection(text As String)
@@ -50,19 +50,19 @@ Namespace Support
         ''' Logs info with the milliseconds since the stopwatch last restarted.
         ''' </summary>
         Friend Sub WriteStatus(className As String, funcName As String, info As String)
-            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0}.{1}: {2} ({3} ms)", className, funcName, info, objWatchClass.ElapsedMilliseconds))
+            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0}.{1}: {2} ({3} ms)", className, funcName, info, m_Stopwatch.ElapsedMilliseconds))
         End Sub
 
         ''' <summary>
         ''' Logs text with the elapsed milliseconds; restart starts the stopwatch again from 0.
         ''' </summary>
         Friend Sub WriteStatus(text As String, restart As Boolean)
-            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0} ({1} ms)", text, objWatchClass.ElapsedMilliseconds))
-            If restart Then objWatchClass.Restart()
+            WriteLog(String.Format(AddInModule.InvariantCultureInfo, "{0} ({1} ms)", text, m_Stopwatch.ElapsedMilliseconds))
+            If restart Then m_Stopwatch.Restart()
         End Sub
 
         Friend Sub WriteStatus()
-            mtraceListner.Flush()
+            m_TraceListener.Flush()
         End Sub
 
         Friend Sub LogStatus(className As String, funcName As String, info As String)
