@@ -39,9 +39,9 @@ Namespace Support
         End Sub
 
 
-        Friend Sub New(ByVal strXML As String)
+        Friend Sub New(ByVal content As String)
 
-            charArray = strXML.ToCharArray()
+            charArray = content.ToCharArray()
             intOffset = 0
             intMaxOffset = charArray.Length
 

@@ -4,8 +4,7 @@ Namespace Support
         Public Overridable ReadOnly Property Handle() As IntPtr Implements System.Windows.Forms.IWin32Window.Handle
             Get
                 ' The handle is read on every call, so it follows the current host main window.
-                Dim hwnd As IntPtr = AddInModule.HostApplication.MainWindow.HWnd
-                Return hwnd
+                Return AddInModule.HostApplication.MainWindow.HWnd
             End Get
         End Property
 

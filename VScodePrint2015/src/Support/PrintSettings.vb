@@ -65,7 +65,6 @@ Namespace Support
             _outline = New AddInModule.FileNames()
             _isReady = False
             disposedValue = False
-            _isReady = False
         End Sub
 #End Region
 

@@ -13,7 +13,7 @@ Namespace Support
         ''' <summary>
         ''' Carries the old and new value of one attribute on the named entry.
         ''' </summary>
-        Friend Delegate Sub AttributeChangedHandler(ByVal Name As String, ByVal AttributeName As String, ByVal OldVAlue As String, ByVal NewValue As String)
+        Friend Delegate Sub AttributeChangedHandler(ByVal Name As String, ByVal AttributeName As String, ByVal OldValue As String, ByVal NewValue As String)
         Friend Event AttributeChanged As AttributeChangedHandler
 
         Private Const RootName As String = "settings"
