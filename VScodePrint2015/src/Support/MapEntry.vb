@@ -5,7 +5,7 @@ Namespace Support
     ''' writable after construction.
     ''' </summary>
     Friend Class MapEntry
-        Private m_Extensions As String
+        Private m_Extension As String
 
         Private m_Language As AddInModule.StageKind
 
@@ -16,9 +16,9 @@ Namespace Support
 
         End Sub
 
-        Public Sub New(extensions As String, language As AddInModule.StageKind)
+        Public Sub New(extension As String, language As AddInModule.StageKind)
 
-            m_Extensions = extensions
+            m_Extension = extension
 
             m_Language = language
 
@@ -27,11 +27,11 @@ Namespace Support
         Friend Property Key() As String
             Get
 
-                Return m_Extensions
+                Return m_Extension
             End Get
             Set(value As String)
 
-                m_Extensions = value
+                m_Extension = value
 
             End Set
         End Property
