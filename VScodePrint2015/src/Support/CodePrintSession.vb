@@ -22,7 +22,7 @@ Namespace Support
         'for our application
         Private m_outLine As Outline = Nothing
         Private oPreview As S1PrintPreviewControl
-        Private itmponiter As Integer
+        Private itemPointer As Integer
         Private lastActivePage As Integer
         Private oStyle As C1.C1Preview.Style
         Private m_bAttachToTheme As Boolean
@@ -68,43 +68,43 @@ Namespace Support
         ''' These getters return the field as it is, which stays Nothing until a renderer has been
         ''' assigned.
         ''' </summary>
-        Friend ReadOnly Property SolutionReader() As RenderBasic
+        Friend ReadOnly Property BasicRenderer() As RenderBasic
             Get
                 Return m_renderBasic
             End Get
         End Property
 
-        Friend ReadOnly Property ProjectScanner() As RenderCpp
+        Friend ReadOnly Property CppRenderer() As RenderCpp
             Get
                 Return m_renderCpp
             End Get
         End Property
 
-        Friend ReadOnly Property ItemFilter() As RenderCss
+        Friend ReadOnly Property CssRenderer() As RenderCss
             Get
                 Return m_renderCss
             End Get
         End Property
 
-        Friend ReadOnly Property ReportBuilder() As BasicPageRenderer
+        Friend ReadOnly Property JScriptRenderer() As BasicPageRenderer
             Get
                 Return m_basicPageRenderer
             End Get
         End Property
 
-        Friend ReadOnly Property ErrorLogger() As FontMappedRenderer
+        Friend ReadOnly Property PlainTextRenderer() As FontMappedRenderer
             Get
                 Return m_fontMappedRenderer
             End Get
         End Property
 
-        Friend ReadOnly Property OutputWriter() As BasicTableRenderer
+        Friend ReadOnly Property CSharpRenderer() As BasicTableRenderer
             Get
                 Return m_basicTableRenderer
             End Get
         End Property
 
-        Friend ReadOnly Property TemplateResolver() As TextPageRenderer
+        Friend ReadOnly Property VBScriptRenderer() As TextPageRenderer
             Get
                 Return m_textPageRenderer
             End Get
