@@ -9,7 +9,7 @@ Namespace Support
         Private Const cModulename As String = "clsRenderBase"
 
         Private mStyle As Style
-        Private mDocOutput As SolutionExplorerWindow
+        Private mWindow As SolutionExplorerWindow
         Private mRenderSourceCode As S1RenderSourceCode
         Private miCurrentLine As Integer
         Private mOutlinesByEndLineNumber As SortedList
@@ -18,11 +18,11 @@ Namespace Support
         Private mOptions As PrintJobData
         Private mblnStopped As Boolean = True
 
-        Friend Sub New(ByRef RenderworkCode As S1RenderSourceCode, ByRef DocOutput As SolutionExplorerWindow,
+        Friend Sub New(ByRef RenderSourceCode As S1RenderSourceCode, ByRef Window As SolutionExplorerWindow,
                        ByVal Outlines As SortedList)
-            Me.mRenderSourceCode = RenderworkCode
+            Me.mRenderSourceCode = RenderSourceCode
             Me.mRenderSourceCode.OutlinesByStartLineNumber = Outlines
-            Me.mDocOutput = DocOutput
+            Me.mWindow = Window
             Me.mOutlinesByStartLineNumber = Outlines
             Me.mblnClosedOutlines = False
             Me.mRenderSourceCode.OutputCodeInClosedOutlines = AddInModule.PrintSettings.RenderToPageView.AutoCollapse
@@ -88,7 +88,7 @@ Namespace Support
 #End Region
 
 #Region "Private Properties"
-        Private ReadOnly Property FullName() As String
+        Private ReadOnly Property SolutionName() As String
             Get
                 Dim solutionPath As String = AddInModule.HostApplication.Solution.FullName
                 Dim loc As Integer = solutionPath.LastIndexOf(ResourceLoader.GetString(1061))
@@ -99,10 +99,7 @@ Namespace Support
 
                 Else
 
-                    Dim FileDirectory As String = solutionPath.Substring(loc + 1)
-
-                    Dim AddLB As String = ResourceLoader.GetString(1064)
-                    solutionPath = AddInModule.AdjustString(FileDirectory, AddLB)
+                    solutionPath = AddInModule.RemoveText(solutionPath.Substring(loc + 1), ResourceLoader.GetString(1064))
 
                 End If
 

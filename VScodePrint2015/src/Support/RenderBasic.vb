@@ -15,30 +15,30 @@ Namespace Support
         Private miIndentLevel As Integer
         Private mCurrentOutline As BelveNex.Outlines.Outline
         Private mStyle As Style
-        Private mBasicProperties As IndexCache
+        Private mIndexCache As IndexCache
         Private mRenderSourceCode As S1RenderSourceCode
-        Private mlegacyRenderSourceCode As BasicParser
-        Private mVariables As SortedList
+        Private mParser As BasicParser
+        Private mOutlines As SortedList
         Private mSymbolType As AddInModule.ElementTag
         Private mConnectionAnalyser As ConnectionAnalyser
         Private mInDim As Boolean
         Private mblnSuppressLine As Boolean
 
-        Friend Sub New(ByVal DocOutput As SolutionExplorerWindow, ByRef RenderworkCode As S1RenderSourceCode,
-                       ByRef SourceCodeProperties As SortedList, ByRef BasicProperties As IndexCache,
-                       ByRef BasicVariables As SortedList)
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, ByRef RenderSourceCode As S1RenderSourceCode,
+                       ByRef SourceCodeProperties As SortedList, ByRef Cache As IndexCache,
+                       ByRef Outlines As SortedList)
 
-            MyBase.New(RenderworkCode, DocOutput, BasicVariables)
+            MyBase.New(RenderSourceCode, Window, Outlines)
 
-            Me.mRenderSourceCode = RenderworkCode
+            Me.mRenderSourceCode = RenderSourceCode
 
-            Me.mVariables = BasicVariables
+            Me.mOutlines = Outlines
             Me.mhtDeclaredVariables = SourceCodeProperties
-            Me.mBasicProperties = BasicProperties
+            Me.mIndexCache = Cache
             Me.mblnInBlock = False
             Me.mInIF = False
 
-            Me.mlegacyRenderSourceCode = New BasicParser()
+            Me.mParser = New BasicParser()
             Me.mConnectionAnalyser = New ConnectionAnalyser()
 
         End Sub
@@ -54,7 +54,7 @@ Namespace Support
 
         Protected Overrides ReadOnly Property Parser() As LineParser
             Get
-                Return mlegacyRenderSourceCode
+                Return mParser
             End Get
         End Property
 

@@ -17,29 +17,29 @@ Namespace Support
         Private mCurrentOutline As BelveNex.Outlines.Outline
         Private mStyle As Style
         Private mstrBlockVariable As String
-        Private mBasicProperties As IndexCache
-        Private mlegacyRenderSourceCode As CppParser
+        Private mIndexCache As IndexCache
+        Private mParser As CppParser
         Private mRenderSourceCode As S1RenderSourceCode
-        Private mVariables As SortedList
+        Private mOutlines As SortedList
         Private mSymbolType As AddInModule.ElementTag
         Private mConnectionAnalyser As ConnectionAnalyser
         Private blnIsDecl As Boolean
 
-        Friend Sub New(ByVal DocOutput As SolutionExplorerWindow, ByRef RenderworkCode As S1RenderSourceCode,
-                       ByRef SourceCodeProperties As SortedList, ByRef BasicProperties As IndexCache,
-                       ByRef CppVariables As SortedList)
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, ByRef RenderSourceCode As S1RenderSourceCode,
+                       ByRef SourceCodeProperties As SortedList, ByRef Cache As IndexCache,
+                       ByRef Outlines As SortedList)
 
-            MyBase.New(RenderworkCode, DocOutput, CppVariables)
+            MyBase.New(RenderSourceCode, Window, Outlines)
 
-            Me.mRenderSourceCode = RenderworkCode
+            Me.mRenderSourceCode = RenderSourceCode
 
 
-            Me.mVariables = CppVariables
+            Me.mOutlines = Outlines
             Me.mhtDeclaredVariables = SourceCodeProperties
-            Me.mBasicProperties = BasicProperties
+            Me.mIndexCache = Cache
             Me.mblnInBlock = False
             Me.blnInIF = False
-            Me.mlegacyRenderSourceCode = New CppParser()
+            Me.mParser = New CppParser()
             Me.mConnectionAnalyser = New ConnectionAnalyser()
         End Sub
 
@@ -54,7 +54,7 @@ Namespace Support
 
         Protected Overrides ReadOnly Property Parser() As LineParser
             Get
-                Return mlegacyRenderSourceCode
+                Return mParser
             End Get
         End Property
 

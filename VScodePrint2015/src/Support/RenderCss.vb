@@ -17,33 +17,33 @@ Namespace Support
         Private mCurrentOutline As BelveNex.Outlines.Outline
         Private mStyle As Style
         Private mstrBlockVariable As String
-        Private mBasicProperties As New IndexCache()
-        Private mlegacyRenderSourceCode As ParserState
+        Private mIndexCache As New IndexCache()
+        Private mParser As ParserState
         Private mRenderSourceCode As S1RenderSourceCode
-        Private mVariables As SortedList
+        Private mOutlines As SortedList
         Private mDocumentKind As AddInModule.DocumentKind
         Private mSymbolType As AddInModule.ElementTag
         Private mblnIsDecl As Boolean
 
-        Friend Sub New(ByVal DocOutput As SolutionExplorerWindow, ByRef RenderworkCode As S1RenderSourceCode,
-                       ByRef SourceCodeProperties As SortedList, ByRef BasicProperties As IndexCache,
-                       ByRef CSSVariables As SortedList)
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, ByRef RenderSourceCode As S1RenderSourceCode,
+                       ByRef SourceCodeProperties As SortedList, ByRef Cache As IndexCache,
+                       ByRef Outlines As SortedList)
 
-            MyBase.New(RenderworkCode, DocOutput, CSSVariables)
+            MyBase.New(RenderSourceCode, Window, Outlines)
 
-            Me.mRenderSourceCode = RenderworkCode
+            Me.mRenderSourceCode = RenderSourceCode
 
             Me.mhtDeclaredVariables = SourceCodeProperties
-            Me.mBasicProperties = BasicProperties
-            Me.mVariables = CSSVariables
+            Me.mIndexCache = Cache
+            Me.mOutlines = Outlines
             Me.mblnInIF = False
             Me.mblnInBlock = False
-            Me.mlegacyRenderSourceCode = New ParserState()
+            Me.mParser = New ParserState()
         End Sub
 
         Protected Overrides ReadOnly Property Parser() As LineParser
             Get
-                Return mlegacyRenderSourceCode
+                Return mParser
             End Get
         End Property
 
