@@ -17,7 +17,7 @@ Namespace Support
         Private m_IndexCache As IndexCache
         Private m_Parser As JScriptParser
         Private m_RenderSource As BelveNex.PrintPreview.S1RenderSourceCode
-        Private m_TextList As SortedList
+        Private m_Outlines As SortedList
         Private m_ElementTag As AddInModule.ElementTag
         Private m_Analyser As ConnectionAnalyser
         Private Const MODULE_NAME As String = "clsRenderBasic"
@@ -46,12 +46,12 @@ Namespace Support
 
         End Property
 
-        Friend Sub New(ByVal App As SolutionExplorerWindow, _
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, _
                             ByRef rs As BelveNex.PrintPreview.S1RenderSourceCode, _
                             ByRef NewPictureList As SortedList, _
                             ByRef Cache As IndexCache, _
-                            ByRef TextList As SortedList)
-            MyBase.New(rs, App, TextList)
+                            ByRef Outlines As SortedList)
+            MyBase.New(rs, Window, Outlines)
 
             ' NewPictureList bleibt eine reine ReferenceListe
 
@@ -60,7 +60,7 @@ Namespace Support
             ' on both sides hold one object and see each other's changes.
             m_PictureList = NewPictureList
             m_IndexCache = Cache
-            m_TextList = TextList
+            m_Outlines = Outlines
             ' Parsing state starts outside any string or comment.
             m_InString = False
             m_InComment = False
@@ -114,7 +114,7 @@ Namespace Support
         Private m_SearchState As AddInModule.SearchState
         Private m_Style As C1.C1Preview.Style
         Private m_UseFontMap As Boolean
-        Private m_App As SolutionExplorerWindow
+        Private m_Window As SolutionExplorerWindow
         Private m_CurrentLine As String
         Private m_FontMap As FontMap
         Private m_IndexCache As New IndexCache
@@ -122,7 +122,7 @@ Namespace Support
         Private m_BasicRenderer As RenderBasic
         Private m_TableRenderer As BasicTableRenderer
         Private m_RenderSource As BelveNex.PrintPreview.S1RenderSourceCode
-        Private m_TextList As SortedList
+        Private m_Outlines As SortedList
         Private m_DocumentKind As AddInModule.DocumentKind
         Private m_ElementTag As AddInModule.ElementTag
         Private m_LastDocumentKind As AddInModule.DocumentKind
@@ -216,29 +216,29 @@ Namespace Support
         End Class
 
 
-        Friend Sub New(ByVal App As SolutionExplorerWindow, _
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, _
                             ByRef rs As BelveNex.PrintPreview.S1RenderSourceCode, _
                             ByRef NewPictureList As SortedList, _
                             ByRef Cache As IndexCache, _
-                            ByRef TextList As SortedList)
-            MyBase.New(rs, App, TextList)
+                            ByRef Outlines As SortedList)
+            MyBase.New(rs, Window, Outlines)
 
             ' NewPictureList bleibt eine reine ReferenceListe
 
-            m_App = App
+            m_Window = Window
             m_RenderSource = rs
             m_PictureList = NewPictureList
             ' The caller's cache replaces the IndexCache created in the field initializer.
             m_IndexCache = Cache
-            m_TextList = TextList
+            m_Outlines = Outlines
             m_InString = False
             m_InComment = False
             m_Context = New ParseContext
-            ' Both nested renderers receive the same picture list, cache and text list as this
+            ' Both nested renderers receive the same picture list, cache and outlines as this
             ' renderer. They must be built after those fields are assigned above, or they would
             ' receive the earlier values.
-            m_BasicRenderer = New RenderBasic(m_App, m_RenderSource, m_PictureList, m_IndexCache, m_TextList)
-            m_TableRenderer = New BasicTableRenderer(m_App, m_RenderSource, m_PictureList, m_IndexCache, m_TextList)
+            m_BasicRenderer = New RenderBasic(m_Window, m_RenderSource, m_PictureList, m_IndexCache, m_Outlines)
+            m_TableRenderer = New BasicTableRenderer(m_Window, m_RenderSource, m_PictureList, m_IndexCache, m_Outlines)
             m_FontMap = New FontMap
             m_UseFontMap = True
             m_SearchState = New AddInModule.SearchState
@@ -425,7 +425,7 @@ Namespace Support
         Private m_RowCount As Integer = 0
         Private m_Table As C1.C1Preview.RenderTable
         Private m_Document As BelveNex.PrintPreview.S1PrintDocument
-        Private m_App As SolutionExplorerWindow
+        Private m_Window As SolutionExplorerWindow
         Private m_Disposed As Boolean
 
         Private ReadOnly Property PrintableWidth() As Long
@@ -487,7 +487,7 @@ Namespace Support
         Private m_IndexCache As IndexCache
         Private m_Parser As SharpParser
         Private m_RenderSource As BelveNex.PrintPreview.S1RenderSourceCode
-        Private m_TextList As SortedList
+        Private m_Outlines As SortedList
         Private m_ElementTag As AddInModule.ElementTag
         Private m_Analyser As ConnectionAnalyser
         Private Const MODULE_NAME As String = "clsRenderBasic"
@@ -512,12 +512,12 @@ Namespace Support
 
         End Property
 
-        Friend Sub New(ByVal App As SolutionExplorerWindow, _
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, _
                             ByRef rs As BelveNex.PrintPreview.S1RenderSourceCode, _
                             ByRef NewPictureList As SortedList, _
                             ByRef Cache As IndexCache, _
-                            ByRef TextList As SortedList)
-            MyBase.New(rs, App, TextList)
+                            ByRef Outlines As SortedList)
+            MyBase.New(rs, Window, Outlines)
 
             ' NewPictureList bleibt eine reine ReferenceListe
 
@@ -526,7 +526,7 @@ Namespace Support
             ' setter changes the caller's list.
             m_PictureList = NewPictureList
             m_IndexCache = Cache
-            m_TextList = TextList
+            m_Outlines = Outlines
             m_InString = False
             m_InComment = False
             m_Parser = New SharpParser
@@ -570,17 +570,17 @@ Namespace Support
         Private m_IndexCache As IndexCache
         Private m_RenderSource As BelveNex.PrintPreview.S1RenderSourceCode
         Private m_Parser As BasicParser
-        Private m_TextList As SortedList
+        Private m_Outlines As SortedList
         Private m_ElementTag As AddInModule.ElementTag
         Private m_Analyser As ConnectionAnalyser
         Private m_Disposed As Boolean
 
-        Friend Sub New(ByVal App As SolutionExplorerWindow, _
+        Friend Sub New(ByVal Window As SolutionExplorerWindow, _
                             ByRef rs As BelveNex.PrintPreview.S1RenderSourceCode, _
                             ByRef NewPictureList As SortedList, _
                             ByRef Cache As IndexCache, _
-                            ByRef TextList As SortedList)
-            MyBase.New(rs, App, TextList)
+                            ByRef Outlines As SortedList)
+            MyBase.New(rs, Window, Outlines)
 
             ' NewPictureList bleibt eine reine ReferenceListe
 
@@ -589,7 +589,7 @@ Namespace Support
             ' the caller passed, including Nothing.
             m_PictureList = NewPictureList
             m_IndexCache = Cache
-            m_TextList = TextList
+            m_Outlines = Outlines
             m_InString = False
             m_InComment = False
             m_Parser = New BasicParser
