@@ -7,7 +7,7 @@ Namespace Support
         Private Const SOURCE_CLASS_NAME As String = "clsCodeProcessor"
 
 #Region " Member Variables and controlling stuff here"
-        Private m_llngPrintPosn As Long
+        Private m_lngPrintPosn As Long
         Private m_blnIsVB6 As Boolean
         Private m_strFilePath As String         ' this holds the file path of the selected item TO BE printed
         Private m_blnPrintWholeSol As Boolean   ' variable to hold whether to print whole sol or just project or just file
