@@ -7,15 +7,15 @@ Namespace VScodePrint2015
 ''' </summary>
 Public Class ColorEventArgs
     Inherits EventArgs
-    Private vm As Color
+    Private m_Color As Color
 
     Public Sub New(ByVal newcolor As Color)
 
-        vm = newcolor
+        m_Color = newcolor
     End Sub
     Public ReadOnly Property color As Color
         Get
-            Return vm
+            Return m_Color
         End Get
     End Property
 End Class

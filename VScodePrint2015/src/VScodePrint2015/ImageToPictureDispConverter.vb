@@ -18,8 +18,7 @@ Public Class ImageToPictureDispConverter
 
     Friend Function imageToPictureDisp(ByVal image As Image) As stdole.IPictureDisp
 
-        Dim p As stdole.IPictureDisp = CType(AxHost.GetIPictureDispFromPicture(image), stdole.IPictureDisp)
-        Return p
+        Return CType(AxHost.GetIPictureDispFromPicture(image), stdole.IPictureDisp)
     End Function
 End Class
 End Namespace

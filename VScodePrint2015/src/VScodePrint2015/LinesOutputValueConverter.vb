@@ -14,16 +14,16 @@ Public Class LinesOutputValueConverter
         Throw New NotSupportedException(Support.ResourceLoader.kr(65855))
     End Function
 
-    Private Function Converter(S As Object, T As Type, D As Object, E As CultureInfo) _
+    Private Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) _
     As Object Implements IValueConverter.Convert
 
-        ' S fills the format text from kr(65894), using the invariant culture whatever E holds.
+        ' value fills the format text from kr(65894) in the invariant culture, whatever culture is passed.
         Return String.Format(CultureInfo.InvariantCulture,
                              Support.ResourceLoader.kr(65894),
-                             S)
+                             value)
     End Function
 
-    Private Function ConverterBack(S As Object, T As Type, D As Object, E As CultureInfo) _
+    Private Function ConverterBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) _
     As Object Implements IValueConverter.ConvertBack
         Throw New NotImplementedException()
     End Function

@@ -12,7 +12,7 @@ Public Class ucArrow
 
 #End Region
 
-#Region "DependancyProperties"
+#Region "DependencyProperties"
 
     ''' <summary>
     ''' Registered without metadata, so Angle reads 0 until it is set.

@@ -115,7 +115,7 @@ Public Class ucWpfNumericUpDown
         'control you want to host.
         host.Child = Me.m_NumericUpDown
 
-        Dim gridChildIndex = Me.grdNumericUpDown.Children.Add(host)
+        Me.grdNumericUpDown.Children.Add(host)
 
     End Sub
 

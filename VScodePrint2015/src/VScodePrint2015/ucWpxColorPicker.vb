@@ -40,15 +40,15 @@ Public Class ucWpxColorPicker
         Dim host = New WindowsFormsHost()
 
         Me.m_ColorPicker = New ColorPicker()
-        AddHandler Me.m_ColorPicker.ColorChanged, AddressOf clrConnectingLinesColorChanged
+        AddHandler Me.m_ColorPicker.ColorChanged, AddressOf ColorPicker_ColorChanged
 
         host.Child = Me.m_ColorPicker
 
-        Dim gridChildIndex = Me.grdColorPicker.Children.Add(host)
+        Me.grdColorPicker.Children.Add(host)
 
     End Sub
 
-    Private Sub clrConnectingLinesColorChanged(sender As Object, e As ColorEventArgs)
+    Private Sub ColorPicker_ColorChanged(sender As Object, e As ColorEventArgs)
 
         RaiseEvent ColorChanged(e.color)
 
