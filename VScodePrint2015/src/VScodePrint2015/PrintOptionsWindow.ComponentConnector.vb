@@ -199,10 +199,10 @@ Partial Friend Class PrintOptionsWindow
     <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
     Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
-        If _isClosing Then
+        If _contentLoaded Then
             Return
         End If
-        _isClosing = true
+        _contentLoaded = true
         Dim resourceLocater As System.Uri = New System.Uri("/VScodePrint2015;component/vscodeprint2015/wpxoptionswindow.xaml", System.UriKind.Relative)
         
         System.Windows.Application.LoadComponent(Me, resourceLocater)
@@ -519,7 +519,7 @@ Partial Friend Class PrintOptionsWindow
                 Me.btnDone = CType(target, System.Windows.Controls.Button)
                 AddHandler Me.btnDone.Click, New System.Windows.RoutedEventHandler(AddressOf Me.btnDone_Click)
             Case Else
-                Me._isClosing = True
+                Me._contentLoaded = True
         End Select
     End Sub
     

@@ -30,7 +30,7 @@ Partial Class PrintOptionsWindow
     ''' throws, and so does a Nothing key.
     ''' </summary>
     Dim _sortedItems As SortedList
-    Dim _isFilterApplied As Boolean
+    Dim _isBuildingPreview As Boolean
     Dim _settingsFileName As String
     Dim _isBusy As Boolean
     Dim _isBrowsing As Boolean
@@ -206,7 +206,7 @@ Partial Class PrintOptionsWindow
     Friend WithEvents _previewLanguageCombo As System.Windows.Controls.ComboBox
 
 
-    Dim _isClosing As Boolean
+    Dim _contentLoaded As Boolean
 
     ''' <summary>
     ''' SendMessage blocks until the target window has handled the message. For a title-bar press it

@@ -51,21 +51,21 @@ Partial Friend Class PrintOptionsWindow
             With cboHeaderLeft
                 .Items.Clear()
                 .DisplayMemberPath = ResourceLoader.GetString(6669)
-                Dim iCurrItem0 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28487)), ResourceLoader.GetString(28487)))
-                Dim iCurrItem1 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28752)), ResourceLoader.GetString(28752)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28487)), ResourceLoader.GetString(28487)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28752)), ResourceLoader.GetString(28752)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38695)), ResourceLoader.GetString(38695)))
                 ' For some entries the stored ID comes from a different resource than the display
                 ' text, so saved values must be matched by ID and not by the localized text.
-                Dim iCurrItem3 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38774)), ResourceLoader.GetString(48591)))
-                Dim iCurrItem4 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39118)), ResourceLoader.GetString(39118)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38774)), ResourceLoader.GetString(48591)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39118)), ResourceLoader.GetString(39118)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28878)), ResourceLoader.GetString(28878)))
-                Dim iCurrItem6 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38855)), ResourceLoader.GetString(38855)))
-                Dim iCurrItem7 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38942)), ResourceLoader.GetString(48674)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38855)), ResourceLoader.GetString(38855)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(38942)), ResourceLoader.GetString(48674)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39031)), ResourceLoader.GetString(48765)))
-                Dim iCurrItem9 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(29142)), ResourceLoader.GetString(29142)))
-                Dim iCurrItem10 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39197)), ResourceLoader.GetString(39197)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(29142)), ResourceLoader.GetString(29142)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39197)), ResourceLoader.GetString(39197)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39242)), ResourceLoader.GetString(39242)))
-                Dim iCurrItem12 As Integer = .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(29016)), ResourceLoader.GetString(29016)))
+                .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(29016)), ResourceLoader.GetString(29016)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(39420)), ResourceLoader.GetString(39420)))
                 .Items.Add(New clsListItem(AddInModule.ControlBinder.Localize(AddInModule.CommandId.PrintOptions, ResourceLoader.GetString(28638)), ResourceLoader.GetString(28638)))
 
@@ -78,24 +78,24 @@ Partial Friend Class PrintOptionsWindow
                 cboFooterCenter.Items.Clear()
                 cboFooterRight.Items.Clear()
 
-                Dim coTemp As clsListItem
+                Dim listItem As clsListItem
                 Dim sdCurrSort As System.ComponentModel.SortDescription
                 Dim i As Integer
                 ' The same clsListItem instances are shared by all six combos, so a change to an
                 ' item shows in every list.
                 For i = 0 To .Items.Count - 1
-                    coTemp = CType(.Items(i), clsListItem)
+                    listItem = CType(.Items(i), clsListItem)
 
                     cboHeaderCenter.DisplayMemberPath = ResourceLoader.GetString(6669)
-                    cboHeaderCenter.Items.Add(coTemp)
+                    cboHeaderCenter.Items.Add(listItem)
                     cboHeaderRight.DisplayMemberPath = ResourceLoader.GetString(6669)
-                    cboHeaderRight.Items.Add(coTemp)
+                    cboHeaderRight.Items.Add(listItem)
                     cboFooterLeft.DisplayMemberPath = ResourceLoader.GetString(6669)
-                    Dim itemCurr150 As Integer = cboFooterLeft.Items.Add(coTemp)
+                    cboFooterLeft.Items.Add(listItem)
                     cboFooterCenter.DisplayMemberPath = ResourceLoader.GetString(6669)
-                    Dim itemCurr151 As Integer = cboFooterCenter.Items.Add(coTemp)
+                    cboFooterCenter.Items.Add(listItem)
                     cboFooterRight.DisplayMemberPath = ResourceLoader.GetString(6669)
-                    Dim itemCurr152 As Integer = cboFooterRight.Items.Add(coTemp)
+                    cboFooterRight.Items.Add(listItem)
                 Next
 
                 ' Sorting is applied through the item view, so display order differs from
@@ -110,15 +110,15 @@ Partial Friend Class PrintOptionsWindow
                 cboFooterRight.Items.SortDescriptions.Add(sdCurrSort)
             End With
 
-            Dim ocriHeaderStringsIn As AddInModule.SpanSet = AddInModule.PrintSettings.HeaderFooterOptions.oHeaderStringsIn
-            cboHeaderLeft.Text = ocriHeaderStringsIn.oLeft.sText
-            cboHeaderCenter.Text = ocriHeaderStringsIn.oCenter.sText
-            cboHeaderRight.Text = ocriHeaderStringsIn.oRight.sText
+            Dim headerStrings As AddInModule.SpanSet = AddInModule.PrintSettings.HeaderFooterOptions.oHeaderStringsIn
+            cboHeaderLeft.Text = headerStrings.oLeft.sText
+            cboHeaderCenter.Text = headerStrings.oCenter.sText
+            cboHeaderRight.Text = headerStrings.oRight.sText
 
-            Dim ocrifooteroptionsstrings As AddInModule.MarginSet = AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn
-            cboFooterLeft.Text = ocrifooteroptionsstrings.oLeft.sText
-            cboFooterCenter.Text = ocrifooteroptionsstrings.oCenter.sText
-            cboFooterRight.Text = ocrifooteroptionsstrings.oRight.sText
+            Dim footerStrings As AddInModule.MarginSet = AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn
+            cboFooterLeft.Text = footerStrings.oLeft.sText
+            cboFooterCenter.Text = footerStrings.oCenter.sText
+            cboFooterRight.Text = footerStrings.oRight.sText
 
             ' Handlers are attached only after the items and the stored texts are in place, so
             ' filling the lists and setting Text during load does not write back into the print
@@ -141,7 +141,7 @@ Partial Friend Class PrintOptionsWindow
             cboFooterRight.AddHandler(System.Windows.Controls.Primitives.TextBoxBase.TextChangedEvent, New System.Windows.Controls.TextChangedEventHandler(AddressOf FooterTextChanged))
 
             ' The return value of Focus is not used; focus failing does not affect loading.
-            Dim bRes As Boolean = Me.cboHeaderLeft.Focus()
+            Me.cboHeaderLeft.Focus()
 
         Catch ex As Exception
             ' sProcName stays empty, so the handler receives no procedure name.
@@ -174,8 +174,7 @@ Partial Friend Class PrintOptionsWindow
         AddHandler chkTOCSortMethodsAndProperties.Checked, AddressOf chkTOCSortMethodsAndProperties_Changed
         AddHandler chkTOCSortMethodsAndProperties.Unchecked, AddressOf chkTOCSortMethodsAndProperties_Changed
 
-        Dim bRes As Boolean
-        bRes = Me.chkOutputTOC.Focus()
+        Me.chkOutputTOC.Focus()
 
     End Sub
 
@@ -340,7 +339,7 @@ Partial Friend Class PrintOptionsWindow
             wfhS1PreviewHost.Child = Me.S1PrintPreviewControl
             ' A new host and control are created on every call and added to the grid, so calling
             ' this more than once adds further preview children.
-            Dim iCurrChildPosition As Integer = grdPrintPreview.Children.Add(wfhS1PreviewHost)
+            grdPrintPreview.Children.Add(wfhS1PreviewHost)
 
         End With
 

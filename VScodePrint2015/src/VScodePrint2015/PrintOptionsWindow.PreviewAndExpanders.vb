@@ -31,7 +31,7 @@ Partial Friend Class PrintOptionsWindow
         Dim session As New CodePrintSession()
 
         Dim selectedItem As ComboItem = Nothing
-        Dim GroupName As String = ""
+        Dim sProcName As String = ""
 
 #Region "Setup variables"
         ' Replaced on every call, so a language that gets no BuildPageEntries call below is
@@ -39,13 +39,13 @@ Partial Friend Class PrintOptionsWindow
         _sortedItems = New SortedList()
 #End Region
 
-        If _isFilterApplied Then
+        If _isBuildingPreview Then
             Return
         End If
 
         ' Set before any work. The Finally below clears it even when building the preview throws,
         ' so the guard cannot stay set.
-        _isFilterApplied = True
+        _isBuildingPreview = True
 
 #Region "Handle the change in the selected item"
         ' A selected item that is not a ComboItem makes DirectCast throw. The exception is
@@ -393,14 +393,14 @@ Partial Friend Class PrintOptionsWindow
                     .Visible = True
                 End With
             Catch exc As Exception
-                ' GroupName is always "" at this point.
-                AddInModule.HandleError(exc, GroupName)
+                ' sProcName is always "" at this point.
+                AddInModule.HandleError(exc, sProcName)
             End Try
 
         Finally
-            _isFilterApplied = False
+            _isBuildingPreview = False
         End Try
-        _isFilterApplied = False
+        _isBuildingPreview = False
     End Sub
 
     ''' <summary>
@@ -445,14 +445,14 @@ Partial Friend Class PrintOptionsWindow
 
             ' Mouse capture has to be released first, or the window keeps it and the system move
             ' does not start.
-            Dim released As Boolean = ReleaseCapture()
+            ReleaseCapture()
 
             ' drag the window as if its title bar were held down
             Dim source As System.Windows.Interop.HwndSource = DirectCast(System.Windows.PresentationSource.FromVisual(Me), System.Windows.Interop.HwndSource)
             Dim windowHandle As IntPtr = source.Handle
             ' Hit-test code 2 is HTCAPTION, so Windows treats the click as a press on the title
             ' bar and runs its own move loop until the button is released.
-            SendMessage(windowHandle, WM_NCLBUTTONDOWN, 2, 0)
+            SendMessage(windowHandle, WM_NCLBUTTONDOWN, HT_CAPTION, 0)
         End If
     End Sub
 
@@ -591,13 +591,13 @@ Partial Friend Class PrintOptionsWindow
 
         ' The sibling walk is late bound through CallByName, so the parent must expose the member
         ' named by kr(58473), or a MissingMemberException is thrown at run time.
-        Dim Ec As Expander = DirectCast(sender, Expander)
-        Dim parentPanel As Object = Ec.Parent
-        For Each Exp As Object In CallByName(parentPanel, ResourceLoader.kr(58473), CallType.Get)
-            If TypeOf Exp Is Expander Then
+        Dim senderExpander As Expander = DirectCast(sender, Expander)
+        Dim parentPanel As Object = senderExpander.Parent
+        For Each sibling As Object In CallByName(parentPanel, ResourceLoader.kr(58473), CallType.Get)
+            If TypeOf sibling Is Expander Then
                 ' Expanders are told apart by the property named by kr(23937), not by reference,
                 ' so a sibling whose value equals the sender's is left open.
-                If CallByName(Exp, ResourceLoader.kr(23937), CallType.Get) <> CallByName(sender, ResourceLoader.kr(23937), CallType.Get) Then CallByName(Exp, ResourceLoader.kr(58484), CallType.Let, False)
+                If CallByName(sibling, ResourceLoader.kr(23937), CallType.Get) <> CallByName(sender, ResourceLoader.kr(23937), CallType.Get) Then CallByName(sibling, ResourceLoader.kr(58484), CallType.Let, False)
             End If
         Next
 

@@ -78,7 +78,6 @@ Partial Friend Class PrintOptionsWindow
     Private Sub PopulateOutputDevices()
         Dim myPrinters As Collection
 
-        Dim printer As Integer
         Dim i As Integer
 
         myPrinters = Printers
@@ -88,7 +87,7 @@ Partial Friend Class PrintOptionsWindow
 
         ' A VB Collection is 1-based. An empty collection leaves the combo empty.
         For i = 1 To myPrinters.Count
-            printer = cboOutputDevices.Items.Add(myPrinters(i))
+            cboOutputDevices.Items.Add(myPrinters(i))
 
         Next i
 
@@ -101,27 +100,26 @@ Partial Friend Class PrintOptionsWindow
     Private Sub PopulatePreviewLanguages()
 
         Dim cbo As ComboBox = cboPreviewLanguage
-        Dim page As ComboItem
+        Dim item As ComboItem
 
         cbo.Items.Clear()
-        page = New ComboItem(ResourceLoader.GetString(15786), "0")
-        cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(15900), "1")
-        cbo.Items.Add(page)
+        item = New ComboItem(ResourceLoader.GetString(15786), "0")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(15900), "1")
+        cbo.Items.Add(item)
 
-        Dim poidx As Integer
-        page = New ComboItem(ResourceLoader.GetString(58505), "5")
-        poidx = cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(58518), "8")
-        cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(15619), "3")
-        poidx = cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(15686), "7")
-        poidx = cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(15734), "6")
-        cbo.Items.Add(page)
-        page = New ComboItem(ResourceLoader.GetString(18809), "2")
-        cbo.Items.Add(page)
+        item = New ComboItem(ResourceLoader.GetString(58505), "5")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(58518), "8")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(15619), "3")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(15686), "7")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(15734), "6")
+        cbo.Items.Add(item)
+        item = New ComboItem(ResourceLoader.GetString(18809), "2")
+        cbo.Items.Add(item)
 
         ' These indexes follow the order of the Add calls above, not the Value strings, so
         ' reordering the Add calls changes which entry each language selects. A language matching
@@ -205,15 +203,15 @@ Partial Friend Class PrintOptionsWindow
         If Not AddInModule.ShowFooters Then
 
             Try
-                Dim n As ComboItem
-                n = cboPreviewLanguage.SelectedItem
+                Dim selectedItem As ComboItem
+                selectedItem = cboPreviewLanguage.SelectedItem
                 AddInModule.ShowFooters = True
 
-                Dim PageSize As ParseContext.ContextStyle
+                Dim language As ParseContext.ContextStyle
                 ' The item's Value string is converted to the enum, so it has to hold a valid
                 ' ContextStyle number.
-                PageSize = CInt(n.Value)
-                AddInModule.ActiveCommandHandler.IntfOptionsPreview.IntfExportLanguage = PageSize
+                language = CInt(selectedItem.Value)
+                AddInModule.ActiveCommandHandler.IntfOptionsPreview.IntfExportLanguage = language
                 QueueRefresh()
                 AddInModule.ShowFooters = False
 
@@ -225,7 +223,7 @@ Partial Friend Class PrintOptionsWindow
 
     End Sub
 
-    Private Sub cboOutputDevices_SelectedionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cboOutputDevices.SelectionChanged
+    Private Sub cboOutputDevices_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cboOutputDevices.SelectionChanged
 
         ' This returns early while the guard is set, so filling the list in win_Loaded does not
         ' write a device back to the options.
@@ -252,7 +250,7 @@ Partial Friend Class PrintOptionsWindow
 
         Try
 
-            _isFilterApplied = False
+            _isBuildingPreview = False
 
             ' The guard stays on while both combos are filled, so their SelectionChanged handlers
             ' do not store the temporary selections.
@@ -326,7 +324,7 @@ Partial Friend Class PrintOptionsWindow
     ''' bouton set default options
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub RefreshOutput()
+    Private Sub SaveCurrentOptions()
 
         Dim cFuncName As String = ""
 
@@ -360,7 +358,7 @@ Partial Friend Class PrintOptionsWindow
     Private Sub SaveOptionsAs()
 
         Dim cFuncName As String = ""
-        Dim fichier As String = ""
+        Dim fileName As String = ""
 
         Try
 
@@ -377,9 +375,9 @@ Partial Friend Class PrintOptionsWindow
                 .CheckPathExists = True
                 .FileName = ResourceLoader.GetString(6777)
                 If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                    fichier = .FileName
+                    fileName = .FileName
                     ' The options are written only after a file name has been chosen.
-                    AddInModule.ActiveCommandHandler.SaveOptions(ResourceLoader.GetString(58670), fichier)
+                    AddInModule.ActiveCommandHandler.SaveOptions(ResourceLoader.GetString(58670), fileName)
                 End If
             End With
 
@@ -401,10 +399,10 @@ Partial Friend Class PrintOptionsWindow
         btnCancel.IsEnabled = False
         btnDone.IsEnabled = False
         Dim serializer As New XmlAttributeStore
-        Dim resSerialize As Boolean = serializer.Deserialize(tempApplicationPath, AddInModule.GetOptions())
+        serializer.Deserialize(tempApplicationPath, AddInModule.GetOptions())
         serializer = Nothing
         ' This must come after Deserialize, so the reloaded values are the ones applied.
-        Dim resApply As Boolean = AddInModule.ActiveCommandHandler.ApplyOptions()
+        AddInModule.ActiveCommandHandler.ApplyOptions()
         Cursor = System.Windows.Input.Cursors.None
 
         DialogResult = False
@@ -421,7 +419,7 @@ Partial Friend Class PrintOptionsWindow
 
             ' The restored options are applied before the sections are refreshed, so the refresh
             ' shows the new values.
-            Dim resApply As Boolean = AddInModule.ActiveCommandHandler.ApplyOptions()
+            AddInModule.ActiveCommandHandler.ApplyOptions()
 
             ' The guard keeps the combo handlers from reacting while the sections are refreshed.
             AddInModule.ShowFooters = True
@@ -462,7 +460,7 @@ Partial Friend Class PrintOptionsWindow
 
             QueueRefresh()
 
-            Dim retMsgBox As MsgBoxResult = AddInModule.ShowMessage(ResourceLoader.GetString(58719), ResourceLoader.GetString(58728), MsgBoxStyle.Information)
+            AddInModule.ShowMessage(ResourceLoader.GetString(58719), ResourceLoader.GetString(58728), MsgBoxStyle.Information)
 
         End If
 
