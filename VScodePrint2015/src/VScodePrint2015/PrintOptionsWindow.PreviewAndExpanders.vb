@@ -412,26 +412,26 @@ Partial Friend Class PrintOptionsWindow
         _sortedItems.Clear()
 
         Dim ItemCounter As Integer
-        Dim LineStruc As AddInModule.OutlineItem
+        Dim entry As AddInModule.OutlineItem
 
         For ItemCounter = LBound(sectionNumbers) To UBound(sectionNumbers)
 
-            LineStruc = New AddInModule.OutlineItem
+            entry = New AddInModule.OutlineItem
 
-            LineStruc.Name = ""
+            entry.Name = ""
 
-            LineStruc.StartLine = sectionNumbers(ItemCounter)
+            entry.StartLine = sectionNumbers(ItemCounter)
 
             ' EndLine is always 10 above StartLine; for section 17 that gives 27.
-            LineStruc.EndLine = sectionNumbers(ItemCounter) + 10
+            entry.EndLine = sectionNumbers(ItemCounter) + 10
 
-            LineStruc.Kind = vsCMElement.vsCMElementFunction
+            entry.Kind = vsCMElement.vsCMElementFunction
 
-            LineStruc.Codeelement = Nothing
+            entry.Codeelement = Nothing
 
             ' Keyed by the section number itself, so entries come out in numeric order whatever
             ' order the caller passed them in.
-            _sortedItems.Add(sectionNumbers(ItemCounter), LineStruc)
+            _sortedItems.Add(sectionNumbers(ItemCounter), entry)
 
         Next ItemCounter
     End Sub

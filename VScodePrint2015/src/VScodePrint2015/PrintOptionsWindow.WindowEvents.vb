@@ -324,7 +324,7 @@ Partial Friend Class PrintOptionsWindow
     ''' bouton set default options
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub SaveCurrentOptions()
+    Private Sub SaveAsDefaultOptions()
 
         Dim cFuncName As String = ""
 
