@@ -4,7 +4,7 @@ Imports System.Windows.Media.Animation
 
 Namespace VScodePrint2015
 ''' <summary>
-''' Code-behind for Ucwindowtitle.xaml, showing the year, product name and version.
+''' Code-behind for ucWindowTitle.xaml, showing the year, product name and version.
 ''' </summary>
 Public Class AboutPanel
 

@@ -14,7 +14,7 @@ Partial Friend Class GenerateProgressWindow
     Private _contentLoaded As Boolean
 
     '''<summary>
-    '''InitializeComponent: loads the view PleaseWaitWIndow.xaml, whose own generated code is left out of the build
+    '''InitializeComponent: loads the view PleaseWaitWindow.xaml, whose own generated code is left out of the build
     '''because this file holds the named fields.
     '''</summary>
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
@@ -29,7 +29,7 @@ Partial Friend Class GenerateProgressWindow
     End Sub
 
     '''<summary>
-    '''Connect: the connection ids follow the order of the named elements in PleaseWaitWIndow.xaml.
+    '''Connect: the connection ids follow the order of the named elements in PleaseWaitWindow.xaml.
     '''</summary>
     <System.Diagnostics.DebuggerNonUserCodeAttribute(),
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)>
