@@ -38,7 +38,7 @@ Partial Friend Class SolutionExplorerWindow
     Private WithEvents m_SolutionEvents As EnvDTE.SolutionEvents
     Private WithEvents m_SolutionHierarchy As EnumerateSolution
     Private m_sortDescriptionsSolutionExplorer As System.ComponentModel.SortDescriptionCollection
-    Private goWC As SolutionLoaderProgressWindow
+    Private m_LoaderWindow As SolutionLoaderProgressWindow
 #End Region 'Variables
 
     Public Sub New()
@@ -131,10 +131,10 @@ Partial Friend Class SolutionExplorerWindow
     ''' </summary>
     Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs) Handles Me.MouseDown
         If e.LeftButton = MouseButtonState.Pressed Then
-            Dim sucess As Boolean = ReleaseCapture()
+            ReleaseCapture()
             Dim hwndSource As HwndSource = CType(PresentationSource.FromVisual(Me), HwndSource)
             Dim handle As IntPtr = hwndSource.Handle
-            Dim i As Integer = SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+            SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
         End If
     End Sub
 
@@ -275,7 +275,6 @@ Partial Friend Class SolutionExplorerWindow
     Private Sub trwSolution_Selected(tvItem As TreeNode,
                                      e As RoutedEventArgs) Handles trwSolution.Selected
         Dim NodeTag As AddInModule.NodeTag = tvItem.Tag
-        Dim tvi As TreeViewItem = TryCast(e.OriginalSource, TreeViewItem)
         If AddInModule.IsDeveloper Then
             Me.txtSolutionExplorerStatus.Text = String.Format(ResourceLoader.GetString(64857), tvItem.Level, tvItem.Text, tvItem.SortSequence, System.IO.Path.GetFileName(tvItem.ImageFilename), NodeTag.Anchor IsNot Nothing)
         End If
@@ -293,7 +292,7 @@ Partial Friend Class SolutionExplorerWindow
         ' fails.
         Wp.length = Marshal.SizeOf(GetType(WINDOWPLACEMENT))
 
-        Dim Success = GetWindowPlacement(New WindowInteropHelper(TryCast(Me, System.Windows.Window)).Handle, Wp)
+        Dim Success = GetWindowPlacement(New WindowInteropHelper(Me).Handle, Wp)
         If Success Then
             SettingsAccess.Settings.SolutionExplorerWindowPlacement = Wp
         End If
@@ -318,7 +317,7 @@ Partial Friend Class SolutionExplorerWindow
                 ' A window saved while minimized comes back in its normal state, so it never
                 ' reopens as only a taskbar entry.
                 Wp.showCmd = IIf(Wp.showCmd = SW_SHOWMINIMIZED, SW_SHOWNORMAL, Wp.showCmd)
-                SetWindowPlacement(New WindowInteropHelper(TryCast(Me, System.Windows.Window)).Handle, Wp)
+                SetWindowPlacement(New WindowInteropHelper(Me).Handle, Wp)
             End If
         Catch ex As Exception
 
@@ -341,9 +340,9 @@ Partial Friend Class SolutionExplorerWindow
         ' For non-developers every tab header is collapsed, so they cannot switch tabs, and the
         ' developer status text in the Selected handlers is skipped.
         If Not AddInModule.IsDeveloper Then
-            Dim tsi As New Style
-            tsi.Setters.Add(New Setter(VisibilityProperty, System.Windows.Visibility.Collapsed))
-            tcMain.ItemContainerStyle = tsi
+            Dim hiddenTabStyle As New Style
+            hiddenTabStyle.Setters.Add(New Setter(VisibilityProperty, System.Windows.Visibility.Collapsed))
+            tcMain.ItemContainerStyle = hiddenTabStyle
         End If
     End Sub
 
@@ -490,7 +489,7 @@ Partial Friend Class SolutionExplorerWindow
     ''' Abort in the loader window no more nodes are made.
     ''' </summary>
     Private Sub m_SolutionHierarchy_Changed(ParentNode As TreeNode, ByRef Node As TreeNode, Item As Object, Name As String)
-        If goWC IsNot Nothing AndAlso goWC.AbortRequested Then
+        If m_LoaderWindow IsNot Nothing AndAlso m_LoaderWindow.AbortRequested Then
             Node = Nothing
             Return
         End If
@@ -505,8 +504,8 @@ Partial Friend Class SolutionExplorerWindow
             ParentNode.Nodes.Add(Node)
             ParentNode.hasChildren = True
         End If
-        If goWC IsNot Nothing Then
-            goWC.txtStatus.Text = Name
+        If m_LoaderWindow IsNot Nothing Then
+            m_LoaderWindow.txtStatus.Text = Name
             AddInModule.DoEvents()
         End If
     End Sub
@@ -525,8 +524,8 @@ Partial Friend Class SolutionExplorerWindow
         trwSolution.Tree.ItemTemplate = CType(FindResource("SolutionNodeTemplate"), DataTemplate)
         Dim checkedNames As New HashSet(Of String)(CheckedNodeNames())
         lblWait.Visibility = System.Windows.Visibility.Visible
-        goWC = New SolutionLoaderProgressWindow
-        goWC.Show()
+        m_LoaderWindow = New SolutionLoaderProgressWindow
+        m_LoaderWindow.Show()
         Try
             trwSolution.Nodes.Clear()
             m_SolutionHierarchy.LoadSolution(False, True)
@@ -534,8 +533,8 @@ Partial Friend Class SolutionExplorerWindow
             AddInModule.ForceRefresh = False
             AddInModule.SolutionChanged = False
         Finally
-            goWC.Close()
-            goWC = Nothing
+            m_LoaderWindow.Close()
+            m_LoaderWindow = Nothing
             lblWait.Visibility = System.Windows.Visibility.Collapsed
         End Try
         CheckNodes(checkedNames)
@@ -754,7 +753,7 @@ Partial Friend Class SolutionExplorerWindow
             ' including a repeated 0.
             If mdeMemberPercentComplete <> value Then
                 mdeMemberPercentComplete = value
-                ucCall("MemberPercentComplete")
+                NotifyPropertyChanged("MemberPercentComplete")
                 AddInModule.DoEvents()
             End If
         End Set
@@ -768,7 +767,7 @@ Partial Friend Class SolutionExplorerWindow
         Set(value As Long)
             ' Every assignment notifies, even when the count is unchanged.
             mlOutputLines = value
-            ucCall("OutputLineCount")
+            NotifyPropertyChanged("OutputLineCount")
         End Set
     End Property
 
@@ -779,7 +778,7 @@ Partial Friend Class SolutionExplorerWindow
         End Get
         Set(value As Integer)
             mdProgressImageHeight = value
-            ucCall("ProgressImageHeight")
+            NotifyPropertyChanged("ProgressImageHeight")
         End Set
     End Property
     Dim mdProgressImageWidth As Integer = 16
@@ -790,7 +789,7 @@ Partial Friend Class SolutionExplorerWindow
         End Get
         Set(value As Integer)
             mdProgressImageWidth = value
-            ucCall("ProgressImageWidth")
+            NotifyPropertyChanged("ProgressImageWidth")
         End Set
     End Property
     Dim sMeasurementUnit As String
@@ -816,7 +815,7 @@ Partial Friend Class SolutionExplorerWindow
                 'Normally we only want to update the display when a value changes. 
                 'However, we always want to reset the display when the value is 0
                 mdeProjectItemPercentComplete = value
-                ucCall("ProjectItemPercentComplete")
+                NotifyPropertyChanged("ProjectItemPercentComplete")
                 AddInModule.DoEvents()
             End If
         End Set
@@ -834,7 +833,7 @@ Partial Friend Class SolutionExplorerWindow
                 'Normally we only want to update the display when a value changes. 
                 'However, we always want to reset the display when the value is 0
                 mdeProjectPercentComplete = value
-                ucCall("ProjectPercentComplete")
+                NotifyPropertyChanged("ProjectPercentComplete")
                 AddInModule.DoEvents()
             End If
         End Set
@@ -853,7 +852,7 @@ Partial Friend Class SolutionExplorerWindow
                 'Normally we only want to update the display when a value changes. 
                 'However, we always want to reset the display when the value is 0
                 mdeSolutionPercentComplete = value
-                ucCall("SolutionPercentComplete")
+                NotifyPropertyChanged("SolutionPercentComplete")
                 AddInModule.DoEvents()
             End If
         End Set
@@ -870,7 +869,7 @@ Partial Friend Class SolutionExplorerWindow
             ' redraw.
             If msMemberName <> value Then
                 msMemberName = value
-                ucCall("MemberName")
+                NotifyPropertyChanged("MemberName")
             End If
         End Set
     End Property
@@ -882,7 +881,7 @@ Partial Friend Class SolutionExplorerWindow
         Set(value As String)
             If msProjectItem <> value Then
                 msProjectItem = value
-                ucCall("ProjectItemName")
+                NotifyPropertyChanged("ProjectItemName")
             End If
         End Set
     End Property
@@ -894,7 +893,7 @@ Partial Friend Class SolutionExplorerWindow
         Set(value As String)
             If msProjectName <> value Then
                 msProjectName = value
-                ucCall("ProjectName")
+                NotifyPropertyChanged("ProjectName")
             End If
         End Set
     End Property
@@ -906,7 +905,7 @@ Partial Friend Class SolutionExplorerWindow
         Set(value As String)
             If msSolutionName <> value Then
                 msSolutionName = value
-                ucCall("SolutionName")
+                NotifyPropertyChanged("SolutionName")
             End If
         End Set
     End Property
@@ -925,7 +924,7 @@ Partial Friend Class SolutionExplorerWindow
     ''' <summary>
     ''' Tells the view's bindings that the property of that name has a new value.
     ''' </summary>
-    Private Sub ucCall(propertyName As String)
+    Private Sub NotifyPropertyChanged(propertyName As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
     End Sub
 #End Region 'Events
