@@ -48,20 +48,19 @@ Friend Class winPrintPreview
 
             AddInModule.Logger.SetStatusText(ResourceLoader.GetString(60678), ResourceLoader.GetString(60709), "")
 
-            Dim str1 As String = ""
             AddInModule.IsCancelled = False
             m_IsStartActivated = False
             ' The separator is appended before splitting, so an empty setting gives two empty
             ' fields and is skipped. "L,T,H,W" gives five fields, the last one empty.
-            Dim sDefPath() As String = Split(AddInModule.PrintSettings.Settings.LastWindowPositions + ResourceLoader.GetString(12590), ResourceLoader.GetString(12590))
+            Dim sPositions() As String = Split(AddInModule.PrintSettings.Settings.LastWindowPositions + ResourceLoader.GetString(12590), ResourceLoader.GetString(12590))
             ' At least four fields are needed; with fewer, the window keeps its XAML size of
             ' 800x600. A non-numeric field throws into the Catch below, and the zoom list is then
             ' left unfilled.
-            If sDefPath.Length > 3 Then
-                Me.Left = Double.Parse(sDefPath(0), System.Globalization.CultureInfo.InvariantCulture)
-                Me.Top = Double.Parse(sDefPath(1), System.Globalization.CultureInfo.InvariantCulture)
-                Me.Height = Double.Parse(sDefPath(2), System.Globalization.CultureInfo.InvariantCulture)
-                Me.Width = Double.Parse(sDefPath(3), System.Globalization.CultureInfo.InvariantCulture)
+            If sPositions.Length > 3 Then
+                Me.Left = Double.Parse(sPositions(0), System.Globalization.CultureInfo.InvariantCulture)
+                Me.Top = Double.Parse(sPositions(1), System.Globalization.CultureInfo.InvariantCulture)
+                Me.Height = Double.Parse(sPositions(2), System.Globalization.CultureInfo.InvariantCulture)
+                Me.Width = Double.Parse(sPositions(3), System.Globalization.CultureInfo.InvariantCulture)
 
                 ' Off-screen or collapsed bounds are corrected, e.g. a saved height of 150 becomes
                 ' 400 and a width of 180 becomes 500.
@@ -79,17 +78,15 @@ Friend Class winPrintPreview
             '他のプロジェクトのコードは直接制御オブジェクト使用できない。
             With cboZoom  '後他のやり方に変えて
                 ' .Items具合使用しますよ。
-                Dim iPosX4 As Integer
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 4
                 boxCollections.Content = ResourceLoader.GetString(60772)
-                iPosX4 = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
 
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 2
                 boxCollections.Content = ResourceLoader.GetString(60781)
-                Dim iPos2 As Integer
-                iPos2 = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
 
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 1
@@ -99,8 +96,7 @@ Friend Class winPrintPreview
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 0.75
                 boxCollections.Content = ResourceLoader.GetString(60790)
-                Dim iPosØ75 As Integer
-                iPosØ75 = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
 
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 0.5
@@ -110,8 +106,7 @@ Friend Class winPrintPreview
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = 0.25
                 boxCollections.Content = ResourceLoader.GetString(60797)
-                Dim iPosØ25 As Integer
-                iPosØ25 = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
 
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = ZoomModeEnum.ActualSize
@@ -126,14 +121,12 @@ Friend Class winPrintPreview
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = ZoomModeEnum.TextWidth
                 boxCollections.Content = ResourceLoader.GetString(60848)
-                Dim iPosNP As Integer
-                iPosNP = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
 
                 boxCollections = New ComboBoxItem
                 boxCollections.Tag = ZoomModeEnum.WholePage
                 boxCollections.Content = ResourceLoader.GetString(60869)
-                Dim iPosAct As Integer
-                iPosAct = .Items.Add(boxCollections)
+                .Items.Add(boxCollections)
             End With
             Me.AllowResize = True
             Caption = AddInModule.FooterText
@@ -151,20 +144,20 @@ Friend Class winPrintPreview
     End Sub
 
     ''' <summary>
-    ''' Items.Clear in UpdateStatus leaves no selected item, so tagProperty can be Nothing when this
+    ''' Items.Clear in UpdateStatus leaves no selected item, so selectedZoomItem can be Nothing when this
     ''' handler fires.
     ''' </summary>
     Private Sub cboZoom_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles cboZoom.SelectionChanged
-        Dim tagProperty As ComboBoxItem = CType(cboZoom.SelectedItem, ComboBoxItem)
+        Dim selectedZoomItem As ComboBoxItem = CType(cboZoom.SelectedItem, ComboBoxItem)
 
         If Not m_FixUpdating Then
             ' The Tag is compared as text. A boxed enum converts to its number, and a factor
             ' converts with the same culture as CStr, so 0.75 matches on both sides.
-            Dim strZoomItem1 As String = CType(tagProperty.Tag, String)
+            Dim strZoomItem1 As String = CType(selectedZoomItem.Tag, String)
             Dim strToCompare1 As String = strZoomItem1
             ' The enum test has to come first, because an enum's text form ("1", "2") would
             ' otherwise match the 2x or 1x factor branch.
-            If TypeOf tagProperty.Tag Is ZoomModeEnum Then
+            If TypeOf selectedZoomItem.Tag Is ZoomModeEnum Then
                 If strToCompare1 = CStr(0) Then
                     m_S1PrintPreviewControl.ZoomMode = ZoomModeEnum.ActualSize
 
@@ -265,25 +258,25 @@ Friend Class winPrintPreview
         AddInModule.IsInitialized = True
         ' StartPageIdx is zero-based. With index 0 of 5 pages, First and Previous are disabled and
         ' Next and Last are enabled. A one-page document disables all four.
-        Dim intLst As Integer = m_PrintPreviewPane.StartPageIdx + 1
-        Dim intTot As Integer = m_PrintPreviewPane.Pages.Count
+        Dim intFirstPage As Integer = m_PrintPreviewPane.StartPageIdx + 1
+        Dim intPageCount As Integer = m_PrintPreviewPane.Pages.Count
 
 
-        tbFirstPage.IsEnabled = intLst > 1
-        tbPreviousPage.IsEnabled = intLst > 1
-        tbNextPage.IsEnabled = intLst < intTot
-        tbLastPage.IsEnabled = intLst < intTot
+        tbFirstPage.IsEnabled = intFirstPage > 1
+        tbPreviousPage.IsEnabled = intFirstPage > 1
+        tbNextPage.IsEnabled = intFirstPage < intPageCount
+        tbLastPage.IsEnabled = intFirstPage < intPageCount
         RaiseEvent Ready()
     End Sub
 
     Private Sub tbZoomIn_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim bvrJl As Boolean = m_S1PrintPreviewControl.PreviewPane.DoZoomIn()
+        m_S1PrintPreviewControl.PreviewPane.DoZoomIn()
 
         UpdateStatus()
     End Sub
 
     Private Sub tbZoomOut_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim bvRjl As Boolean = m_S1PrintPreviewControl.PreviewPane.DoZoomOut()
+        m_S1PrintPreviewControl.PreviewPane.DoZoomOut()
 
         UpdateStatus()
     End Sub
@@ -297,23 +290,23 @@ Friend Class winPrintPreview
     End Sub
 
     Private Sub tbFirstPage_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim bvrJ2 As Boolean = m_S1PrintPreviewControl.PreviewPane.DoScrollTop()
+        m_S1PrintPreviewControl.PreviewPane.DoScrollTop()
     End Sub
 
     Private Sub tbPreviousPage_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim bvrJl As Boolean = m_S1PrintPreviewControl.PreviewPane.DoGoPreviousPage()
+        m_S1PrintPreviewControl.PreviewPane.DoGoPreviousPage()
 
         UpdateStatus()
 
     End Sub
     Private Sub tbNextPage_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim result As Boolean = m_S1PrintPreviewControl.PreviewPane.DoGoNextPage()
+        m_S1PrintPreviewControl.PreviewPane.DoGoNextPage()
 
         UpdateStatus()
     End Sub
 
     Private Sub tbLastPage_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim re As Boolean = m_S1PrintPreviewControl.PreviewPane.DoScrollBottom()
+        m_S1PrintPreviewControl.PreviewPane.DoScrollBottom()
 
         UpdateStatus()
     End Sub
@@ -338,7 +331,7 @@ Friend Class winPrintPreview
 
                 ' Keys are localized names for modes and Tag.ToString for factors. Sorting by
                 ' string puts 1.5 between 1 and 2. A duplicate key throws.
-                Dim m_ZoomCombo As New System.Collections.Generic.SortedList(Of String, ComboBoxItem)  '順番符き
+                Dim sortedItems As New System.Collections.Generic.SortedList(Of String, ComboBoxItem)  '順番符き
                 boxItem = New ComboBoxItem
                 boxItem.Tag = AddInModule.PrintSettings.Settings.LastZoomFactor
                 ' For example, a factor of 1.5 shows as "150" followed by the suffix resource.
@@ -348,16 +341,16 @@ Friend Class winPrintPreview
 
                     If TypeOf boxItem.Tag Is ZoomModeEnum Then
                         If boxItem.Tag = ZoomModeEnum.ActualSize Then
-                            m_ZoomCombo.Add(ResourceLoader.GetString(60804), boxItem)
+                            sortedItems.Add(ResourceLoader.GetString(60804), boxItem)
                         ElseIf boxItem.Tag = ZoomModeEnum.PageWidth Then
-                            m_ZoomCombo.Add(ResourceLoader.GetString(60827), boxItem)
+                            sortedItems.Add(ResourceLoader.GetString(60827), boxItem)
                         ElseIf boxItem.Tag = ZoomModeEnum.TextWidth Then
-                            m_ZoomCombo.Add(ResourceLoader.GetString(60848), boxItem)
+                            sortedItems.Add(ResourceLoader.GetString(60848), boxItem)
                         ElseIf boxItem.Tag = ZoomModeEnum.WholePage Then
-                            m_ZoomCombo.Add(ResourceLoader.GetString(60869), boxItem)
+                            sortedItems.Add(ResourceLoader.GetString(60869), boxItem)
                         End If
                     Else
-                        m_ZoomCombo.Add(boxItem.Tag.ToString, boxItem)
+                        sortedItems.Add(boxItem.Tag.ToString, boxItem)
                     End If
 
                 Next
@@ -367,9 +360,9 @@ Friend Class winPrintPreview
                 cboZoom.Items.Clear()  '更新
 
                 ' After the rebuild, no item is selected by this call.
-                For irow As Integer = 0 To m_ZoomCombo.Count - 1
+                For irow As Integer = 0 To sortedItems.Count - 1
 
-                    boxItem = m_ZoomCombo(m_ZoomCombo.Keys.Item(irow))
+                    boxItem = sortedItems(sortedItems.Keys.Item(irow))
                     If TypeOf boxItem.Tag Is ZoomModeEnum Then
                         If boxItem.Tag = ZoomModeEnum.ActualSize Then
                             boxItem.Content = ResourceLoader.GetString(60804)
