@@ -34,13 +34,13 @@ Partial Friend Class RegistrationWindow
     Public Sub New()
         InitializeComponent()
 
-        Dim strRemainDaysToExpireMessage As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
+        Dim registeredName As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
         ' These run before the registered check below, which reads mstrRegisteredDate.
         CheckRegistration()
         ProductVersionGetInfo()
         ' Find out whether the software is registered or not
         If AddInModule.IsCollated Then
-            txtRegisteredUserName.Text = strRemainDaysToExpireMessage
+            txtRegisteredUserName.Text = registeredName
             txtPurchaseDate.Text = mstrRegisteredDate
             ' Hidden rather than Collapsed keeps the button's space, so Close does not shift left.
             btnBuyNow.Visibility = Visibility.Hidden
@@ -65,9 +65,9 @@ Partial Friend Class RegistrationWindow
             ' WPF holds mouse capture during the press; releasing it lets the system move loop
             ' take the drag.
             ReleaseCapture()
-            Dim s As HwndSource = PresentationSource.FromVisual(Me)
-            Dim p As IntPtr = s.Handle
-            Dim result As Integer = SendMessage(p, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+            Dim source As HwndSource = PresentationSource.FromVisual(Me)
+            Dim handle As IntPtr = source.Handle
+            SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
         End If
 
     End Sub

@@ -42,17 +42,17 @@ Partial Friend Class EmailNoticeWindow
     Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
 
         If e.LeftButton = MouseButtonState.Pressed Then
-            Dim b As Boolean = ReleaseCapture()
-            Dim s As HwndSource = PresentationSource.FromVisual(Me)
-            Dim p As IntPtr = s.Handle
-            Dim result As Integer = SendMessage(p, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+            ReleaseCapture()
+            Dim source As HwndSource = PresentationSource.FromVisual(Me)
+            Dim handle As IntPtr = source.Handle
+            SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
         End If
 
     End Sub
 
     Private Sub ucWindowTitle_Loaded(sender As Object, e As RoutedEventArgs)
 
-        Dim strRemainDaysToExpireMessage As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
+        Dim registeredName As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
         ucWindowTitle.Version = AddInModule.SourcePath
         ' Loaded fires after the constructor, so this caption replaces the one set there.
         Me.Caption = ResourceLoader.GetString(59976)
@@ -71,14 +71,14 @@ Partial Friend Class EmailNoticeWindow
 
         Dim strEmailBody As String = ""
         Try
-            strEmailBody = ResourceLoader.GetString(60049) & GetWebPage(ResourceLoader.GetString(60064)) & ResourceLoader.GetString(60117) & GetWebPage(txtSubject.Text)
-            strEmailBody = strEmailBody & ResourceLoader.GetString(60136) & GetWebPage(txtBody.Text)
+            strEmailBody = ResourceLoader.GetString(60049) & EscapeMailtoText(ResourceLoader.GetString(60064)) & ResourceLoader.GetString(60117) & EscapeMailtoText(txtSubject.Text)
+            strEmailBody = strEmailBody & ResourceLoader.GetString(60136) & EscapeMailtoText(txtBody.Text)
 
-            Dim bln As Boolean = OpenEmailClient(strEmailBody)
+            OpenEmailClient(strEmailBody)
         Catch ex As Exception
 
             ' The catalog text needs a {0} placeholder for ex.Message to appear.
-            Dim msg As MsgBoxResult = AddInModule.MessageBox(String.Format(AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageErrorCaptureEmail, ResourceLoader.GetString(60334)), ex.Message), "", MsgBoxStyle.Critical)
+            AddInModule.MessageBox(String.Format(AddInModule.MessageCatalog.GetMessage(AddInModule.CommandId.MessageErrorCaptureEmail, ResourceLoader.GetString(60334)), ex.Message), "", MsgBoxStyle.Critical)
 
         End Try
 
@@ -91,7 +91,7 @@ Partial Friend Class EmailNoticeWindow
     ''' text escaped for a part of a mailto: URI (RFC 6068): every character outside the
     ''' unreserved set is percent-encoded as UTF-8, so a space becomes %20 and a line break %0D%0A.
     ''' </summary>
-    Private Function GetWebPage(text As String) As String
+    Private Function EscapeMailtoText(text As String) As String
         If String.IsNullOrEmpty(text) Then Return ""
         Return Uri.EscapeDataString(text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf))
     End Function
