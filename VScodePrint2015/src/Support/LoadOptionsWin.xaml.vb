@@ -49,7 +49,7 @@ Partial Class RestoreOptionsWindow
     ''' </summary>
     Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseDown
         If e.LeftButton = MouseButtonState.Pressed Then
-            Dim result = ReleaseCapture()
+            ReleaseCapture()
             Dim source As HwndSource = CType(PresentationSource.FromVisual(Me), HwndSource)
             Dim handle As IntPtr = source.Handle
             SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
@@ -86,7 +86,7 @@ Partial Class RestoreOptionsWindow
         If txtFilename.Text.Trim() <> "" And System.IO.File.Exists(txtFilename.Text) Then
             Try
                 If txtFilename.Text.Trim() = "" Then
-                    Dim dlgres As MsgBoxResult = AddInModule.DoMsgBox(ResourceLoader.GetString(20243), ResourceLoader.GetString(61922), MsgBoxStyle.Information)
+                    AddInModule.DoMsgBox(ResourceLoader.GetString(20243), ResourceLoader.GetString(61922), MsgBoxStyle.Information)
                     txtFilename.Focus()
                     Exit Sub
                 End If
@@ -100,12 +100,12 @@ Partial Class RestoreOptionsWindow
             Catch ex As Exception
                 ' Load failures show the full exception text and keep the window open for another
                 ' attempt.
-                Dim dlgRes As MsgBoxResult = AddInModule.DoMsgBox(String.Format(AddInModule.MessageCatalog.fetchLang(AddInModule.CommandId.VBCLASSES, ResourceLoader.GetString(62019)), txtFilename.Text, ex.ToString()), "", MsgBoxStyle.Information Or MsgBoxStyle.MsgBoxSetForeground)
+                AddInModule.DoMsgBox(String.Format(AddInModule.MessageCatalog.fetchLang(AddInModule.CommandId.VBCLASSES, ResourceLoader.GetString(62019)), txtFilename.Text, ex.ToString()), "", MsgBoxStyle.Information Or MsgBoxStyle.MsgBoxSetForeground)
                 txtFilename.Focus()
             End Try
         Else
 
-            Dim dlgRes As MsgBoxResult = AddInModule.DoMsgBox(String.Format(AddInModule.MessageCatalog.fetchLang(AddInModule.CommandId.VBCLASSES, ResourceLoader.GetString(62032)), txtFilename.Text), "", MsgBoxStyle.Critical)
+            AddInModule.DoMsgBox(String.Format(AddInModule.MessageCatalog.fetchLang(AddInModule.CommandId.VBCLASSES, ResourceLoader.GetString(62032)), txtFilename.Text), "", MsgBoxStyle.Critical)
             txtFilename.Focus()
         End If
     End Sub

@@ -45,7 +45,7 @@ Partial Class NagWindow
     ''' </summary>
     Private Sub Window_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseDown
         If e.LeftButton = MouseButtonState.Pressed Then
-            Dim result = ReleaseCapture()
+            ReleaseCapture()
             Dim source As HwndSource = CType(PresentationSource.FromVisual(Me), HwndSource)
             Dim handle As IntPtr = source.Handle
             SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)

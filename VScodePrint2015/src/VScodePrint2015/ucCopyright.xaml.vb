@@ -13,7 +13,7 @@ Public Class ucCopyright
     ''' </summary>
     Private Sub hyperlink_RequestNavigate(sender As Object, e As Navigation.RequestNavigateEventArgs)
         Dim link = e.Uri.AbsoluteUri
-        Dim p As Process = System.Diagnostics.Process.Start(New ProcessStartInfo(link))
+        System.Diagnostics.Process.Start(New ProcessStartInfo(link))
         e.Handled = True
     End Sub
 
