@@ -27,7 +27,7 @@ Partial Friend Class SolutionLoaderProgressWindow
         Me.InitializeComponent()
         Me.ucWindowTitle.Version = AddInModule.SourcePath
 
-        Me.bfu()
+        Me.InitializeWindow()
     End Sub
 
     Private Sub Window_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseDown
@@ -37,11 +37,11 @@ Partial Friend Class SolutionLoaderProgressWindow
             ' Releasing the mouse capture first lets Windows take over the press for its own
             ' title-bar drag.
             ReleaseCapture()
-            Dim window As Interop.HwndSource = DirectCast(PresentationSource.FromVisual(Me), Interop.HwndSource)
-            Dim intPtr As IntPtr = window.Handle
-            ' &HA1 and &H2 are WM_NCLBUTTONDOWN and HTCAPTION, so Windows treats the press as a
-            ' title-bar click and moves the window until the button is released.
-            SendMessage(intPtr, &HA1, &H2, 0)
+            Dim source As Interop.HwndSource = DirectCast(PresentationSource.FromVisual(Me), Interop.HwndSource)
+            Dim handle As IntPtr = source.Handle
+            ' WM_NCLBUTTONDOWN with HTCAPTION makes Windows treat the press as a title-bar click
+            ' and move the window until the button is released.
+            SendMessage(handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
 
         End If
 
@@ -68,7 +68,7 @@ Partial Friend Class SolutionLoaderProgressWindow
     ''' Puts the window in its starting state, as GenerateProgressWindow.InitializeWindow does: no status
     ''' shown.
     ''' </summary>
-    Private Sub bfu()
+    Private Sub InitializeWindow()
         txtStatus.Text = ""
     End Sub
 
