@@ -9,7 +9,7 @@ Partial Class RegistrationWindow2
     Private Const WindowName As String = "winRegister"
 
     <DllImport("user32.dll")>
-    Public Shared Function SendMessage(p0 As IntPtr, p1 As Integer, p2 As Integer, p3 As Integer) As Integer
+    Public Shared Function SendMessage(hWnd As IntPtr, msg As Integer, wParam As Integer, lParam As Integer) As Integer
     End Function
 
     <DllImport("user32.dll")>

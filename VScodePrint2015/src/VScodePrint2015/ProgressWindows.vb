@@ -204,8 +204,8 @@ Partial Friend Class GenerateProgressWindow : Inherits MyCustomControls.CustomWi
     Const WM_NCLBUTTONDOWN As Integer = &HA1
     Const HTCAPTION As Integer = 2
     <System.Runtime.InteropServices.DllImport("user32.dll")> _
-    Public Shared Function SendMessage(p0 As IntPtr, _
-     p1 As Integer, p2 As Integer, p3 As Integer) As Integer
+    Public Shared Function SendMessage(hWnd As IntPtr, _
+     msg As Integer, wParam As Integer, lParam As Integer) As Integer
     End Function
 
     <System.Runtime.InteropServices.DllImport("user32.dll")> _
@@ -217,11 +217,11 @@ Partial Friend Class GenerateProgressWindow : Inherits MyCustomControls.CustomWi
         If e.LeftButton = System.Windows.Input.MouseButtonState.Pressed Then
             ' The mouse capture is released first, then WM_NCLBUTTONDOWN with HTCAPTION makes
             ' Windows treat the press as a title-bar drag, so the window moves from any point.
-            Dim blnReleaseCaptureResult As Boolean = ReleaseCapture()
+            ReleaseCapture()
             Dim hwndSource As System.Windows.Interop.HwndSource = CType(PresentationSource.FromVisual(Me), _
                                       System.Windows.Interop.HwndSource)
             Dim handle As IntPtr = hwndSource.Handle
-            Dim sendMessageResult As Integer = SendMessage(handle, WM_NCLBUTTONDOWN, _
+            SendMessage(handle, WM_NCLBUTTONDOWN, _
             HTCAPTION, 0)
         End If
 
