@@ -25,7 +25,7 @@ Partial Friend Class SolutionExplorerWindow
     Private m_SolutionNodes As SortableObservableCollection
     Private csProjectName As String = ""                    'Holder for current project name.
     Private WithEvents m_CodeModelEvents As EnvDTE80.CodeModelEvents  'link events so that we can later disconnect
-    Private Root As String
+    Private m_ImageListPath As String
     Private miErrors As Integer = 0
     Private mbSignToolFinished As Boolean = False
     Private mbTreeBuilt As Boolean = False
@@ -46,10 +46,10 @@ Partial Friend Class SolutionExplorerWindow
         ' InitializeComponent must run first, because trwSolution and its image list are used
         ' below.
         Dim sAssemblyFolder As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().CodeBase)
-        Root = Path.Combine(sAssemblyFolder, ResourceLoader.GetString(65600)).Replace(ResourceLoader.GetString(65655), "")
+        m_ImageListPath = Path.Combine(sAssemblyFolder, ResourceLoader.GetString(65600)).Replace(ResourceLoader.GetString(65655), "")
         ' The image list is filled before EnumerateSolution receives trwSolution.NodesImageList.
         InitializeImageList()
-        m_SolutionHierarchy = New EnumerateSolution(AddInModule.HostApplication, trwSolution.NodesImageList, Root, False)
+        m_SolutionHierarchy = New EnumerateSolution(AddInModule.HostApplication, trwSolution.NodesImageList, m_ImageListPath, False)
         ConnectSolutionEvents()
         AddHandler m_SolutionHierarchy.Changed, AddressOf m_SolutionHierarchy_Changed
     End Sub
@@ -635,12 +635,12 @@ Partial Friend Class SolutionExplorerWindow
     End Sub
 
     ''' <summary>
-    ''' Fills the tree's image list with the node images kept in Root (named by extension and state,
-    ''' as EnumerateSolution names them), so that the enumerator finds them by key.
+    ''' Fills the tree's image list with the node images kept in m_ImageListPath (named by extension
+    ''' and state, as EnumerateSolution names them), so that the enumerator finds them by key.
     ''' </summary>
     Private Sub InitializeImageList()
-        If Not Directory.Exists(Root) Then Return
-        For Each fileName As String In Directory.GetFiles(Root, "*.gif")
+        If Not Directory.Exists(m_ImageListPath) Then Return
+        For Each fileName As String In Directory.GetFiles(m_ImageListPath, "*.gif")
             Dim key As String = Path.GetFileNameWithoutExtension(fileName)
             If Not trwSolution.NodesImageList.ContainsKey(key) Then
                 trwSolution.NodesImageList.Add(key, fileName)
