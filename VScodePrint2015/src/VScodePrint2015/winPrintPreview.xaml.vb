@@ -153,8 +153,7 @@ Friend Class winPrintPreview
         If Not m_FixUpdating Then
             ' The Tag is compared as text. A boxed enum converts to its number, and a factor
             ' converts with the same culture as CStr, so 0.75 matches on both sides.
-            Dim strZoomItem1 As String = CType(selectedZoomItem.Tag, String)
-            Dim strToCompare1 As String = strZoomItem1
+            Dim strToCompare1 As String = CType(selectedZoomItem.Tag, String)
             ' The enum test has to come first, because an enum's text form ("1", "2") would
             ' otherwise match the 2x or 1x factor branch.
             If TypeOf selectedZoomItem.Tag Is ZoomModeEnum Then
