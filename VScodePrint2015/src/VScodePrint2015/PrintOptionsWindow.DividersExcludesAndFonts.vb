@@ -11,7 +11,7 @@ Partial Friend Class PrintOptionsWindow
     ''' <summary>
     ''' True while ShowDividerSettings puts a divider's stored settings on the controls.
     ''' </summary>
-    Private m_api As Boolean
+    Private m_ShowingDividerSettings As Boolean
 
 #Region "Divider line events"
 
@@ -204,13 +204,13 @@ Partial Friend Class PrintOptionsWindow
 
 
     ' <summary>
-    ' shows the settings of the divider at position "S"
+    ' shows the settings of the divider at position "divider"
     ' </summary>
     ' <remarks>
     '   May 29,2012 pnlDivider was hidden, now it is collapsed
     ' </remarks>
     '
-    Private Sub ShowDividerSettings(ByVal S As AddInModule.DocumentKind)
+    Private Sub ShowDividerSettings(ByVal divider As AddInModule.DocumentKind)
         Dim strProcName As String
 
         strProcName = ""
@@ -218,14 +218,14 @@ Partial Friend Class PrintOptionsWindow
         Try
             AddInModule.ProgressItem.Write(ResourceLoader.GetString(24970), ResourceLoader.GetString(48270), "")
 
-            ' m_api is True while the controls below are set from the stored options.
-            m_api = True
+            ' m_ShowingDividerSettings is True while the controls below are set from the stored options.
+            m_ShowingDividerSettings = True
 
             ' The line panel starts collapsed and is shown only for DrawLine, the one kind whose
             ' thickness and colour are loaded into the controls.
             Me.pnlDividerLine.Visibility = System.Windows.Visibility.Collapsed
 
-            With AddInModule.ActiveCommandHandler.DividerDisplay(S)
+            With AddInModule.ActiveCommandHandler.DividerDisplay(divider)
                 If .Kind = AddInModule.BorderSide.DrawLine Then
                     Me.rbtnDividerKindDrawLine.IsChecked = True
                     Me.rbtnDividerKindPageBreak.IsChecked = False
@@ -247,7 +247,7 @@ Partial Friend Class PrintOptionsWindow
                 End If
             End With
 
-            m_api = False
+            m_ShowingDividerSettings = False
 
         Catch ex As Exception
             AddInModule.FireErr(ex, strProcName)
@@ -453,13 +453,13 @@ Partial Friend Class PrintOptionsWindow
             Next
 
             ' Only the last item changed in the loop decides whether code fonts are kept in step.
-            ' If it is a code font, every item named in _excludeCollection that is also a code
+            ' If it is a code font, every item named in _fontItemKeys that is also a code
             ' font gets the same name.
             If oItem IsNot Nothing AndAlso oItem.isCodeFont Then
-                For intI As Integer = 1 To _excludeCollection.Count
+                For intI As Integer = 1 To _fontItemKeys.Count
                     ' Each FontFor key is read through CallByName as a property get, using the
                     ' property named by resource string 34351.
-                    oItem2 = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _excludeCollection(intI)), clsFontItem)
+                    oItem2 = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
                     If oItem2.isCodeFont Then
                         oItem2.Name = CStr(cboFontNames.SelectedValue)
                     End If
@@ -526,10 +526,10 @@ Partial Friend Class PrintOptionsWindow
                 Next
 
                 ' As with font names, only the last item changed decides whether the size is
-                ' copied to every code-font item named in _excludeCollection.
+                ' copied to every code-font item named in _fontItemKeys.
                 If oFont IsNot Nothing AndAlso oFont.isCodeFont Then
-                    For intI = 1 To _excludeCollection.Count
-                        oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _excludeCollection(intI)), clsFontItem)
+                    For intI = 1 To _fontItemKeys.Count
+                        oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
                         If oItemChange.isCodeFont Then
                             oItemChange.Size = CInt(cboFontSizes.SelectedValue)
                         End If
@@ -850,9 +850,9 @@ Partial Friend Class PrintOptionsWindow
 
         ' A VB Collection is 1-based and shifts down after each removal, so removing index 1 Count
         ' times empties it. For example, with 4 entries, index 1 is removed four times.
-        intX = _excludeCollection.Count
+        intX = _fontItemKeys.Count
         For intI = 1 To intX
-            _excludeCollection.Remove(1)
+            _fontItemKeys.Remove(1)
             AddInModule.DoEvents()
         Next
 
@@ -861,7 +861,7 @@ Partial Friend Class PrintOptionsWindow
 
             ' Keys and values are both FontFor, so a repeated FontFor among the current font items
             ' makes Collection.Add throw. This method has no Try block to catch it.
-            _excludeCollection.Add(oItem.FontFor, oItem.FontFor, Nothing, Nothing)
+            _fontItemKeys.Add(oItem.FontFor, oItem.FontFor, Nothing, Nothing)
             ' The SortedList keeps the items in ID order for the two passes below. A repeated ID
             ' throws on Add.
             lstFonts.Add(oItem.ID, oItem)

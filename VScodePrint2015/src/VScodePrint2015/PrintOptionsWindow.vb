@@ -36,7 +36,7 @@ Partial Friend Class PrintOptionsWindow
     Dim _currentCategory As frmOptionsCategory = Nothing
     Dim _isRefreshing As Boolean = False
     Dim _displayCollection As New Collection
-    Dim _excludeCollection As New Collection
+    Dim _fontItemKeys As New Collection
     Dim _isAligning As Boolean = False
 
     Public Sub New()
@@ -156,12 +156,12 @@ Partial Friend Class PrintOptionsWindow
         End If
     End Sub
 
-    Private Sub LineNumberIntervalChanged(S As Decimal)
+    Private Sub LineNumberIntervalChanged(newValue As Decimal)
         If ShowFooters = False Then
             ShowFooters = True
             ' Interval arrives as a whole number from 1 to 100, the spinner limits set in
             ' BindLineNumberOptions.
-            PrintSettings.LineNumberOptions.Interval = S
+            PrintSettings.LineNumberOptions.Interval = newValue
             QueueRefresh()
             ShowFooters = False
         End If
@@ -305,22 +305,22 @@ Partial Friend Class PrintOptionsWindow
             End Try
         End If
     End Sub
-    Private Sub AlternativeLineColorChanged(S As Drawing.Color)
+    Private Sub AlternativeLineColorChanged(newColor As Drawing.Color)
         Const NameOfThisSub As String = "clrAlternativeLineColor_ColorChanged"
         If ShowFooters = False Then
             Try
-                PrintSettings.AlternativeLineOptions.BackColor = S
+                PrintSettings.AlternativeLineOptions.BackColor = newColor
                 ShowFooters = True : QueueRefresh() : ShowFooters = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
         End If
     End Sub
-    Private Sub AlternativeLineAlphaChanged(S As Decimal)
+    Private Sub AlternativeLineAlphaChanged(newValue As Decimal)
         Const NameOfThisSub As String = "txtAlternativeLineColorAlphaBlend_DecimalChanged"
         If ShowFooters = False Then
             Try
-                ' Reads the control rather than S. A value equal to the stored one is dropped, so
+                ' Reads the control rather than newValue. A value equal to the stored one is dropped, so
                 ' the spinner settling on its current value queues no refresh.
                 Dim decNew As Decimal = txtAlternativeLineColorAlphaBlend.Value
                 If Not decNew = PrintSettings.AlternativeLineOptions.AlphaBlend Then
@@ -477,11 +477,11 @@ Partial Friend Class PrintOptionsWindow
             End Try
         End If
     End Sub
-    Private Sub ConnectingLineColorChanged(S As Drawing.Color)
+    Private Sub ConnectingLineColorChanged(newColor As Drawing.Color)
         Const NameOfThisSub As String = "clrDrawConnectingLines_ColorChanged"
         If Not ShowFooters Then
             Try
-                PrintSettings.ConnectingLineOptions.LineStyle.Color = S
+                PrintSettings.ConnectingLineOptions.LineStyle.Color = newColor
                 ' Raised before PopulateThicknessOptions, because replacing the combo's items and
                 ' setting SelectedIndex can raise SelectionChanged, which must not be taken as a
                 ' thickness choice.
@@ -538,23 +538,23 @@ Partial Friend Class PrintOptionsWindow
     ''' selects the stored thickness.
     ''' </summary>
     Private Sub PopulateThicknessOptions()
-        Dim dcsNew As New LineThicknessCollection
-        Dim clrDefault As Drawing.Color = PrintSettings.ConnectingLineOptions.LineStyle.Color
+        Dim objThicknesses As New LineThicknessCollection
+        Dim clrLine As Drawing.Color = PrintSettings.ConnectingLineOptions.LineStyle.Color
         ' Converts the System.Drawing colour to a WPF colour with the same A, R, G and B bytes.
         ' For example, 255,0,0,128 stays 255,0,0,128.
-        Dim clrNew As System.Windows.Media.Color = System.Windows.Media.Color.FromArgb(clrDefault.A, clrDefault.R, clrDefault.G, clrDefault.B)
-        With dcsNew.Source
+        Dim clrNew As System.Windows.Media.Color = System.Windows.Media.Color.FromArgb(clrLine.A, clrLine.R, clrLine.G, clrLine.B)
+        With objThicknesses.Source
             .Add(New ColorEntry(1, New System.Windows.Media.SolidColorBrush(clrNew)))
             .Add(New ColorEntry(2, New System.Windows.Media.SolidColorBrush(clrNew)))
             .Add(New ColorEntry(3, New System.Windows.Media.SolidColorBrush(clrNew)))
             .Add(New ColorEntry(4, New System.Windows.Media.SolidColorBrush(clrNew)))
             .Add(New ColorEntry(5, New System.Windows.Media.SolidColorBrush(clrNew)))
             .Add(New ColorEntry(6, New System.Windows.Media.SolidColorBrush(clrNew)))
-        End With 'dcsNew.Source
+        End With 'objThicknesses.Source
         ' This replaces the DataContext of the whole window on every call, not only that of the
         ' combo.
-        DataContext = dcsNew
-        cboConnectingLinesThickness.ItemsSource = dcsNew.Source
+        DataContext = objThicknesses
+        cboConnectingLinesThickness.ItemsSource = objThicknesses.Source
         ' Thickness 1 to 6 maps to index 0 to 5; a stored thickness of 3 selects index 2.
         cboConnectingLinesThickness.SelectedIndex = PrintSettings.ConnectingLineOptions.LineStyle.Thickness - 1
     End Sub
