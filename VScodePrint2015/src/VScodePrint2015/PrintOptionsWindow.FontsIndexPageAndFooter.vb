@@ -27,10 +27,10 @@ Partial Friend Class PrintOptionsWindow
   End Sub
 
   ''' <summary>
-  ''' Loads one font item into the font controls. With RefreshRtb False, the caller can change
+  ''' Loads one font item into the font controls. With RefreshSample False, the caller can change
   ''' several items and refresh the sample once.
   ''' </summary>
-  Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshRtb As Boolean = True)
+  Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshSample As Boolean = True)
     Dim objFontItem As BelveNex.PrintPreview.clsFontItem
     Dim strSize As String
     Dim strProcName As String = ""
@@ -84,7 +84,7 @@ Partial Friend Class PrintOptionsWindow
 
       AddInModule.DoEvents()
       'Refresh sample
-      If RefreshRtb Then
+      If RefreshSample Then
         QueueRefresh()
       End If
       'Don't allow inter-initialization of toolbar
@@ -216,7 +216,7 @@ Partial Friend Class PrintOptionsWindow
   End Sub
 #End Region
 
-#Region " Page Page"
+#Region " Page Setup"
   '=======================================================================================
   'Control cluster:
   ' Control cluster: Papers
@@ -338,7 +338,7 @@ Partial Friend Class PrintOptionsWindow
       AddHandler txtMarginTop.ValueChanged, AddressOf OnMarginTopChanged
       AddHandler txtMarginBottom.ValueChanged, AddressOf OnMarginBottomChanged
       'units
-      AddHandler Me.cboMarginUnits.SelectionChanged, AddressOf cboMarginUnits_ValuesChanged
+      AddHandler Me.cboMarginUnits.SelectionChanged, AddressOf cboMarginUnits_SelectionChanged
       'page orientation
       AddHandler rbtnPageOrientationLandscape.Checked, AddressOf OrientationChanged
       AddHandler rbtnPageOrientationPortrait.Checked, AddressOf OrientationChanged
@@ -366,10 +366,10 @@ Partial Friend Class PrintOptionsWindow
     If cboMarginUnits.Items.Count > 0 Then cboMarginUnits.SelectedIndex = lngIndex
   End Sub
   Private Sub PopulatePaperSizes()
-    Dim colProperSizes As Collection
+    Dim colPaperSizes As Collection
     Dim objPaperSize As Printing.PaperSize
 
-    colProperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
+    colPaperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
     cboPaperSizes.Items.Clear()
     AddInModule.PrintSettings.PaperSizes.Clear()
     For Each objPaperSize In GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
@@ -590,7 +590,7 @@ Partial Friend Class PrintOptionsWindow
     End If
     AddInModule.ShowFooters = False
   End Sub
-  Private Sub cboMarginUnits_ValuesChanged(sender As Object, e As EventArgs)
+  Private Sub cboMarginUnits_SelectionChanged(sender As Object, e As EventArgs)
     Dim objItem As ComboItem
 
     If AddInModule.ShowFooters Then Return

@@ -8,9 +8,8 @@ Namespace VScodePrint2015
 Partial Class PrintOptionsWindow
 
     Private Sub InitializeState()
-        ' The preview style is the raw value 3 cast to ContextStyle, so changing the number
-        ' changes the style.
-        Me.RefreshPreview(False, CType(3, Global.Support.ParseContext.ContextStyle))
+        ' The preview style is ContextStyle 3, C++.
+        Me.RefreshPreview(False, Global.Support.ParseContext.ContextStyle.CPlusPlus)
     End Sub
 
     Public Class LineThicknessCollection

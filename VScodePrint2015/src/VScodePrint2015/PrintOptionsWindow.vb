@@ -418,7 +418,7 @@ Partial Friend Class PrintOptionsWindow
             End Try
         End If
     End Sub
-    Private Sub rbtnBitmapAlignmentright_Changed(sender As Object, e As RoutedEventArgs)
+    Private Sub rbtnBitmapAlignmentRight_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnBitmapAlignmentight_Changed"
         If Not ShowFooters Then
             Try
@@ -451,8 +451,8 @@ Partial Friend Class PrintOptionsWindow
         AddHandler rbtnBitmapsAlignmentLeft.Unchecked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentLeft_Changed)
         AddHandler rbtnBitmapsAlignmentCenter.Checked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentCenter_Changed)
         AddHandler rbtnBitmapsAlignmentCenter.Unchecked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentCenter_Changed)
-        AddHandler rbtnBitmapsAlignmentRight.Checked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentright_Changed)
-        AddHandler rbtnBitmapsAlignmentRight.Unchecked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentright_Changed)
+        AddHandler rbtnBitmapsAlignmentRight.Checked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentRight_Changed)
+        AddHandler rbtnBitmapsAlignmentRight.Unchecked, New RoutedEventHandler(AddressOf rbtnBitmapAlignmentRight_Changed)
         AddHandler chkOutputBitmaps.Checked, New RoutedEventHandler(AddressOf chkOutputBitmaps_Changed)
         AddHandler chkOutputBitmaps.Unchecked, New RoutedEventHandler(AddressOf chkOutputBitmaps_Changed)
         AddHandler btnBrowseBitmaps.Click, New RoutedEventHandler(AddressOf btnBrowseBitmaps_Click)
