@@ -166,10 +166,9 @@ Partial Friend Class PrintOptionsWindow
             cbo = Me.lstDividerItem
             cbo.Items.Clear()
 
-            Dim intRow As Integer
             ' Rows are in the order Page, Procedure, ExcludedText, Line. Each value is the
             ' DocumentKind number as text, which the handlers parse back with CInt.
-            intRow = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
+            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
             cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48193)), CStr(AddInModule.DocumentKind.Procedure)))
             cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48216)), CStr(AddInModule.DocumentKind.ExcludedText)))
             cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48241)), CStr(AddInModule.DocumentKind.Line)))
@@ -305,8 +304,6 @@ Partial Friend Class PrintOptionsWindow
 
         Dim s As String
 
-        s = ""
-
         ' Leading and trailing spaces are dropped before storing, and the value is written on
         ' every text change. Text made only of spaces is stored as an empty string.
         s = txtExcludeFilesAndFolders.Text.Trim
@@ -329,8 +326,7 @@ Partial Friend Class PrintOptionsWindow
             ' rewrite the stored value.
             AddHandler Me.txtExcludeFilesAndFolders.TextChanged, AddressOf txtExcludeFilesAndFolders_TextChanged
 
-            Dim blnResult As Boolean
-            blnResult = Me.txtExcludeFilesAndFolders.Focus()
+            Me.txtExcludeFilesAndFolders.Focus()
 
         Catch ex As Exception
             AddInModule.FireErr(ex, strProcName)
@@ -384,7 +380,7 @@ Partial Friend Class PrintOptionsWindow
                 ' The message appears only when two or more items were counted. For example, three
                 ' counted items show it with 3 in its placeholder.
                 If intI > 1 Then
-                    Dim MsgResult As MsgBoxResult = AddInModule.FireErr(String.Format(AddInModule.MessageCatalog.GetCaption(ResourceLoader.GetString(48341)), intI), "", MsgBoxStyle.Information)
+                    AddInModule.FireErr(String.Format(AddInModule.MessageCatalog.GetCaption(ResourceLoader.GetString(48341)), intI), "", MsgBoxStyle.Information)
                 End If
 
             Case enColorUsing.NoColor
@@ -418,7 +414,6 @@ Partial Friend Class PrintOptionsWindow
         Dim oItem As clsFontItem = Nothing
         Dim oItem2 As clsFontItem
         Dim oData As ComboItem
-        Dim fs As System.Drawing.FontStyle
         Dim oItem3 As System.Windows.Controls.ListBoxItem
 
         If AddInModule.ShowFooters Then
@@ -428,8 +423,6 @@ Partial Friend Class PrintOptionsWindow
         If AddInModule.ShowHeaders Then
             Exit Sub
         End If
-
-        fs = CType(0, System.Drawing.FontStyle)
 
         ' Outside custom-colour mode, only the single SelectedItem changes, and the name is
         ' written to both the editor and the custom font sets so they match. In custom mode, every
@@ -766,16 +759,14 @@ Partial Friend Class PrintOptionsWindow
             Dim oItem3 As System.Windows.Controls.ListBoxItem
             Dim cbo As System.Windows.Controls.ComboBox
             Dim oItem As ComboItem
-            Dim intI As Integer
-            Dim intX As Integer
             Dim intSize As Integer
 
             cbo = Me.cboColorUsing
             cbo.Items.Clear()
 
             cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(15598)), CStr(enColorUsing.WinWordSourceCodeEditor)))
-            intX = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(30601)), CStr(enColorUsing.NoColor)))
-            intX = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48409)), CStr(enColorUsing.CustomColors)))
+            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(30601)), CStr(enColorUsing.NoColor)))
+            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48409)), CStr(enColorUsing.CustomColors)))
 
             ' Index 2 is CustomColors. This starting value is replaced below by SelectColorUsing
             ' with the stored mode.
@@ -787,7 +778,7 @@ Partial Friend Class PrintOptionsWindow
 
             ' fill fontsize list
             For intSize = 2 To 32
-                intI = cbo.Items.Add(CStr(intSize))
+                cbo.Items.Add(CStr(intSize))
             Next
             ' The list holds 31 sizes from 2 to 32, so index 7 is size 9 (2 + 7).
             cbo.SelectedIndex = 7
@@ -841,7 +832,6 @@ Partial Friend Class PrintOptionsWindow
         Dim oItem3 As System.Windows.Controls.ListBoxItem
         Dim intI As Integer
         Dim intX As Integer
-        Dim intRow As Integer
         Dim oD As IDictionaryEnumerator
 
         Me.lstDisplayItems.Items.Clear()
@@ -891,7 +881,7 @@ Partial Friend Class PrintOptionsWindow
                     oItem3 = New System.Windows.Controls.ListBoxItem
                     oItem3.Foreground = System.Windows.Media.Brushes.DarkGray
                     oItem3.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
-                    intRow = Me.lstDisplayItems.Items.Add(oItem3)
+                    Me.lstDisplayItems.Items.Add(oItem3)
                 Else
                 End If
             End If
@@ -909,10 +899,6 @@ Partial Friend Class PrintOptionsWindow
     Private Sub LoadFontNames()
         Dim fc As New System.Drawing.Text.InstalledFontCollection
         Dim intI As Integer
-        Dim intRow As Integer
-        Dim strX As String
-
-        strX = ""
 
         With fc
             ' the font names !!
@@ -922,7 +908,7 @@ Partial Friend Class PrintOptionsWindow
                 ' Each family is added inside its own Try, so a family that fails to add is
                 ' skipped and the rest are still listed.
                 Try
-                    intRow = Me.cboFontNames.Items.Add(.Families(intI).Name)
+                    Me.cboFontNames.Items.Add(.Families(intI).Name)
                 Catch ex As Exception
 
                 End Try

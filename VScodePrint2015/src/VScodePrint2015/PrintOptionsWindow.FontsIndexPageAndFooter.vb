@@ -279,12 +279,11 @@ Partial Friend Class PrintOptionsWindow
       End With
       With cboMarginUnits
         .Items.Clear()
-        Dim intIndex As Integer
         AddInModule.DoEvents()
         ' The first unit item is the one that ConvertMarginUnits treats as inches, and the second
         ' is the one it treats as centimetres.
-        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
-        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
+        .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
+        .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
         .SelectedIndex = 0
       End With
 
@@ -344,7 +343,7 @@ Partial Friend Class PrintOptionsWindow
       AddHandler rbtnPageOrientationPortrait.Checked, AddressOf OrientationChanged
 
       'set focus
-      Dim blnFocused As Boolean = cboPaperSizes.Focus()
+      cboPaperSizes.Focus()
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try
@@ -497,10 +496,10 @@ Partial Friend Class PrintOptionsWindow
       ' The settings take the converted control values, so from now on the stored margins are
       ' numbers in the new unit.
       With AddInModule.PrintSettings.PageSetup.Margins
-        .Top = CDec(txtMarginTop.Value)
-        .Bottom = CDec(txtMarginBottom.Value)
-        .Left = CDec(txtMarginLeft.Value)
-        .Right = CDec(txtMarginRight.Value)
+        .Top = txtMarginTop.Value
+        .Bottom = txtMarginBottom.Value
+        .Left = txtMarginLeft.Value
+        .Right = txtMarginRight.Value
       End With
     Catch exthis As Exception
       AddInModule.HandleError(exthis, strProcName)
