@@ -96,11 +96,11 @@ Partial Friend Class PrintOptionsWindow
             Exit Sub
         End If
 
-        Dim oFD As ComboItem
+        Dim oDividerItem As ComboItem
 
-        oFD = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
+        oDividerItem = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
         ' The item value is the DocumentKind number as text, turned back into the enum here.
-        ShowDividerSettings(CType(CInt(oFD.Value), AddInModule.DocumentKind))
+        ShowDividerSettings(CType(CInt(oDividerItem.Value), AddInModule.DocumentKind))
     End Sub
 
     ' set the style
@@ -116,10 +116,10 @@ Partial Friend Class PrintOptionsWindow
 
         Try
             Dim iDivider As AddInModule.DocumentKind
-            Dim oFD As ComboItem
+            Dim oDividerItem As ComboItem
 
-            oFD = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
-            iDivider = CType(CInt(oFD.Value), AddInModule.DocumentKind)
+            oDividerItem = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
+            iDivider = CType(CInt(oDividerItem.Value), AddInModule.DocumentKind)
 
             ' Only Checked is wired, not Unchecked, so this runs for the newly chosen button. The
             ' first checked button in this order decides the kind.
@@ -161,29 +161,29 @@ Partial Friend Class PrintOptionsWindow
         Try
             AddInModule.MessageCatalog.SetCaption(Me, lblDividerItem, lblDividerKind, rbtnDividerKindNone, rbtnDividerKindPageBreak _
                                    , rbtnDividerKindDrawLine, lblDivideLineThickeness, lblDividerLineColor, Me.chkKeepProcedureCodesLineTogether)
-            Dim cbo As System.Windows.Controls.ListBox
+            Dim lst As System.Windows.Controls.ListBox
 
-            cbo = Me.lstDividerItem
-            cbo.Items.Clear()
+            lst = Me.lstDividerItem
+            lst.Items.Clear()
 
             ' Rows are in the order Page, Procedure, ExcludedText, Line. Each value is the
             ' DocumentKind number as text, which the handlers parse back with CInt.
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48193)), CStr(AddInModule.DocumentKind.Procedure)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48216)), CStr(AddInModule.DocumentKind.ExcludedText)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48241)), CStr(AddInModule.DocumentKind.Line)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48193)), CStr(AddInModule.DocumentKind.Procedure)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48216)), CStr(AddInModule.DocumentKind.ExcludedText)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48241)), CStr(AddInModule.DocumentKind.Line)))
 
             ' Selecting the first row must come before RefreshThicknessOptions, which exits early
             ' when no divider item is selected.
-            cbo.SelectedIndex = 0
+            lst.SelectedIndex = 0
 
-            cbo = Nothing
+            lst = Nothing
 
             RefreshThicknessOptions()
 
-            Dim oFD As ComboItem
-            oFD = DirectCast(Me.lstDividerItem.Items(0), ComboItem)
-            ShowDividerSettings(CType(CInt(oFD.Value), AddInModule.DocumentKind))
+            Dim oDividerItem As ComboItem
+            oDividerItem = DirectCast(Me.lstDividerItem.Items(0), ComboItem)
+            ShowDividerSettings(CType(CInt(oDividerItem.Value), AddInModule.DocumentKind))
 
             ' message handlers
             AddHandler Me.clrDividerLineColor.ColorChanged, AddressOf OnDividerColorChanged
@@ -412,9 +412,9 @@ Partial Friend Class PrintOptionsWindow
     ' 
     Private Sub cboFontNames_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim oItem As clsFontItem = Nothing
-        Dim oItem2 As clsFontItem
+        Dim oItemChange As clsFontItem
         Dim oData As ComboItem
-        Dim oItem3 As System.Windows.Controls.ListBoxItem
+        Dim oSelectedItem As System.Windows.Controls.ListBoxItem
 
         If AddInModule.ShowFooters Then
             Exit Sub
@@ -428,8 +428,8 @@ Partial Friend Class PrintOptionsWindow
         ' written to both the editor and the custom font sets so they match. In custom mode, every
         ' selected item changes, but only in the custom set.
         If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
-            oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-            If oItem3 IsNot Nothing Then oData = CType(oItem3.Content, ComboItem)
+            oSelectedItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
+            If oSelectedItem IsNot Nothing Then oData = CType(oSelectedItem.Content, ComboItem)
             If oData Is Nothing Then
             Else
                 oItem = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oData.Value)
@@ -439,8 +439,8 @@ Partial Friend Class PrintOptionsWindow
                 oItem.Name = CStr(cboFontNames.SelectedValue)
             End If
         Else
-            For Each oItem5 As System.Windows.Controls.ListBoxItem In lstDisplayItems.SelectedItems
-                oData = CType(oItem5.Content, ComboItem)
+            For Each oListboxItem As System.Windows.Controls.ListBoxItem In lstDisplayItems.SelectedItems
+                oData = CType(oListboxItem.Content, ComboItem)
                 oItem = AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems.Font(oData.Value)
                 oItem.Name = CStr(cboFontNames.SelectedValue)
             Next
@@ -452,9 +452,9 @@ Partial Friend Class PrintOptionsWindow
                 For intI As Integer = 1 To _fontItemKeys.Count
                     ' Each FontFor key is read through CallByName as a property get, using the
                     ' property named by resource string 34351.
-                    oItem2 = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
-                    If oItem2.isCodeFont Then
-                        oItem2.Name = CStr(cboFontNames.SelectedValue)
+                    oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
+                    If oItemChange.isCodeFont Then
+                        oItemChange.Name = CStr(cboFontNames.SelectedValue)
                     End If
                 Next
             End If
@@ -483,7 +483,7 @@ Partial Friend Class PrintOptionsWindow
             Dim intI As Integer
             Dim oEnum As IDictionaryEnumerator
             Dim oItem As ComboItem
-            Dim oItem3 As System.Windows.Controls.ListBoxItem
+            Dim oSelectedItem As System.Windows.Controls.ListBoxItem
             Dim oFont As clsFontItem
             Dim oItemChange As clsFontItem
 
@@ -499,8 +499,8 @@ Partial Friend Class PrintOptionsWindow
             ' Sizes follow the same split: one item in both font sets outside custom mode, every
             ' selected item in the custom set inside it.
             If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
-                oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-                If oItem3 IsNot Nothing Then oItem = CType(oItem3.Content, ComboItem)
+                oSelectedItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
+                If oSelectedItem IsNot Nothing Then oItem = CType(oSelectedItem.Content, ComboItem)
                 If oItem Is Nothing Then
                 Else
                     oFont = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oItem.Value)
@@ -718,18 +718,18 @@ Partial Friend Class PrintOptionsWindow
 
     ' a new display element 
     Private Sub lstDisplayItems_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim oFD As ComboItem = Nothing
+        Dim oDisplayItem As ComboItem = Nothing
         Dim oItem As System.Windows.Controls.ListBoxItem
 
         oItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
         If oItem IsNot Nothing Then
-            oFD = CType(oItem.Content, ComboItem)
+            oDisplayItem = CType(oItem.Content, ComboItem)
         End If
 
         ' An empty selection leaves the font controls unchanged.
-        If oFD Is Nothing Then
+        If oDisplayItem Is Nothing Then
         Else
-            ApplyFontSettings(oFD.Value, False)
+            ApplyFontSettings(oDisplayItem.Value, False)
         End If
 
     End Sub
@@ -756,7 +756,7 @@ Partial Friend Class PrintOptionsWindow
             LoadFontNames()
             RebuildDisplayItems()
 
-            Dim oItem3 As System.Windows.Controls.ListBoxItem
+            Dim oFirstItem As System.Windows.Controls.ListBoxItem
             Dim cbo As System.Windows.Controls.ComboBox
             Dim oItem As ComboItem
             Dim intSize As Integer
@@ -789,8 +789,8 @@ Partial Friend Class PrintOptionsWindow
             SelectColorUsing(AddInModule.ActiveCommandHandler.FontOptions.ColorUsing)
 
             ' set display select
-            oItem3 = CType(Me.lstDisplayItems.Items(0), System.Windows.Controls.ListBoxItem)
-            oItem = CType(oItem3.Content, ComboItem)
+            oFirstItem = CType(Me.lstDisplayItems.Items(0), System.Windows.Controls.ListBoxItem)
+            oItem = CType(oFirstItem.Content, ComboItem)
             ' The second argument is True unless AddInModule.ShowFooters is set. Selecting a row
             ' passes False, and changing the colour mode passes True.
             ApplyFontSettings(oItem.Value, Not AddInModule.ShowFooters)
@@ -829,7 +829,7 @@ Partial Friend Class PrintOptionsWindow
     Private Sub RebuildDisplayItems()
         Dim lstFonts As New SortedList
         Dim oItem As clsFontItem
-        Dim oItem3 As System.Windows.Controls.ListBoxItem
+        Dim oListboxItem As System.Windows.Controls.ListBoxItem
         Dim intI As Integer
         Dim intX As Integer
         Dim oD As IDictionaryEnumerator
@@ -865,9 +865,9 @@ Partial Friend Class PrintOptionsWindow
             If oItem.AllowColorMaintenance Then
                 If oItem.ShowDisabled Then
                 Else
-                    oItem3 = New System.Windows.Controls.ListBoxItem
-                    oItem3.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
-                    Me.lstDisplayItems.Items.Add(oItem3)
+                    oListboxItem = New System.Windows.Controls.ListBoxItem
+                    oListboxItem.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
+                    Me.lstDisplayItems.Items.Add(oListboxItem)
                 End If
             End If
             AddInModule.DoEvents()
@@ -878,10 +878,10 @@ Partial Friend Class PrintOptionsWindow
             oItem = DirectCast(lstFonts.GetByIndex(intI), clsFontItem)
             If oItem.AllowColorMaintenance Then
                 If oItem.ShowDisabled Then
-                    oItem3 = New System.Windows.Controls.ListBoxItem
-                    oItem3.Foreground = System.Windows.Media.Brushes.DarkGray
-                    oItem3.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
-                    Me.lstDisplayItems.Items.Add(oItem3)
+                    oListboxItem = New System.Windows.Controls.ListBoxItem
+                    oListboxItem.Foreground = System.Windows.Media.Brushes.DarkGray
+                    oListboxItem.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
+                    Me.lstDisplayItems.Items.Add(oListboxItem)
                 Else
                 End If
             End If

@@ -32,7 +32,7 @@ Partial Friend Class PrintOptionsWindow
   ''' </summary>
   Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshSample As Boolean = True)
     Dim objFontItem As BelveNex.PrintPreview.clsFontItem
-    Dim strSize As String
+    Dim strEntry As String
     Dim strProcName As String = ""
 
     Try
@@ -53,16 +53,16 @@ Partial Friend Class PrintOptionsWindow
       End If
 
       'Trim font name
-      strSize = Microsoft.VisualBasic.Trim(objFontItem.Name)
+      strEntry = Microsoft.VisualBasic.Trim(objFontItem.Name)
       'Candidate for cult sensitivity, but we will create settings using the same locale.
-      cboFontNames.SelectedIndex = cboFontNames.Items.IndexOf(strSize)
+      cboFontNames.SelectedIndex = cboFontNames.Items.IndexOf(strEntry)
       ' A font name that is not in the list falls back to the first font.
       If cboFontNames.SelectedIndex = -1 Then cboFontNames.SelectedIndex = 0
       'Size is value and is not culture sensitive
-      strSize = objFontItem.Size
+      strEntry = objFontItem.Size
       ' A size that is not in the list gives IndexOf -1, which leaves the size box with no
       ' selection.
-      cboFontSizes.SelectedIndex = cboFontSizes.Items.IndexOf(strSize)
+      cboFontSizes.SelectedIndex = cboFontSizes.Items.IndexOf(strEntry)
 
       'Font Style
       chkFontBold.IsChecked = objFontItem.Bold
