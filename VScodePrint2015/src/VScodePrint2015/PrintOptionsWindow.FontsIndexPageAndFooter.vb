@@ -44,7 +44,7 @@ Partial Friend Class PrintOptionsWindow
       AddInModule.ShowHeaders = True
 
       'Get the appropriate family
-      If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.Custom Then
+      If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.CustomColors Then
         ' In custom colour mode the font comes from the custom set; in every other mode it comes
         ' from the editor font set.
         objFontItem = AddInModule.PrintSettings.FontOptions.CustomFontItems.Font(FontItemKey)
