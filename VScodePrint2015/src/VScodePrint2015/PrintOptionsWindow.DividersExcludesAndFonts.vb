@@ -11,7 +11,7 @@ Partial Friend Class PrintOptionsWindow
     ''' <summary>
     ''' True while ShowDividerSettings puts a divider's stored settings on the controls.
     ''' </summary>
-    Private m_api As Boolean
+    Private m_ShowingDividerSettings As Boolean
 
 #Region "Divider line events"
 
@@ -96,11 +96,11 @@ Partial Friend Class PrintOptionsWindow
             Exit Sub
         End If
 
-        Dim oFD As ComboItem
+        Dim oDividerItem As ComboItem
 
-        oFD = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
+        oDividerItem = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
         ' The item value is the DocumentKind number as text, turned back into the enum here.
-        ShowDividerSettings(CType(CInt(oFD.Value), AddInModule.DocumentKind))
+        ShowDividerSettings(CType(CInt(oDividerItem.Value), AddInModule.DocumentKind))
     End Sub
 
     ' set the style
@@ -116,10 +116,10 @@ Partial Friend Class PrintOptionsWindow
 
         Try
             Dim iDivider As AddInModule.DocumentKind
-            Dim oFD As ComboItem
+            Dim oDividerItem As ComboItem
 
-            oFD = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
-            iDivider = CType(CInt(oFD.Value), AddInModule.DocumentKind)
+            oDividerItem = DirectCast(Me.lstDividerItem.SelectedItem, ComboItem)
+            iDivider = CType(CInt(oDividerItem.Value), AddInModule.DocumentKind)
 
             ' Only Checked is wired, not Unchecked, so this runs for the newly chosen button. The
             ' first checked button in this order decides the kind.
@@ -161,30 +161,29 @@ Partial Friend Class PrintOptionsWindow
         Try
             AddInModule.MessageCatalog.SetCaption(Me, lblDividerItem, lblDividerKind, rbtnDividerKindNone, rbtnDividerKindPageBreak _
                                    , rbtnDividerKindDrawLine, lblDivideLineThickeness, lblDividerLineColor, Me.chkKeepProcedureCodesLineTogether)
-            Dim cbo As System.Windows.Controls.ListBox
+            Dim lst As System.Windows.Controls.ListBox
 
-            cbo = Me.lstDividerItem
-            cbo.Items.Clear()
+            lst = Me.lstDividerItem
+            lst.Items.Clear()
 
-            Dim intRow As Integer
             ' Rows are in the order Page, Procedure, ExcludedText, Line. Each value is the
             ' DocumentKind number as text, which the handlers parse back with CInt.
-            intRow = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48193)), CStr(AddInModule.DocumentKind.Procedure)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48216)), CStr(AddInModule.DocumentKind.ExcludedText)))
-            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48241)), CStr(AddInModule.DocumentKind.Line)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48162)), CStr(AddInModule.DocumentKind.Page)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48193)), CStr(AddInModule.DocumentKind.Procedure)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48216)), CStr(AddInModule.DocumentKind.ExcludedText)))
+            lst.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48241)), CStr(AddInModule.DocumentKind.Line)))
 
             ' Selecting the first row must come before RefreshThicknessOptions, which exits early
             ' when no divider item is selected.
-            cbo.SelectedIndex = 0
+            lst.SelectedIndex = 0
 
-            cbo = Nothing
+            lst = Nothing
 
             RefreshThicknessOptions()
 
-            Dim oFD As ComboItem
-            oFD = DirectCast(Me.lstDividerItem.Items(0), ComboItem)
-            ShowDividerSettings(CType(CInt(oFD.Value), AddInModule.DocumentKind))
+            Dim oDividerItem As ComboItem
+            oDividerItem = DirectCast(Me.lstDividerItem.Items(0), ComboItem)
+            ShowDividerSettings(CType(CInt(oDividerItem.Value), AddInModule.DocumentKind))
 
             ' message handlers
             AddHandler Me.clrDividerLineColor.ColorChanged, AddressOf OnDividerColorChanged
@@ -204,13 +203,13 @@ Partial Friend Class PrintOptionsWindow
 
 
     ' <summary>
-    ' shows the settings of the divider at position "S"
+    ' shows the settings of the divider at position "divider"
     ' </summary>
     ' <remarks>
     '   May 29,2012 pnlDivider was hidden, now it is collapsed
     ' </remarks>
     '
-    Private Sub ShowDividerSettings(ByVal S As AddInModule.DocumentKind)
+    Private Sub ShowDividerSettings(ByVal divider As AddInModule.DocumentKind)
         Dim strProcName As String
 
         strProcName = ""
@@ -218,14 +217,14 @@ Partial Friend Class PrintOptionsWindow
         Try
             AddInModule.ProgressItem.Write(ResourceLoader.GetString(24970), ResourceLoader.GetString(48270), "")
 
-            ' m_api is True while the controls below are set from the stored options.
-            m_api = True
+            ' m_ShowingDividerSettings is True while the controls below are set from the stored options.
+            m_ShowingDividerSettings = True
 
             ' The line panel starts collapsed and is shown only for DrawLine, the one kind whose
             ' thickness and colour are loaded into the controls.
             Me.pnlDividerLine.Visibility = System.Windows.Visibility.Collapsed
 
-            With AddInModule.ActiveCommandHandler.DividerDisplay(S)
+            With AddInModule.ActiveCommandHandler.DividerDisplay(divider)
                 If .Kind = AddInModule.BorderSide.DrawLine Then
                     Me.rbtnDividerKindDrawLine.IsChecked = True
                     Me.rbtnDividerKindPageBreak.IsChecked = False
@@ -247,7 +246,7 @@ Partial Friend Class PrintOptionsWindow
                 End If
             End With
 
-            m_api = False
+            m_ShowingDividerSettings = False
 
         Catch ex As Exception
             AddInModule.FireErr(ex, strProcName)
@@ -305,8 +304,6 @@ Partial Friend Class PrintOptionsWindow
 
         Dim s As String
 
-        s = ""
-
         ' Leading and trailing spaces are dropped before storing, and the value is written on
         ' every text change. Text made only of spaces is stored as an empty string.
         s = txtExcludeFilesAndFolders.Text.Trim
@@ -329,8 +326,7 @@ Partial Friend Class PrintOptionsWindow
             ' rewrite the stored value.
             AddHandler Me.txtExcludeFilesAndFolders.TextChanged, AddressOf txtExcludeFilesAndFolders_TextChanged
 
-            Dim blnResult As Boolean
-            blnResult = Me.txtExcludeFilesAndFolders.Focus()
+            Me.txtExcludeFilesAndFolders.Focus()
 
         Catch ex As Exception
             AddInModule.FireErr(ex, strProcName)
@@ -384,7 +380,7 @@ Partial Friend Class PrintOptionsWindow
                 ' The message appears only when two or more items were counted. For example, three
                 ' counted items show it with 3 in its placeholder.
                 If intI > 1 Then
-                    Dim MsgResult As MsgBoxResult = AddInModule.FireErr(String.Format(AddInModule.MessageCatalog.GetCaption(ResourceLoader.GetString(48341)), intI), "", MsgBoxStyle.Information)
+                    AddInModule.FireErr(String.Format(AddInModule.MessageCatalog.GetCaption(ResourceLoader.GetString(48341)), intI), "", MsgBoxStyle.Information)
                 End If
 
             Case enColorUsing.NoColor
@@ -416,10 +412,9 @@ Partial Friend Class PrintOptionsWindow
     ' 
     Private Sub cboFontNames_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim oItem As clsFontItem = Nothing
-        Dim oItem2 As clsFontItem
+        Dim oItemChange As clsFontItem
         Dim oData As ComboItem
-        Dim fs As System.Drawing.FontStyle
-        Dim oItem3 As System.Windows.Controls.ListBoxItem
+        Dim oSelectedItem As System.Windows.Controls.ListBoxItem
 
         If AddInModule.ShowFooters Then
             Exit Sub
@@ -429,14 +424,12 @@ Partial Friend Class PrintOptionsWindow
             Exit Sub
         End If
 
-        fs = CType(0, System.Drawing.FontStyle)
-
         ' Outside custom-colour mode, only the single SelectedItem changes, and the name is
         ' written to both the editor and the custom font sets so they match. In custom mode, every
         ' selected item changes, but only in the custom set.
         If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
-            oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-            If oItem3 IsNot Nothing Then oData = CType(oItem3.Content, ComboItem)
+            oSelectedItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
+            If oSelectedItem IsNot Nothing Then oData = CType(oSelectedItem.Content, ComboItem)
             If oData Is Nothing Then
             Else
                 oItem = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oData.Value)
@@ -446,22 +439,22 @@ Partial Friend Class PrintOptionsWindow
                 oItem.Name = CStr(cboFontNames.SelectedValue)
             End If
         Else
-            For Each oItem5 As System.Windows.Controls.ListBoxItem In lstDisplayItems.SelectedItems
-                oData = CType(oItem5.Content, ComboItem)
+            For Each oListboxItem As System.Windows.Controls.ListBoxItem In lstDisplayItems.SelectedItems
+                oData = CType(oListboxItem.Content, ComboItem)
                 oItem = AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems.Font(oData.Value)
                 oItem.Name = CStr(cboFontNames.SelectedValue)
             Next
 
             ' Only the last item changed in the loop decides whether code fonts are kept in step.
-            ' If it is a code font, every item named in _excludeCollection that is also a code
+            ' If it is a code font, every item named in _fontItemKeys that is also a code
             ' font gets the same name.
             If oItem IsNot Nothing AndAlso oItem.isCodeFont Then
-                For intI As Integer = 1 To _excludeCollection.Count
+                For intI As Integer = 1 To _fontItemKeys.Count
                     ' Each FontFor key is read through CallByName as a property get, using the
                     ' property named by resource string 34351.
-                    oItem2 = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _excludeCollection(intI)), clsFontItem)
-                    If oItem2.isCodeFont Then
-                        oItem2.Name = CStr(cboFontNames.SelectedValue)
+                    oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
+                    If oItemChange.isCodeFont Then
+                        oItemChange.Name = CStr(cboFontNames.SelectedValue)
                     End If
                 Next
             End If
@@ -490,7 +483,7 @@ Partial Friend Class PrintOptionsWindow
             Dim intI As Integer
             Dim oEnum As IDictionaryEnumerator
             Dim oItem As ComboItem
-            Dim oItem3 As System.Windows.Controls.ListBoxItem
+            Dim oSelectedItem As System.Windows.Controls.ListBoxItem
             Dim oFont As clsFontItem
             Dim oItemChange As clsFontItem
 
@@ -506,8 +499,8 @@ Partial Friend Class PrintOptionsWindow
             ' Sizes follow the same split: one item in both font sets outside custom mode, every
             ' selected item in the custom set inside it.
             If Not AddInModule.ActiveCommandHandler.FontOptions.ColorUsing = enColorUsing.CustomColors Then
-                oItem3 = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
-                If oItem3 IsNot Nothing Then oItem = CType(oItem3.Content, ComboItem)
+                oSelectedItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
+                If oSelectedItem IsNot Nothing Then oItem = CType(oSelectedItem.Content, ComboItem)
                 If oItem Is Nothing Then
                 Else
                     oFont = AddInModule.ActiveCommandHandler.FontOptions.EditorFontItems.Font(oItem.Value)
@@ -526,10 +519,10 @@ Partial Friend Class PrintOptionsWindow
                 Next
 
                 ' As with font names, only the last item changed decides whether the size is
-                ' copied to every code-font item named in _excludeCollection.
+                ' copied to every code-font item named in _fontItemKeys.
                 If oFont IsNot Nothing AndAlso oFont.isCodeFont Then
-                    For intI = 1 To _excludeCollection.Count
-                        oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _excludeCollection(intI)), clsFontItem)
+                    For intI = 1 To _fontItemKeys.Count
+                        oItemChange = CType(CallByName(AddInModule.ActiveCommandHandler.FontOptions.CustomFontItems, ResourceLoader.GetString(34351), CallType.Get, _fontItemKeys(intI)), clsFontItem)
                         If oItemChange.isCodeFont Then
                             oItemChange.Size = CInt(cboFontSizes.SelectedValue)
                         End If
@@ -725,18 +718,18 @@ Partial Friend Class PrintOptionsWindow
 
     ' a new display element 
     Private Sub lstDisplayItems_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim oFD As ComboItem = Nothing
+        Dim oDisplayItem As ComboItem = Nothing
         Dim oItem As System.Windows.Controls.ListBoxItem
 
         oItem = CType(Me.lstDisplayItems.SelectedItem, System.Windows.Controls.ListBoxItem)
         If oItem IsNot Nothing Then
-            oFD = CType(oItem.Content, ComboItem)
+            oDisplayItem = CType(oItem.Content, ComboItem)
         End If
 
         ' An empty selection leaves the font controls unchanged.
-        If oFD Is Nothing Then
+        If oDisplayItem Is Nothing Then
         Else
-            ApplyFontSettings(oFD.Value, False)
+            ApplyFontSettings(oDisplayItem.Value, False)
         End If
 
     End Sub
@@ -763,19 +756,17 @@ Partial Friend Class PrintOptionsWindow
             LoadFontNames()
             RebuildDisplayItems()
 
-            Dim oItem3 As System.Windows.Controls.ListBoxItem
+            Dim oFirstItem As System.Windows.Controls.ListBoxItem
             Dim cbo As System.Windows.Controls.ComboBox
             Dim oItem As ComboItem
-            Dim intI As Integer
-            Dim intX As Integer
             Dim intSize As Integer
 
             cbo = Me.cboColorUsing
             cbo.Items.Clear()
 
             cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(15598)), CStr(enColorUsing.WinWordSourceCodeEditor)))
-            intX = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(30601)), CStr(enColorUsing.NoColor)))
-            intX = cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48409)), CStr(enColorUsing.CustomColors)))
+            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(30601)), CStr(enColorUsing.NoColor)))
+            cbo.Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(AddInModule.CommandId.Options, ResourceLoader.GetString(48409)), CStr(enColorUsing.CustomColors)))
 
             ' Index 2 is CustomColors. This starting value is replaced below by SelectColorUsing
             ' with the stored mode.
@@ -787,7 +778,7 @@ Partial Friend Class PrintOptionsWindow
 
             ' fill fontsize list
             For intSize = 2 To 32
-                intI = cbo.Items.Add(CStr(intSize))
+                cbo.Items.Add(CStr(intSize))
             Next
             ' The list holds 31 sizes from 2 to 32, so index 7 is size 9 (2 + 7).
             cbo.SelectedIndex = 7
@@ -798,8 +789,8 @@ Partial Friend Class PrintOptionsWindow
             SelectColorUsing(AddInModule.ActiveCommandHandler.FontOptions.ColorUsing)
 
             ' set display select
-            oItem3 = CType(Me.lstDisplayItems.Items(0), System.Windows.Controls.ListBoxItem)
-            oItem = CType(oItem3.Content, ComboItem)
+            oFirstItem = CType(Me.lstDisplayItems.Items(0), System.Windows.Controls.ListBoxItem)
+            oItem = CType(oFirstItem.Content, ComboItem)
             ' The second argument is True unless AddInModule.ShowFooters is set. Selecting a row
             ' passes False, and changing the colour mode passes True.
             ApplyFontSettings(oItem.Value, Not AddInModule.ShowFooters)
@@ -838,10 +829,9 @@ Partial Friend Class PrintOptionsWindow
     Private Sub RebuildDisplayItems()
         Dim lstFonts As New SortedList
         Dim oItem As clsFontItem
-        Dim oItem3 As System.Windows.Controls.ListBoxItem
+        Dim oListboxItem As System.Windows.Controls.ListBoxItem
         Dim intI As Integer
         Dim intX As Integer
-        Dim intRow As Integer
         Dim oD As IDictionaryEnumerator
 
         Me.lstDisplayItems.Items.Clear()
@@ -850,9 +840,9 @@ Partial Friend Class PrintOptionsWindow
 
         ' A VB Collection is 1-based and shifts down after each removal, so removing index 1 Count
         ' times empties it. For example, with 4 entries, index 1 is removed four times.
-        intX = _excludeCollection.Count
+        intX = _fontItemKeys.Count
         For intI = 1 To intX
-            _excludeCollection.Remove(1)
+            _fontItemKeys.Remove(1)
             AddInModule.DoEvents()
         Next
 
@@ -861,7 +851,7 @@ Partial Friend Class PrintOptionsWindow
 
             ' Keys and values are both FontFor, so a repeated FontFor among the current font items
             ' makes Collection.Add throw. This method has no Try block to catch it.
-            _excludeCollection.Add(oItem.FontFor, oItem.FontFor, Nothing, Nothing)
+            _fontItemKeys.Add(oItem.FontFor, oItem.FontFor, Nothing, Nothing)
             ' The SortedList keeps the items in ID order for the two passes below. A repeated ID
             ' throws on Add.
             lstFonts.Add(oItem.ID, oItem)
@@ -875,9 +865,9 @@ Partial Friend Class PrintOptionsWindow
             If oItem.AllowColorMaintenance Then
                 If oItem.ShowDisabled Then
                 Else
-                    oItem3 = New System.Windows.Controls.ListBoxItem
-                    oItem3.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
-                    Me.lstDisplayItems.Items.Add(oItem3)
+                    oListboxItem = New System.Windows.Controls.ListBoxItem
+                    oListboxItem.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
+                    Me.lstDisplayItems.Items.Add(oListboxItem)
                 End If
             End If
             AddInModule.DoEvents()
@@ -888,10 +878,10 @@ Partial Friend Class PrintOptionsWindow
             oItem = DirectCast(lstFonts.GetByIndex(intI), clsFontItem)
             If oItem.AllowColorMaintenance Then
                 If oItem.ShowDisabled Then
-                    oItem3 = New System.Windows.Controls.ListBoxItem
-                    oItem3.Foreground = System.Windows.Media.Brushes.DarkGray
-                    oItem3.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
-                    intRow = Me.lstDisplayItems.Items.Add(oItem3)
+                    oListboxItem = New System.Windows.Controls.ListBoxItem
+                    oListboxItem.Foreground = System.Windows.Media.Brushes.DarkGray
+                    oListboxItem.Content = New ComboItem(oItem.DisplayName, oItem.FontFor)
+                    Me.lstDisplayItems.Items.Add(oListboxItem)
                 Else
                 End If
             End If
@@ -909,10 +899,6 @@ Partial Friend Class PrintOptionsWindow
     Private Sub LoadFontNames()
         Dim fc As New System.Drawing.Text.InstalledFontCollection
         Dim intI As Integer
-        Dim intRow As Integer
-        Dim strX As String
-
-        strX = ""
 
         With fc
             ' the font names !!
@@ -922,7 +908,7 @@ Partial Friend Class PrintOptionsWindow
                 ' Each family is added inside its own Try, so a family that fails to add is
                 ' skipped and the rest are still listed.
                 Try
-                    intRow = Me.cboFontNames.Items.Add(.Families(intI).Name)
+                    Me.cboFontNames.Items.Add(.Families(intI).Name)
                 Catch ex As Exception
 
                 End Try

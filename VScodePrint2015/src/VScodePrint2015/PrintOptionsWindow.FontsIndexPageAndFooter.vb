@@ -27,12 +27,12 @@ Partial Friend Class PrintOptionsWindow
   End Sub
 
   ''' <summary>
-  ''' Loads one font item into the font controls. With RefreshRtb False, the caller can change
+  ''' Loads one font item into the font controls. With RefreshSample False, the caller can change
   ''' several items and refresh the sample once.
   ''' </summary>
-  Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshRtb As Boolean = True)
+  Private Sub ApplyFontSettings(ByVal FontItemKey As String, Optional RefreshSample As Boolean = True)
     Dim objFontItem As BelveNex.PrintPreview.clsFontItem
-    Dim strSize As String
+    Dim strEntry As String
     Dim strProcName As String = ""
 
     Try
@@ -44,7 +44,7 @@ Partial Friend Class PrintOptionsWindow
       AddInModule.ShowHeaders = True
 
       'Get the appropriate family
-      If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.Custom Then
+      If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.CustomColors Then
         ' In custom colour mode the font comes from the custom set; in every other mode it comes
         ' from the editor font set.
         objFontItem = AddInModule.PrintSettings.FontOptions.CustomFontItems.Font(FontItemKey)
@@ -53,16 +53,16 @@ Partial Friend Class PrintOptionsWindow
       End If
 
       'Trim font name
-      strSize = Microsoft.VisualBasic.Trim(objFontItem.Name)
+      strEntry = Microsoft.VisualBasic.Trim(objFontItem.Name)
       'Candidate for cult sensitivity, but we will create settings using the same locale.
-      cboFontNames.SelectedIndex = cboFontNames.Items.IndexOf(strSize)
+      cboFontNames.SelectedIndex = cboFontNames.Items.IndexOf(strEntry)
       ' A font name that is not in the list falls back to the first font.
       If cboFontNames.SelectedIndex = -1 Then cboFontNames.SelectedIndex = 0
       'Size is value and is not culture sensitive
-      strSize = objFontItem.Size
+      strEntry = objFontItem.Size
       ' A size that is not in the list gives IndexOf -1, which leaves the size box with no
       ' selection.
-      cboFontSizes.SelectedIndex = cboFontSizes.Items.IndexOf(strSize)
+      cboFontSizes.SelectedIndex = cboFontSizes.Items.IndexOf(strEntry)
 
       'Font Style
       chkFontBold.IsChecked = objFontItem.Bold
@@ -84,7 +84,7 @@ Partial Friend Class PrintOptionsWindow
 
       AddInModule.DoEvents()
       'Refresh sample
-      If RefreshRtb Then
+      If RefreshSample Then
         QueueRefresh()
       End If
       'Don't allow inter-initialization of toolbar
@@ -216,7 +216,7 @@ Partial Friend Class PrintOptionsWindow
   End Sub
 #End Region
 
-#Region " Page Page"
+#Region " Page Setup"
   '=======================================================================================
   'Control cluster:
   ' Control cluster: Papers
@@ -279,12 +279,11 @@ Partial Friend Class PrintOptionsWindow
       End With
       With cboMarginUnits
         .Items.Clear()
-        Dim intIndex As Integer
         AddInModule.DoEvents()
         ' The first unit item is the one that ConvertMarginUnits treats as inches, and the second
         ' is the one it treats as centimetres.
-        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
-        intIndex = .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
+        .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48469)), ResourceLoader.kr(1811)))
+        .Items.Add(New ComboItem(AddInModule.MessageCatalog.GetCaption(ResourceLoader.kr(48482)), ResourceLoader.kr(29552)))
         .SelectedIndex = 0
       End With
 
@@ -338,13 +337,13 @@ Partial Friend Class PrintOptionsWindow
       AddHandler txtMarginTop.ValueChanged, AddressOf OnMarginTopChanged
       AddHandler txtMarginBottom.ValueChanged, AddressOf OnMarginBottomChanged
       'units
-      AddHandler Me.cboMarginUnits.SelectionChanged, AddressOf cboMarginUnits_ValuesChanged
+      AddHandler Me.cboMarginUnits.SelectionChanged, AddressOf cboMarginUnits_SelectionChanged
       'page orientation
       AddHandler rbtnPageOrientationLandscape.Checked, AddressOf OrientationChanged
       AddHandler rbtnPageOrientationPortrait.Checked, AddressOf OrientationChanged
 
       'set focus
-      Dim blnFocused As Boolean = cboPaperSizes.Focus()
+      cboPaperSizes.Focus()
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try
@@ -366,10 +365,10 @@ Partial Friend Class PrintOptionsWindow
     If cboMarginUnits.Items.Count > 0 Then cboMarginUnits.SelectedIndex = lngIndex
   End Sub
   Private Sub PopulatePaperSizes()
-    Dim colProperSizes As Collection
+    Dim colPaperSizes As Collection
     Dim objPaperSize As Printing.PaperSize
 
-    colProperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
+    colPaperSizes = GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
     cboPaperSizes.Items.Clear()
     AddInModule.PrintSettings.PaperSizes.Clear()
     For Each objPaperSize In GetPrinterPaperSizes(AddInModule.PrintSettings.IntfOptionsOutput.OptionsSelectedDevice)
@@ -497,10 +496,10 @@ Partial Friend Class PrintOptionsWindow
       ' The settings take the converted control values, so from now on the stored margins are
       ' numbers in the new unit.
       With AddInModule.PrintSettings.PageSetup.Margins
-        .Top = CDec(txtMarginTop.Value)
-        .Bottom = CDec(txtMarginBottom.Value)
-        .Left = CDec(txtMarginLeft.Value)
-        .Right = CDec(txtMarginRight.Value)
+        .Top = txtMarginTop.Value
+        .Bottom = txtMarginBottom.Value
+        .Left = txtMarginLeft.Value
+        .Right = txtMarginRight.Value
       End With
     Catch exthis As Exception
       AddInModule.HandleError(exthis, strProcName)
@@ -590,7 +589,7 @@ Partial Friend Class PrintOptionsWindow
     End If
     AddInModule.ShowFooters = False
   End Sub
-  Private Sub cboMarginUnits_ValuesChanged(sender As Object, e As EventArgs)
+  Private Sub cboMarginUnits_SelectionChanged(sender As Object, e As EventArgs)
     Dim objItem As ComboItem
 
     If AddInModule.ShowFooters Then Return
