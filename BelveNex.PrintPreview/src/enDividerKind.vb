@@ -1,6 +1,6 @@
 ''' <summary>
 ''' What goes before each procedure: nothing, a page break or a line. The order is the App's
-''' BorderSide order.
+''' DividerKind order.
 ''' </summary>
 Public Enum enDividerKind
   None = 0

@@ -10,22 +10,22 @@ Public Class ExtensionMapTests
     map.MapExtension(".Vb", ResourceLoader.kr(18526))
     map.MapExtension("zz", "Klingon")
 
-    Assert.Equal(AddInModule.StageKind.CSharp, map.GetKind("CS"))
-    Assert.Equal(AddInModule.StageKind.CSharp, map.GetKind("cS"))
-    Assert.Equal(AddInModule.StageKind.VisualBasic, map.GetKind(".vB"))
-    Assert.Equal(AddInModule.StageKind.Unknown, map.GetKind("zz"))
-    Assert.Equal(AddInModule.StageKind.Unknown, map.GetKind("never mapped"))
+    Assert.Equal(AddInModule.LanguageKind.CSharp, map.GetKind("CS"))
+    Assert.Equal(AddInModule.LanguageKind.CSharp, map.GetKind("cS"))
+    Assert.Equal(AddInModule.LanguageKind.VisualBasic, map.GetKind(".vB"))
+    Assert.Equal(AddInModule.LanguageKind.Unknown, map.GetKind("zz"))
+    Assert.Equal(AddInModule.LanguageKind.Unknown, map.GetKind("never mapped"))
     Assert.Throws(Of ArgumentException)(Sub() map.MapExtension("CS", ResourceLoader.kr(19556)))
   End Sub
 
   <Fact>
   Public Sub AddEntryKeepsTheKeyAsGivenSoLowercaseIsNotFound()
     Dim map As New VScodePrint2015.clsFleExtensions()
-    map.AddEntry("ts", AddInModule.StageKind.TypeScript)
-    map.AddEntry("FS", AddInModule.StageKind.FSharp)
+    map.AddEntry("ts", AddInModule.LanguageKind.TypeScript)
+    map.AddEntry("FS", AddInModule.LanguageKind.FSharp)
 
-    Assert.Equal(AddInModule.StageKind.Unknown, map.GetKind("ts"))
-    Assert.Equal(AddInModule.StageKind.FSharp, map.GetKind("fs"))
+    Assert.Equal(AddInModule.LanguageKind.Unknown, map.GetKind("ts"))
+    Assert.Equal(AddInModule.LanguageKind.FSharp, map.GetKind("fs"))
   End Sub
 
   <Fact>
@@ -40,12 +40,12 @@ Public Class ExtensionMapTests
     AddKey(exts, ResourceLoader.kr(18596), "{1}")
     Dim map As New VScodePrint2015.clsFleExtensions()
     map.ScanUserRegistry()
-    Assert.Equal(AddInModule.StageKind.CSharp, map.GetKind(ResourceLoader.kr(18568)))
+    Assert.Equal(AddInModule.LanguageKind.CSharp, map.GetKind(ResourceLoader.kr(18568)))
 
     ' A second language with the same id fails the next read while the map is filled.
     AddKey(langs, "Other", "{1}")
     map.ScanUserRegistry()
-    Assert.Equal(AddInModule.StageKind.TypeScript, map.GetKind(ResourceLoader.kr(18596)))
+    Assert.Equal(AddInModule.LanguageKind.TypeScript, map.GetKind(ResourceLoader.kr(18596)))
   End Sub
 
   ''' <summary>

@@ -36,6 +36,6 @@ Public Class ParserTests
   <Fact>
   Public Sub CssParserKnowsAtRulesImportantAndComments()
     Assert.Equal({"K[@media]-[ print { a { color: red ]K[!important]-[; } } ]C[/* c */]"},
-                 Show(New ParserState(), "@media print { a { color: red !important; } } /* c */"))
+                 Show(New CssParser(), "@media print { a { color: red !important; } } /* c */"))
   End Sub
 End Class

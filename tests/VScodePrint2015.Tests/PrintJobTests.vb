@@ -84,8 +84,8 @@ Public Class PrintJobTests
   Friend Shared Sub WithVbAndCs(test As Action)
     AddInModule.ExtensionsHelper = New VScodePrint2015.clsFleExtensions()
     Try
-      AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.StageKind.VisualBasic)
-      AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.StageKind.CSharp)
+      AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.LanguageKind.VisualBasic)
+      AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.LanguageKind.CSharp)
       test()
     Finally
       AddInModule.ExtensionsHelper = Nothing

@@ -61,7 +61,7 @@ Public Class PrintSessionTests
     Dim options As New PrintSettings()
     options.LineNumberOptions.OutputLineNumbers = True
     options.LineNumberOptions.Interval = 1
-    options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProjectItem
+    options.LineNumberOptions.ResetScope = AddInModule.LineNumberResetScope.StartOfProjectItem
     options.ExcludeFilesAndFolders = "*.txt"
     Dim export As String = IO.Path.Combine(folder, "export.txt")
     PrintJobTests.WithVbAndCs(Sub() Call New PrintJob(options).Build(files, New S1RenderSourceCode(), Nothing).Save(export))
@@ -73,9 +73,9 @@ Public Class PrintSessionTests
   Public Sub TheSampleHasTheHeaderTextsAndADividerAndNewNumbersPerProcedure()
     Dim options As New PrintSettings()
     options.LineNumberOptions.OutputLineNumbers = True
-    options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProcedure
+    options.LineNumberOptions.ResetScope = AddInModule.LineNumberResetScope.StartOfProcedure
     options.SourceOptions.OutputComments = True
-    options.DividerDisplay(AddInModule.DocumentKind.Procedure).Kind = AddInModule.BorderSide.DrawLine
+    options.DividerDisplay(AddInModule.DocumentKind.Procedure).Kind = AddInModule.DividerKind.DrawLine
     options.HeaderFooterOptions.oHeaderStringsIn.oRight.sText = "#1"
     Dim items As New SortedList From {{3, New AddInModule.OutlineItem With {.StartLine = 3, .EndLine = 4, .Kind = EnvDTE.vsCMElement.vsCMElementFunction}}}
     Dim doc = New PrintJob(options).Sample(ParseContext.ContextStyle.CSharp, items, {"class C {", "  // one", "  void F() {", "  }", "}"})

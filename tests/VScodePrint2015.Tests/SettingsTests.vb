@@ -9,10 +9,10 @@ Public Class SettingsTests
     Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
     Dim saved As New PrintSettings() With {.SettingsFile = file}
     saved.LineNumberOptions.Interval = 5
-    saved.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProcedure
+    saved.LineNumberOptions.ResetScope = AddInModule.LineNumberResetScope.StartOfProcedure
     saved.AlternativeLineOptions.BackColor = Drawing.Color.FromArgb(255, 10, 20, 30)
     saved.HeaderFooterOptions.oFooterStringsIn.oCenter.sText = "page"
-    saved.DividerDisplay(1).Kind = AddInModule.BorderSide.PageBreak
+    saved.DividerDisplay(1).Kind = AddInModule.DividerKind.PageBreak
     saved.ExcludeFilesAndFolders = "*.Designer.vb;obj"
     saved.SaveOptions("", "")
 
@@ -22,10 +22,10 @@ Public Class SettingsTests
 
     Assert.True(read.ValidateSettings())
     Assert.Equal(5D, read.LineNumberOptions.Interval)
-    Assert.Equal(AddInModule.SearchScope.StartOfProcedure, read.LineNumberOptions.ResetScope)
+    Assert.Equal(AddInModule.LineNumberResetScope.StartOfProcedure, read.LineNumberOptions.ResetScope)
     Assert.Equal(Drawing.Color.FromArgb(255, 10, 20, 30).ToArgb(), read.AlternativeLineOptions.BackColor.ToArgb())
     Assert.Equal("page", read.HeaderFooterOptions.oFooterStringsIn.oCenter.sText)
-    Assert.Equal(AddInModule.BorderSide.PageBreak, read.DividerDisplay(1).Kind)
+    Assert.Equal(AddInModule.DividerKind.PageBreak, read.DividerDisplay(1).Kind)
     Assert.Equal("*.Designer.vb;obj", read.ExcludeFilesAndFolders)
     Assert.Equal("5", read.ReadSettings("LineNumberOptions", "Interval", 0, 0, 0))
   End Sub

@@ -50,7 +50,7 @@ Namespace Support
     Friend SolutionChanged As Boolean
     Friend ParseOptionsValue As Boolean
     Friend ShowFooters As Boolean
-    Friend ShowHeaders As Boolean
+    Friend IsLoadingFontItem As Boolean
     Friend PageCount As Integer
     Friend CurrentLine As Integer
     Friend SourcePath As String
@@ -231,17 +231,17 @@ Namespace Support
     ''' <summary>
     ''' The language of element, or of the project's code model when element is Nothing.
     ''' </summary>
-    Friend Function fnCodeLanguage(project As EnvDTE.Project, element As EnvDTE.CodeElement) As StageKind
+    Friend Function fnCodeLanguage(project As EnvDTE.Project, element As EnvDTE.CodeElement) As LanguageKind
       Dim language As String = If(element IsNot Nothing, element.Language, project.CodeModel.Language)
       Select Case language
         Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageVB
-          Return StageKind.VisualBasic
+          Return LanguageKind.VisualBasic
         Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageCSharp
-          Return StageKind.CSharp
+          Return LanguageKind.CSharp
         Case EnvDTE.CodeModelLanguageConstants.vsCMLanguageVC, EnvDTE.CodeModelLanguageConstants.vsCMLanguageMC
-          Return StageKind.Cpp
+          Return LanguageKind.Cpp
         Case Else
-          Return StageKind.Unknown
+          Return LanguageKind.Unknown
       End Select
     End Function
 
@@ -324,7 +324,7 @@ Namespace Support
       CPC_PrdCoCheck_FatalError_1_9999 = Global.VScodePrint2015.clsChabiWala.en_PRODUCT_CODES.PRODUCT_CODE_NONE
     End Enum
 
-    Friend Enum StageKind
+    Friend Enum LanguageKind
       Unknown
       Basic
       VisualBasic
@@ -407,14 +407,14 @@ Namespace Support
       Landscape
     End Enum
 
-    Friend Enum PrintRange
+    Friend Enum IndexPlacement
       EndOfProjectItem
       EndOfProject
       EndOfSolution
       EndOfOutput
     End Enum
 
-    Friend Enum BorderSide
+    Friend Enum DividerKind
       DivideHeadingKindNone
       PageBreak
       DrawLine
@@ -430,7 +430,7 @@ Namespace Support
       Right
     End Enum
 
-    Friend Enum SearchScope
+    Friend Enum LineNumberResetScope
       Never
       StartOfProcedure
       StartOfProjectItem
@@ -448,13 +448,13 @@ Namespace Support
       Friend DefinitionStartLine As Integer
       Friend HeaderStartLine As Integer
       Friend Kind As EnvDTE.vsCMElement
-      Friend LanguageKind As StageKind
+      Friend LanguageKind As LanguageKind
       Friend Codeelement As Object
     End Class
 
     Friend Class SearchState
-      Friend bkj As ParseContext.ContextStyle
-      Friend bkk As Alignment
+      Friend Language As ParseContext.ContextStyle
+      Friend Alignment As Alignment
       Friend bki As Boolean
       Friend bkm As Boolean
     End Class
@@ -464,13 +464,13 @@ Namespace Support
       Friend sID As String
     End Class
 
-    Friend Class SpanSet
+    Friend Class HeaderTexts
       Friend oLeft As New HeaderFooterText
       Friend oCenter As New HeaderFooterText
       Friend oRight As New HeaderFooterText
     End Class
 
-    Friend Class MarginSet
+    Friend Class FooterTexts
       Friend oLeft As New HeaderFooterText
       Friend oCenter As New HeaderFooterText
       Friend oRight As New HeaderFooterText

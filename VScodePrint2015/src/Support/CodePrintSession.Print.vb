@@ -73,7 +73,7 @@ Namespace Support
         ''' <summary>
         ''' The options window's sample document of the given lines in the preview language.
         ''' </summary>
-        Friend Function jp(ByVal language As ParseContext.ContextStyle, ByVal items As SortedList, ByVal lines As Microsoft.VisualBasic.Collection) As S1PrintDocument
+        Friend Function SampleDocument(ByVal language As ParseContext.ContextStyle, ByVal items As SortedList, ByVal lines As Microsoft.VisualBasic.Collection) As S1PrintDocument
             Return New PrintJob(AddInModule.PrintSettings).Sample(language, items, lines.Cast(Of Object).Select(Function(line) CStr(line)))
         End Function
 
@@ -135,17 +135,17 @@ Namespace Support
         ''' The renderer of a language, as PrintJob.ParserFor picks its parser; plain lines go
         ''' through the font-mapped renderer.
         ''' </summary>
-        Private Function RendererFor(ByVal kind As AddInModule.StageKind, ByVal extension As String) As RenderBase
+        Private Function RendererFor(ByVal kind As AddInModule.LanguageKind, ByVal extension As String) As RenderBase
             Select Case kind
-                Case AddInModule.StageKind.Basic, AddInModule.StageKind.VisualBasic
+                Case AddInModule.LanguageKind.Basic, AddInModule.LanguageKind.VisualBasic
                     Return m_renderBasic
-                Case AddInModule.StageKind.VBScript
+                Case AddInModule.LanguageKind.VBScript
                     Return m_textPageRenderer
-                Case AddInModule.StageKind.CSharp
+                Case AddInModule.LanguageKind.CSharp
                     Return m_basicTableRenderer
-                Case AddInModule.StageKind.Cpp
+                Case AddInModule.LanguageKind.Cpp
                     Return m_renderCpp
-                Case AddInModule.StageKind.JScript, AddInModule.StageKind.TypeScript
+                Case AddInModule.LanguageKind.JScript, AddInModule.LanguageKind.TypeScript
                     Return m_basicPageRenderer
             End Select
             If String.Equals(extension, ".css", StringComparison.OrdinalIgnoreCase) Then Return m_renderCss

@@ -7,7 +7,7 @@ Namespace Support
     Friend Class MapEntry
         Private m_Extension As String
 
-        Private m_Language As AddInModule.StageKind
+        Private m_Language As AddInModule.LanguageKind
 
         ''' <summary>
         ''' Leaves Key Nothing and Kind at the enum's zero value.
@@ -16,7 +16,7 @@ Namespace Support
 
         End Sub
 
-        Public Sub New(extension As String, language As AddInModule.StageKind)
+        Public Sub New(extension As String, language As AddInModule.LanguageKind)
 
             m_Extension = extension
 
@@ -36,12 +36,12 @@ Namespace Support
             End Set
         End Property
 
-        Friend Property Kind() As AddInModule.StageKind
+        Friend Property Kind() As AddInModule.LanguageKind
             Get
 
                 Return m_Language
             End Get
-            Set(value As AddInModule.StageKind)
+            Set(value As AddInModule.LanguageKind)
 
                 m_Language = value
 

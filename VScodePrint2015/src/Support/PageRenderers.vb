@@ -243,8 +243,8 @@ Namespace Support
             m_UseFontMap = True
             m_SearchState = New AddInModule.SearchState
             With m_SearchState
-                .bkj = ParseContext.ContextStyle.Default
-                .bkk = AddInModule.Alignment.Left
+                .Language = ParseContext.ContextStyle.Default
+                .Alignment = AddInModule.Alignment.Left
                 .bki = False
                 .bkm = False
             End With

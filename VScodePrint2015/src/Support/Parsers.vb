@@ -188,7 +188,7 @@ Namespace Support
   ''' <summary>
   ''' CSS: /* */ comments, "" and '' strings; at-rules and !important are the keywords.
   ''' </summary>
-  Friend Class ParserState
+  Friend Class CssParser
     Inherits LineParser
 
     Friend Sub New()

@@ -46,26 +46,26 @@ Namespace Support
       Return False
     End Function
 
-    Friend Shared Function KindOf(fileName As String) As AddInModule.StageKind
-      If AddInModule.ExtensionsHelper Is Nothing Then Return AddInModule.StageKind.Unknown
+    Friend Shared Function KindOf(fileName As String) As AddInModule.LanguageKind
+      If AddInModule.ExtensionsHelper Is Nothing Then Return AddInModule.LanguageKind.Unknown
       Return AddInModule.ExtensionsHelper.GetKind(IO.Path.GetExtension(fileName))
     End Function
 
     ''' <summary>
     ''' The parser of a language; Nothing prints the lines as plain code.
     ''' </summary>
-    Friend Shared Function ParserFor(kind As AddInModule.StageKind, extension As String) As LineParser
+    Friend Shared Function ParserFor(kind As AddInModule.LanguageKind, extension As String) As LineParser
       Select Case kind
-        Case AddInModule.StageKind.Basic, AddInModule.StageKind.VisualBasic, AddInModule.StageKind.VBScript
+        Case AddInModule.LanguageKind.Basic, AddInModule.LanguageKind.VisualBasic, AddInModule.LanguageKind.VBScript
           Return New BasicParser()
-        Case AddInModule.StageKind.CSharp
+        Case AddInModule.LanguageKind.CSharp
           Return New SharpParser()
-        Case AddInModule.StageKind.Cpp
+        Case AddInModule.LanguageKind.Cpp
           Return New CppParser()
-        Case AddInModule.StageKind.JScript, AddInModule.StageKind.TypeScript
+        Case AddInModule.LanguageKind.JScript, AddInModule.LanguageKind.TypeScript
           Return New JScriptParser()
       End Select
-      If String.Equals(extension, ".css", StringComparison.OrdinalIgnoreCase) Then Return New ParserState()
+      If String.Equals(extension, ".css", StringComparison.OrdinalIgnoreCase) Then Return New CssParser()
       Return Nothing
     End Function
 
@@ -209,8 +209,8 @@ Namespace Support
         Next
       End If
       Dim resets As New List(Of Integer)
-      If Options.LineNumberOptions.ResetScope <> AddInModule.SearchScope.Never Then resets.Add(1)
-      If Options.LineNumberOptions.ResetScope = AddInModule.SearchScope.StartOfProcedure Then resets.AddRange(starts)
+      If Options.LineNumberOptions.ResetScope <> AddInModule.LineNumberResetScope.Never Then resets.Add(1)
+      If Options.LineNumberOptions.ResetScope = AddInModule.LineNumberResetScope.StartOfProcedure Then resets.AddRange(starts)
       code.ProcedureStartLines = starts
       code.LineNumberResets = resets
       code.OutlinesByStartLineNumber = outlines

@@ -257,7 +257,7 @@ Namespace Support
     Friend Class LineNumberSettings
       Friend Interval As Decimal = 1
       Friend OutputLineNumbers As Boolean
-      Friend ResetScope As AddInModule.SearchScope
+      Friend ResetScope As AddInModule.LineNumberResetScope
     End Class
 
     Friend Class PageViewSettings
@@ -277,8 +277,8 @@ Namespace Support
     End Class
 
     Friend Class HeaderFooterSettings
-      Friend oHeaderStringsIn As New AddInModule.SpanSet
-      Friend oFooterStringsIn As New AddInModule.MarginSet
+      Friend oHeaderStringsIn As New AddInModule.HeaderTexts
+      Friend oFooterStringsIn As New AddInModule.FooterTexts
     End Class
 
     Friend Class AlternativeLineSettings
@@ -350,7 +350,7 @@ Namespace Support
     End Class
 
     Friend Class DividerSettings
-      Friend Kind As AddInModule.BorderSide
+      Friend Kind As AddInModule.DividerKind
       Friend LineItem As New LineItemSettings
     End Class
 
@@ -390,7 +390,7 @@ Namespace Support
     ''' </summary>
     Friend Class IndexSettings
       Friend OutputIndex As Boolean
-      Friend Placement As AddInModule.PrintRange
+      Friend Placement As AddInModule.IndexPlacement
     End Class
 #End Region
 

@@ -18,7 +18,7 @@ Namespace Support
         Private mStyle As Style
         Private mstrBlockVariable As String
         Private mIndexCache As New IndexCache()
-        Private mParser As ParserState
+        Private mParser As CssParser
         Private mRenderSourceCode As S1RenderSourceCode
         Private mOutlines As SortedList
         Private mDocumentKind As AddInModule.DocumentKind
@@ -38,7 +38,7 @@ Namespace Support
             Me.mOutlines = Outlines
             Me.mblnInIF = False
             Me.mblnInBlock = False
-            Me.mParser = New ParserState()
+            Me.mParser = New CssParser()
         End Sub
 
         Protected Overrides ReadOnly Property Parser() As LineParser

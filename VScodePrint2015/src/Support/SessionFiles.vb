@@ -32,7 +32,7 @@ Friend Module SessionFiles
     ''' Writes source to target: encrypted with key and iv (AES, CBC) for LogKind.Encrypted, as it
     ''' is otherwise.
     ''' </summary>
-    Friend Sub ahn(ByVal source As String, ByVal target As String, ByVal key As Byte(), ByVal iv As Byte(), ByVal kind As LogKind)
+    Friend Sub CopyFile(ByVal source As String, ByVal target As String, ByVal key As Byte(), ByVal iv As Byte(), ByVal kind As LogKind)
         If kind <> LogKind.Encrypted Then
             IO.File.Copy(source, target, True)
             Return

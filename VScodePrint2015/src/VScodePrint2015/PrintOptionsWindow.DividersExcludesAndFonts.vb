@@ -124,11 +124,11 @@ Partial Friend Class PrintOptionsWindow
             ' Only Checked is wired, not Unchecked, so this runs for the newly chosen button. The
             ' first checked button in this order decides the kind.
             If Me.rbtnDividerKindNone.IsChecked Then
-                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.BorderSide.DivideHeadingKindNone
+                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.DividerKind.DivideHeadingKindNone
             ElseIf Me.rbtnDividerKindDrawLine.IsChecked Then
-                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.BorderSide.DrawLine
+                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.DividerKind.DrawLine
             ElseIf Me.rbtnDividerKindPageBreak.IsChecked Then
-                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.BorderSide.PageBreak
+                AddInModule.ActiveCommandHandler.DividerDisplay(iDivider).Kind = AddInModule.DividerKind.PageBreak
             End If
 
             Me.pnlDividerLine.Visibility = System.Windows.Visibility.Collapsed
@@ -225,7 +225,7 @@ Partial Friend Class PrintOptionsWindow
             Me.pnlDividerLine.Visibility = System.Windows.Visibility.Collapsed
 
             With AddInModule.ActiveCommandHandler.DividerDisplay(divider)
-                If .Kind = AddInModule.BorderSide.DrawLine Then
+                If .Kind = AddInModule.DividerKind.DrawLine Then
                     Me.rbtnDividerKindDrawLine.IsChecked = True
                     Me.rbtnDividerKindPageBreak.IsChecked = False
                     Me.rbtnDividerKindNone.IsChecked = False
@@ -235,7 +235,7 @@ Partial Friend Class PrintOptionsWindow
                     Me.cboDividerLineThickness.SelectedIndex = .LineItem.LineThickness - 1
                     Me.clrDividerLineColor.Color = .LineItem.LineColor
 
-                ElseIf .Kind = AddInModule.BorderSide.PageBreak Then
+                ElseIf .Kind = AddInModule.DividerKind.PageBreak Then
                     Me.rbtnDividerKindDrawLine.IsChecked = False
                     Me.rbtnDividerKindPageBreak.IsChecked = True
                     Me.rbtnDividerKindNone.IsChecked = False
@@ -420,7 +420,7 @@ Partial Friend Class PrintOptionsWindow
             Exit Sub
         End If
 
-        If AddInModule.ShowHeaders Then
+        If AddInModule.IsLoadingFontItem Then
             Exit Sub
         End If
 
@@ -460,7 +460,7 @@ Partial Friend Class PrintOptionsWindow
             End If
         End If
 
-        If Not AddInModule.ShowHeaders Then
+        If Not AddInModule.IsLoadingFontItem Then
             QueueRefresh()
         End If
     End Sub
@@ -477,7 +477,7 @@ Partial Friend Class PrintOptionsWindow
         strProcName = ""
 
         Try
-            ' The progress text is written before the ShowFooters and ShowHeaders checks, so it
+            ' The progress text is written before the ShowFooters and IsLoadingFontItem checks, so it
             ' appears even when the handler then exits.
             AddInModule.ProgressItem.Write(ResourceLoader.GetString(24970), ResourceLoader.GetString(48350), "")
             Dim intI As Integer
@@ -491,7 +491,7 @@ Partial Friend Class PrintOptionsWindow
                 Exit Sub
             End If
 
-            If AddInModule.ShowHeaders Then
+            If AddInModule.IsLoadingFontItem Then
                 Exit Sub
             End If
 
@@ -530,7 +530,7 @@ Partial Friend Class PrintOptionsWindow
                 End If
             End If
 
-            If Not AddInModule.ShowHeaders Then
+            If Not AddInModule.IsLoadingFontItem Then
                 QueueRefresh()
             End If
 
@@ -657,7 +657,7 @@ Partial Friend Class PrintOptionsWindow
                 End If
             Next
 
-            If Not AddInModule.ShowHeaders Then
+            If Not AddInModule.IsLoadingFontItem Then
                 QueueRefresh()
             End If
 
@@ -706,7 +706,7 @@ Partial Friend Class PrintOptionsWindow
                 End If
             Next
 
-            If Not AddInModule.ShowHeaders Then
+            If Not AddInModule.IsLoadingFontItem Then
                 QueueRefresh()
             End If
         Catch ex As Exception

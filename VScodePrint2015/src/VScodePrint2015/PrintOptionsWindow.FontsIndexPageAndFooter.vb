@@ -38,10 +38,10 @@ Partial Friend Class PrintOptionsWindow
     Try
       AddInModule.Logger.Write(ResourceLoader.kr(24970), ResourceLoader.kr(48422), "")
       'Don't allow inter-initialization of toolbar
-      If AddInModule.ShowHeaders Then Return
+      If AddInModule.IsLoadingFontItem Then Return
       ' The flag is set before the controls are touched, so a nested call that arrives during the
       ' update returns at the check above.
-      AddInModule.ShowHeaders = True
+      AddInModule.IsLoadingFontItem = True
 
       'Get the appropriate family
       If AddInModule.PrintSettings.FontOptions.ColorUsing = BelveNex.PrintPreview.enColorUsing.CustomColors Then
@@ -88,7 +88,7 @@ Partial Friend Class PrintOptionsWindow
         QueueRefresh()
       End If
       'Don't allow inter-initialization of toolbar
-      AddInModule.ShowHeaders = False
+      AddInModule.IsLoadingFontItem = False
 
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
@@ -113,13 +113,13 @@ Partial Friend Class PrintOptionsWindow
 
     'Select the appropriate radio button
     Select Case AddInModule.PrintSettings.IndexOptions.Placement
-      Case AddInModule.PrintRange.EndOfProjectItem
+      Case AddInModule.IndexPlacement.EndOfProjectItem
         rbtnIndexEndofProjectItem.IsChecked = True
-      Case AddInModule.PrintRange.EndOfProject
+      Case AddInModule.IndexPlacement.EndOfProject
         rbtnIndexEndofProject.IsChecked = True
-      Case AddInModule.PrintRange.EndOfSolution
+      Case AddInModule.IndexPlacement.EndOfSolution
         rbtnIndexEndofSolution.IsChecked = True
-      Case AddInModule.PrintRange.EndOfOutput
+      Case AddInModule.IndexPlacement.EndOfOutput
         rbtnIndexEndofOutput.IsChecked = True
     End Select
 
@@ -176,7 +176,7 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfOutput
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfOutput
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try
@@ -187,7 +187,7 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfProjectItem
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfProjectItem
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try
@@ -198,7 +198,7 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfProject
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfProject
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try
@@ -209,7 +209,7 @@ Partial Friend Class PrintOptionsWindow
     'Avoid inter-initialization or exiting.
     If AddInModule.ShowFooters Then Return
     Try
-      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.PrintRange.EndOfSolution
+      AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfSolution
     Catch exThis As Exception
       AddInModule.HandleError(exThis, strProcName)
     End Try

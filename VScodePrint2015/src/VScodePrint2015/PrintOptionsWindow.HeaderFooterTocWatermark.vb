@@ -110,12 +110,12 @@ Partial Friend Class PrintOptionsWindow
                 cboFooterRight.Items.SortDescriptions.Add(sdCurrSort)
             End With
 
-            Dim headerStrings As AddInModule.SpanSet = AddInModule.PrintSettings.HeaderFooterOptions.oHeaderStringsIn
+            Dim headerStrings As AddInModule.HeaderTexts = AddInModule.PrintSettings.HeaderFooterOptions.oHeaderStringsIn
             cboHeaderLeft.Text = headerStrings.oLeft.sText
             cboHeaderCenter.Text = headerStrings.oCenter.sText
             cboHeaderRight.Text = headerStrings.oRight.sText
 
-            Dim footerStrings As AddInModule.MarginSet = AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn
+            Dim footerStrings As AddInModule.FooterTexts = AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn
             cboFooterLeft.Text = footerStrings.oLeft.sText
             cboFooterCenter.Text = footerStrings.oCenter.sText
             cboFooterRight.Text = footerStrings.oRight.sText

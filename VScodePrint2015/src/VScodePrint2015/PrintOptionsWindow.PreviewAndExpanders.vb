@@ -78,12 +78,12 @@ Partial Friend Class PrintOptionsWindow
 
 #Region " Setup PreviewText collection "
                     ' A style with no branch below leaves the collection empty.
-                    _displayCollection.Clear()
+                    _previewLines.Clear()
 
                     ' Each branch adds one resource string per sample line, in display order, and
                     ' "" adds a blank line. Reordering the calls reorders the printed sample.
                     If language = ParseContext.ContextStyle.VisualBasic Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(48993))
                             .Add(ResourceLoader.kr(49026))
                             .Add(ResourceLoader.kr(49073))
@@ -110,7 +110,7 @@ Partial Friend Class PrintOptionsWindow
                         End With
 
                     ElseIf language = ParseContext.ContextStyle.VBScript Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(49941))
                             .Add(ResourceLoader.kr(12598))
                             .Add(ResourceLoader.kr(50006))
@@ -131,7 +131,7 @@ Partial Friend Class PrintOptionsWindow
                             .Add(ResourceLoader.kr(12606))
                         End With
                     ElseIf language = ParseContext.ContextStyle.CSharp Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(50918))
                             .Add(ResourceLoader.kr(50945))
                             .Add("")
@@ -155,7 +155,7 @@ Partial Friend Class PrintOptionsWindow
                             .Add(ResourceLoader.kr(12606))
                         End With
                     ElseIf language = ParseContext.ContextStyle.JavaScript Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(50918))
                             .Add(ResourceLoader.kr(50945))
                             .Add(ResourceLoader.kr(51541))
@@ -179,7 +179,7 @@ Partial Friend Class PrintOptionsWindow
 
                     ElseIf language = ParseContext.ContextStyle.FSharp Then
 
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(51642))
                             .Add(ResourceLoader.kr(51838))
                             .Add(ResourceLoader.kr(51851))
@@ -224,7 +224,7 @@ Partial Friend Class PrintOptionsWindow
                             .Add(ResourceLoader.kr(52813))
                         End With
                     ElseIf language = ParseContext.ContextStyle.CPlusPlus Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(35223))
                             .Add(ResourceLoader.kr(52828))
                             .Add(ResourceLoader.kr(52877))
@@ -273,7 +273,7 @@ Partial Friend Class PrintOptionsWindow
                             .Add(ResourceLoader.kr(12606))
                         End With
                     ElseIf language = ParseContext.ContextStyle.Aspx Then
-                        With _displayCollection
+                        With _previewLines
 
                             .Add(ResourceLoader.kr(54102))
                             .Add(ResourceLoader.kr(54121))
@@ -318,7 +318,7 @@ Partial Friend Class PrintOptionsWindow
 
                         End With
                     ElseIf language = ParseContext.ContextStyle.Html Then
-                        With _displayCollection
+                        With _previewLines
                             .Add(ResourceLoader.kr(56074))
                             .Add(ResourceLoader.kr(56091))
                             .Add(ResourceLoader.kr(56144))
@@ -388,7 +388,7 @@ Partial Friend Class PrintOptionsWindow
 
                     ' The document is built from the chosen language, the outline entries and the
                     ' sample lines, so both collections must be filled before this call.
-                    S1PrintPreviewControl.PrintDocument = session.jp(language, _sortedItems, _displayCollection)
+                    S1PrintPreviewControl.PrintDocument = session.SampleDocument(language, _sortedItems, _previewLines)
 
                     .Visible = True
                 End With
@@ -475,11 +475,11 @@ Partial Friend Class PrintOptionsWindow
 #Region "Sub Expander_Collapsed"
 
     ''' <summary>
-    ''' Collapses started by Expander_Expanded arrive while _isRefreshing is True. They must not
+    ''' Collapses started by Expander_Expanded arrive while _isExpandingSection is True. They must not
     ''' clear _activeExpander, which already points at the newly opened section.
     ''' </summary>
     Private Sub Expander_Collapsed(sender As Object, e As System.Windows.RoutedEventArgs)
-        If Me._isRefreshing Then
+        If Me._isExpandingSection Then
             e.Handled = False
         Else
             Me._activeExpander = Nothing
@@ -495,96 +495,96 @@ Partial Friend Class PrintOptionsWindow
     ''' expander in the same panel so only one stays open.
     ''' </summary>
     Private Sub Expander_Expanded(sender As Object, e As System.Windows.RoutedEventArgs)
-        If Me._isRefreshing Then
+        If Me._isExpandingSection Then
             e.Handled = False
             Return
         End If
         ' Set before the loop below because collapsing the sibling sections raises their events,
         ' which come back into these handlers.
-        Me._isRefreshing = True
+        Me._isExpandingSection = True
 
         Me._activeExpander = DirectCast(sender, Expander)
 
         ' Each section has its own one-shot flag, and once it is set, expanding that section again
         ' skips the load. ShowFooters is True only while the load runs.
-        If sender Is Me.expAlternativeLineColor AndAlso Not Me._isUpdating Then
+        If sender Is Me.expAlternativeLineColor AndAlso Not Me._alternativeLineColorsLoaded Then
             AddInModule.ShowFooters = True
             Me.BindAlternativeLineColors()
-            Me._isUpdating = True
+            Me._alternativeLineColorsLoaded = True
             AddInModule.ShowFooters = False
-        ElseIf sender Is Me.expBitmaps AndAlso Not Me._isLoaded Then
+        ElseIf sender Is Me.expBitmaps AndAlso Not Me._bitmapsLoaded Then
             AddInModule.ShowFooters = True
             Me.BindBitmapOptions()
-            Me._isLoaded = True
+            Me._bitmapsLoaded = True
             AddInModule.ShowFooters = False
-        ElseIf sender Is Me.expConnectingLines AndAlso Not Me._isDirty Then
+        ElseIf sender Is Me.expConnectingLines AndAlso Not Me._connectingLinesLoaded Then
             AddInModule.ShowFooters = True
             Me.BindConnectingLines()
-            Me._isDirty = True
+            Me._connectingLinesLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expCoversheet AndAlso Not Me._isDragging Then
+        ElseIf sender Is Me.expCoversheet AndAlso Not Me._coversheetLoaded Then
             AddInModule.ShowFooters = True
             Me.BindCoversheetOptions()
-            Me._isDragging = True
+            Me._coversheetLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expDividers AndAlso Not Me._isExpanding Then
+        ElseIf sender Is Me.expDividers AndAlso Not Me._dividersLoaded Then
             AddInModule.ShowFooters = True
             Me.InitializeDividerTab()
-            Me._isExpanding = True
+            Me._dividersLoaded = True
             AddInModule.ShowFooters = False
-        ElseIf sender Is Me.expExcludeFilesAndFolders AndAlso Not Me._isSyncing Then
+        ElseIf sender Is Me.expExcludeFilesAndFolders AndAlso Not Me._excludeFilesLoaded Then
             AddInModule.ShowFooters = True
             Me.InitializeExcludeBox()
-            Me._isSyncing = True
+            Me._excludeFilesLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expFontsAndColors AndAlso Not Me._isValidating Then
+        ElseIf sender Is Me.expFontsAndColors AndAlso Not Me._fontsAndColorsLoaded Then
             AddInModule.ShowFooters = True
             Me.InitializeColorTab()
-            Me._isValidating = True
+            Me._fontsAndColorsLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expGeneral AndAlso Not Me._isInitialized Then
+        ElseIf sender Is Me.expGeneral AndAlso Not Me._generalLoaded Then
             AddInModule.ShowFooters = True
             Me.BindOutputOptions()
-            Me._isInitialized = True
+            Me._generalLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expIndex AndAlso Not Me._isResizing Then
+        ElseIf sender Is Me.expIndex AndAlso Not Me._indexLoaded Then
             AddInModule.ShowFooters = True
             Me.InitializeIndexOptions()
-            Me._isResizing = True
+            Me._indexLoaded = True
             AddInModule.ShowFooters = False
-        ElseIf sender Is Me.expLineNumbers AndAlso Not Me._isRestoring Then
+        ElseIf sender Is Me.expLineNumbers AndAlso Not Me._lineNumbersLoaded Then
             AddInModule.ShowFooters = True
             Me.BindLineNumberOptions()
-            Me._isRestoring = True
+            Me._lineNumbersLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expPageHeaderFooter AndAlso Not Me._isCancelling Then
+        ElseIf sender Is Me.expPageHeaderFooter AndAlso Not Me._pageHeaderFooterLoaded Then
             AddInModule.ShowFooters = True
             Me.LoadHeaderFooterItems()
-            Me._isCancelling = True
+            Me._pageHeaderFooterLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expPageLayout AndAlso Not Me._isSaving Then
+        ElseIf sender Is Me.expPageLayout AndAlso Not Me._pageLayoutLoaded Then
             AddInModule.ShowFooters = True
             Me.InitializePageSetup()
-            Me._isSaving = True
+            Me._pageLayoutLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expTOC AndAlso Not Me._isPrinting Then
+        ElseIf sender Is Me.expTOC AndAlso Not Me._tocLoaded Then
             AddInModule.ShowFooters = True
             Me.LoadTocOptions()
-            Me._isPrinting = True
+            Me._tocLoaded = True
             AddInModule.ShowFooters = False
 
-        ElseIf sender Is Me.expWatermark AndAlso Not Me._isChangingLanguage Then
+        ElseIf sender Is Me.expWatermark AndAlso Not Me._watermarkLoaded Then
             AddInModule.ShowFooters = True
             Me.LoadWatermarkOptions()
-            Me._isChangingLanguage = True
+            Me._watermarkLoaded = True
             AddInModule.ShowFooters = False
 
         End If
@@ -601,7 +601,7 @@ Partial Friend Class PrintOptionsWindow
             End If
         Next
 
-        Me._isRefreshing = False
+        Me._isExpandingSection = False
 
         ' Marks the event handled so it does not bubble up to enclosing expanders.
         e.Handled = True

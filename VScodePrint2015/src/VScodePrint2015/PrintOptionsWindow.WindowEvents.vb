@@ -425,21 +425,21 @@ Partial Friend Class PrintOptionsWindow
             AddInModule.ShowFooters = True
 
             'collapse all and expand the active expander
-            _isUpdating = False
-            _isLoaded = False
-            _isDirty = False
+            _alternativeLineColorsLoaded = False
+            _bitmapsLoaded = False
+            _connectingLinesLoaded = False
             _suppressEvents = False
-            _isDragging = False
-            _isExpanding = False
-            _isSyncing = False
-            _isValidating = False
-            _isInitialized = False
-            _isResizing = False
-            _isRestoring = False
-            _isCancelling = False
-            _isSaving = False
-            _isPrinting = False
-            _isChangingLanguage = False
+            _coversheetLoaded = False
+            _dividersLoaded = False
+            _excludeFilesLoaded = False
+            _fontsAndColorsLoaded = False
+            _generalLoaded = False
+            _indexLoaded = False
+            _lineNumbersLoaded = False
+            _pageHeaderFooterLoaded = False
+            _pageLayoutLoaded = False
+            _tocLoaded = False
+            _watermarkLoaded = False
 
             If _activeExpander IsNot Nothing Then
                 Dim activeExpander As Expander = _activeExpander

@@ -18,24 +18,24 @@ Partial Friend Class PrintOptionsWindow
     ''' queues a refresh. The handlers write each new value straight into PrintSettings as the
     ''' control changes.
     ''' </summary>
-    Dim _isUpdating As Boolean = False
-    Dim _isLoaded As Boolean = False
-    Dim _isDirty As Boolean = False
+    Dim _alternativeLineColorsLoaded As Boolean = False
+    Dim _bitmapsLoaded As Boolean = False
+    Dim _connectingLinesLoaded As Boolean = False
     Dim _suppressEvents As Boolean = False
-    Dim _isDragging As Boolean = False
-    Dim _isExpanding As Boolean = False
-    Dim _isSyncing As Boolean = False
-    Dim _isValidating As Boolean = False
-    Dim _isInitialized As Boolean = False
-    Dim _isResizing As Boolean = False
-    Dim _isRestoring As Boolean = False
-    Dim _isCancelling As Boolean = False
-    Dim _isSaving As Boolean = False
-    Dim _isPrinting As Boolean = False
-    Dim _isChangingLanguage As Boolean = False
+    Dim _coversheetLoaded As Boolean = False
+    Dim _dividersLoaded As Boolean = False
+    Dim _excludeFilesLoaded As Boolean = False
+    Dim _fontsAndColorsLoaded As Boolean = False
+    Dim _generalLoaded As Boolean = False
+    Dim _indexLoaded As Boolean = False
+    Dim _lineNumbersLoaded As Boolean = False
+    Dim _pageHeaderFooterLoaded As Boolean = False
+    Dim _pageLayoutLoaded As Boolean = False
+    Dim _tocLoaded As Boolean = False
+    Dim _watermarkLoaded As Boolean = False
     Dim _currentCategory As frmOptionsCategory = Nothing
-    Dim _isRefreshing As Boolean = False
-    Dim _displayCollection As New Collection
+    Dim _isExpandingSection As Boolean = False
+    Dim _previewLines As New Collection
     Dim _fontItemKeys As New Collection
     Dim _isAligning As Boolean = False
 
@@ -130,7 +130,7 @@ Partial Friend Class PrintOptionsWindow
             ' The three reset handlers are also wired to Unchecked and do not test IsChecked, so
             ' moving from one button to another runs two of them; the stored scope is whichever
             ' ran last.
-            Try : PrintSettings.LineNumberOptions.ResetScope = SearchScope.Never : QueueRefresh()
+            Try : PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.Never : QueueRefresh()
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -140,7 +140,7 @@ Partial Friend Class PrintOptionsWindow
     Private Sub rbtnLineNumbersResetStartOfProcedure_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnLineNumbersResetStartOfProcedure_Changed"
         If Not ShowFooters Then
-            Try : PrintSettings.LineNumberOptions.ResetScope = SearchScope.StartOfProcedure : QueueRefresh()
+            Try : PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProcedure : QueueRefresh()
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -149,7 +149,7 @@ Partial Friend Class PrintOptionsWindow
     Private Sub rbtnLineNumbersResetStartOfProjectItem_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnLineNumbersResetStartOfProjectItem_Changed"
         If Not ShowFooters Then
-            Try : PrintSettings.LineNumberOptions.ResetScope = SearchScope.StartOfProjectItem : QueueRefresh()
+            Try : PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProjectItem : QueueRefresh()
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -172,11 +172,11 @@ Partial Friend Class PrintOptionsWindow
         chkOutputLineNumbers.IsChecked = PrintSettings.LineNumberOptions.OutputLineNumbers
         ' Any scope other than the three listed is shown as start of project item; the setting
         ' itself stays as it was until a button is clicked.
-        If PrintSettings.LineNumberOptions.ResetScope = SearchScope.StartOfProcedure Then
+        If PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProcedure Then
             rbtnLineNumbersResetStartOfProcedure.IsChecked = True
-        ElseIf PrintSettings.LineNumberOptions.ResetScope = SearchScope.StartOfProjectItem Then
+        ElseIf PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProjectItem Then
             rbtnLineNumbersResetStartOfProjectItem.IsChecked = True
-        ElseIf PrintSettings.LineNumberOptions.ResetScope = SearchScope.Never Then
+        ElseIf PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.Never Then
             rbtnLineNumbersResetNever.IsChecked = True
         Else
             rbtnLineNumbersResetStartOfProjectItem.IsChecked = True

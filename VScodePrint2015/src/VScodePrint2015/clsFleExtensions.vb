@@ -161,7 +161,7 @@ Namespace VScodePrint2015
         ''' uppercase their argument, so a key added here with lowercase letters is never found by
         ''' them.
         ''' </summary>
-        Friend Sub AddEntry(ByVal Key As String, ByVal value As AddInModule.StageKind)
+        Friend Sub AddEntry(ByVal Key As String, ByVal value As AddInModule.LanguageKind)
 
             Dictionary.Add(Key, New MapEntry(Key, value))
 
@@ -173,47 +173,47 @@ Namespace VScodePrint2015
         ''' kind Unknown. A Nothing value or key throws NullReferenceException on ToUpper.
         ''' </summary>
         Friend Sub MapExtension(ByVal Key As String, ByVal value As String)
-            Dim Language As AddInModule.StageKind
+            Dim Language As AddInModule.LanguageKind
             Dim ucVal As String = value.ToUpper(AddInModule.InvariantCultureInfo)
             Select Case ucVal
                 Case ResourceLoader.kr(19538)
-                    Language = AddInModule.StageKind.Basic
+                    Language = AddInModule.LanguageKind.Basic
                     Exit Select
                 Case ResourceLoader.kr(19549)
-                    Language = AddInModule.StageKind.VBScript
+                    Language = AddInModule.LanguageKind.VBScript
                     Exit Select
                 Case ResourceLoader.kr(16018)
-                    Language = AddInModule.StageKind.VBScript
+                    Language = AddInModule.LanguageKind.VBScript
                     Exit Select
                 Case ResourceLoader.kr(19556)
-                    Language = AddInModule.StageKind.CSharp
+                    Language = AddInModule.LanguageKind.CSharp
                     Exit Select
                 Case ResourceLoader.kr(18809)
-                    Language = AddInModule.StageKind.JScript
+                    Language = AddInModule.LanguageKind.JScript
                     Exit Select
                 Case ResourceLoader.kr(19569)
-                    Language = AddInModule.StageKind.Sql
+                    Language = AddInModule.LanguageKind.Sql
                     Exit Select
                 Case ResourceLoader.kr(15619), ResourceLoader.kr(19582)
-                    Language = AddInModule.StageKind.Cpp
+                    Language = AddInModule.LanguageKind.Cpp
                     Exit Select
                 Case ResourceLoader.kr(19593)
-                    Language = AddInModule.StageKind.Xml
+                    Language = AddInModule.LanguageKind.Xml
                     Exit Select
                 Case ResourceLoader.kr(19614)
-                    Language = AddInModule.StageKind.FSharp
+                    Language = AddInModule.LanguageKind.FSharp
                     Exit Select
                 Case ResourceLoader.kr(15734)
-                    Language = AddInModule.StageKind.Haskell
+                    Language = AddInModule.LanguageKind.Haskell
                     Exit Select
                 Case ResourceLoader.kr(15686)
-                    Language = AddInModule.StageKind.TypeScript
+                    Language = AddInModule.LanguageKind.TypeScript
                     Exit Select
                 Case ResourceLoader.kr(18526)
-                    Language = AddInModule.StageKind.VisualBasic
+                    Language = AddInModule.LanguageKind.VisualBasic
                     Exit Select
                 Case Else
-                    Language = AddInModule.StageKind.Unknown
+                    Language = AddInModule.LanguageKind.Unknown
                     Exit Select
             End Select
             ' Logging comes before the Add, so a duplicate key is still logged even though the Add
@@ -247,13 +247,13 @@ Namespace VScodePrint2015
         ''' <summary>
         ''' Returns Unknown for an extension that was never mapped, rather than throwing.
         ''' </summary>
-        Friend Function GetKind(ByVal fileExt As String) As AddInModule.StageKind
+        Friend Function GetKind(ByVal fileExt As String) As AddInModule.LanguageKind
 
             If Me.ContainsKey(fileExt) Then
 
                 Return Me(fileExt).Kind
             Else
-                Return AddInModule.StageKind.Unknown
+                Return AddInModule.LanguageKind.Unknown
             End If
 
         End Function
