@@ -66,7 +66,7 @@ Public Class SettingsTests
     Assert.False(again.LoadFromFile(file & ".missing", Nothing))
 
     Dim copy As String = file & ".ini"
-    Assert.True(again.Process_File(file, copy))
+    Assert.True(again.MergeFile(file, copy))
     Assert.Equal("2", New XmlAttributeStore() With {.FileName = copy}.ReadValue("Stored"))
   End Sub
 

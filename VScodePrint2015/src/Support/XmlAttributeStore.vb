@@ -62,7 +62,7 @@ Namespace Support
         ''' Copies the entries of fileName into the file iniName, keeping the other entries iniName
         ''' holds; False when fileName does not exist.
         ''' </summary>
-        Friend Function Process_File(ByVal fileName As String, ByVal iniName As String) As Boolean
+        Friend Function MergeFile(ByVal fileName As String, ByVal iniName As String) As Boolean
             Dim source As New XmlAttributeStore
             If Not source.LoadFromFile(fileName, Nothing) Then Return False
             Me.FileName = iniName

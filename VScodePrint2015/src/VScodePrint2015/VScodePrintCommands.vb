@@ -137,7 +137,7 @@ Namespace VScodePrint2015
             ' the first status query.
             ValidateLicense()
 
-            Dim commandService = DirectCast(getService.GetService(GetType(IMenuCommandService)), OleMenuCommandService)
+            Dim commandService = DirectCast(PackageServiceProvider.GetService(GetType(IMenuCommandService)), OleMenuCommandService)
             ' Without a command service, none of the commands are registered.
             If commandService IsNot Nothing Then
                 'create the command for each button/menu and a handler for click event
@@ -234,7 +234,7 @@ Namespace VScodePrint2015
         End Sub
 
 
-        Private ReadOnly Property getService() As System.IServiceProvider
+        Private ReadOnly Property PackageServiceProvider() As System.IServiceProvider
             Get
                 Return Me.m_package
             End Get
@@ -262,15 +262,12 @@ Namespace VScodePrint2015
                 AddInModule.ProgressItem.LogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(35702), "")
 
                 Dim uiShell As IVsUIShell = CType(Package.GetGlobalService(GetType(SVsUIShell)), IVsUIShell)
-                Dim clsid As Guid = Guid.Empty
                 Dim command As OleMenuCommand = CType(sender, OleMenuCommand)
                 Dim cmdId As Integer = command.CommandID.ID
                 Dim layout As PrintLayout = PrintLayout.Custom
-                Dim bool = True
                 sMsg = ResourceLoader.GetString(35733)
 
                 AddInModule.ActiveCulture.Refresh()
-                Dim oUICulture As CultureInfo = Thread.CurrentThread.CurrentCulture
                 ' Page and line counters restart at 1 for every command.
                 AddInModule.PageCount = 1
                 AddInModule.CurrentLine = AddInModule.PageCount
@@ -382,8 +379,6 @@ Namespace VScodePrint2015
                         kind = CommandKind.Options
                 End Select
 
-                Dim gsLocation = String.Format("ProjTyp: {0}   FrameWork: {1}", kind, layout)
-
                 ' Runs for every command. Custom has no case in ApplyLayout, so non-print commands
                 ' keep their current zoom, including the Settings zoom set above for CmdRegister.
                 ApplyLayout(layout)
@@ -397,7 +392,7 @@ Namespace VScodePrint2015
                             ' Low.
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.High, m_printManager)
                         Else
-                            Dim ckb = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Current
@@ -407,7 +402,7 @@ Namespace VScodePrint2015
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Normal, m_printManager)
                         Else
-                            Dim ckd = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Selected
@@ -423,19 +418,19 @@ Namespace VScodePrint2015
                     Case CommandKind.Range
                         sMsg = ResourceLoader.GetString(36099)
                         If m_isRegistered Then
-                            Dim SCV As New SmartFormatter
+                            Dim formatter As New SmartFormatter
                             m_printManager.EnsureInitialized()
-                            m_printSession.PrintFiles(SCV.InitPrjSettings(), True, m_printManager)
+                            m_printSession.PrintFiles(formatter.InitPrjSettings(), True, m_printManager)
 
                         Else
-                            Dim ci = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Register
                         If m_isRegistered Then
                             LoadSettingsManager()
                         Else
-                            Dim xi = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
 
@@ -462,9 +457,9 @@ Namespace VScodePrint2015
 
                 End Select
 
-            Catch yk As Exception
+            Catch ex As Exception
                 ' sMsg holds the last stage reached, so the report shows which branch failed.
-                AddInModule.ReportError(yk, sMsg)
+                AddInModule.ReportError(ex, sMsg)
 
             Finally
                 ' Pairs with the LogEvent at the start of the Try and runs even after an error.
@@ -600,7 +595,7 @@ Namespace VScodePrint2015
             Try
                 Dim regWindow As New RegistrationWindow
                 SetOwnerWindow(regWindow)
-                Dim result As Boolean? = regWindow.ShowDialog()
+                regWindow.ShowDialog()
             Catch ex As Exception
                 AddInModule.LogError(ex.ToString(), "")
             End Try
@@ -613,7 +608,7 @@ Namespace VScodePrint2015
             ' Under the .NET Framework default of shell execution, the URL opens in the default
             ' browser.
             Dim startInfo = New ProcessStartInfo(sHelpURL)
-            Dim p = System.Diagnostics.Process.Start(startInfo)
+            System.Diagnostics.Process.Start(startInfo)
 
         End Sub
 
@@ -639,7 +634,7 @@ Namespace VScodePrint2015
             ' of the resource path.
             If AddInModule.IsDebugMode() Then sFile = Path.Combine(AddInModule.AppFolderPath(), "VScodePrintUserGuide2015.pdf")
             ' The file opens in the application associated with its type.
-            Dim p1 = System.Diagnostics.Process.Start(sFile)
+            System.Diagnostics.Process.Start(sFile)
 
         End Sub
 
@@ -662,7 +657,7 @@ Namespace VScodePrint2015
                 AddInModule.ActiveCommandHandler.SetValue(ResourceLoader.GetString(36722), tempPath)
                 AddInModule.ActiveCommandHandler.SaveOptions("", tempPath)
 
-                Dim r = oWin.ShowDialog()
+                oWin.ShowDialog()
 
                 AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(36825))
                 If oWin.DialogResult.HasValue And oWin.DialogResult.Value Then
@@ -673,16 +668,16 @@ Namespace VScodePrint2015
                     AddInModule.SettingsSaved = AddInModule.ActiveCommandHandler.ApplyOptions()
                 Else
                     ' Otherwise the temp file is processed against the Visual Studio INI name.
-                    Dim openIniCompileDefault = New XmlAttributeStore
+                    Dim settingsStore = New XmlAttributeStore
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(37101))
-                    Dim bFileOK = openIniCompileDefault.Process_File(tempPath, AddInModule.GetVsIniName())
+                    settingsStore.MergeFile(tempPath, AddInModule.GetVsIniName())
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(37068))
                 End If
 
                 oWin = Nothing
 
-            Catch exception1 As Exception
-                AddInModule.ReportError(exception1, sCheckFunction)
+            Catch ex As Exception
+                AddInModule.ReportError(ex, sCheckFunction)
 
             Finally
                 AddInModule.ProgressItem.UnLogEvent()
