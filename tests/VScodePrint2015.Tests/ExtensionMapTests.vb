@@ -5,7 +5,7 @@ Public Class ExtensionMapTests
 
   <Fact>
   Public Sub KeysIgnoreCaseAndUnknownNamesGetUnknownKind()
-    Dim map As New VScodePrint2015.clsFleExtensions()
+    Dim map As New VScodePrint2015.clsFileExtensions()
     map.MapExtension("cs", ResourceLoader.kr(19556))
     map.MapExtension(".Vb", ResourceLoader.kr(18526))
     map.MapExtension("zz", "Klingon")
@@ -20,7 +20,7 @@ Public Class ExtensionMapTests
 
   <Fact>
   Public Sub AddEntryKeepsTheKeyAsGivenSoLowercaseIsNotFound()
-    Dim map As New VScodePrint2015.clsFleExtensions()
+    Dim map As New VScodePrint2015.clsFileExtensions()
     map.AddEntry("ts", AddInModule.LanguageKind.TypeScript)
     map.AddEntry("FS", AddInModule.LanguageKind.FSharp)
 
@@ -38,7 +38,7 @@ Public Class ExtensionMapTests
     AddKey(langs, ResourceLoader.kr(19556), "{1}")
     AddKey(exts, ResourceLoader.kr(18568), "{1}")
     AddKey(exts, ResourceLoader.kr(18596), "{1}")
-    Dim map As New VScodePrint2015.clsFleExtensions()
+    Dim map As New VScodePrint2015.clsFileExtensions()
     map.ScanUserRegistry()
     Assert.Equal(AddInModule.LanguageKind.CSharp, map.GetKind(ResourceLoader.kr(18568)))
 

@@ -82,7 +82,7 @@ Public Class PrintJobTests
   ''' Runs test with the .VB and .CS files known as Visual Basic and C#.
   ''' </summary>
   Friend Shared Sub WithVbAndCs(test As Action)
-    AddInModule.ExtensionsHelper = New VScodePrint2015.clsFleExtensions()
+    AddInModule.ExtensionsHelper = New VScodePrint2015.clsFileExtensions()
     Try
       AddInModule.ExtensionsHelper.AddEntry(".VB", AddInModule.LanguageKind.VisualBasic)
       AddInModule.ExtensionsHelper.AddEntry(".CS", AddInModule.LanguageKind.CSharp)

@@ -23,8 +23,8 @@ Namespace Support
     Friend ActiveCommandHandler As Global.Support.PrintSettings
     Friend MessageCatalog As Global.VScodePrint2015.clsMessages
     Friend ActiveCulture As Global.VScodePrint2015.clsCulture
-    Friend ExtensionsHelper As Global.VScodePrint2015.clsFleExtensions
-    Friend ActiveParseOptions As New HostFeatureFlags
+    Friend ExtensionsHelper As Global.VScodePrint2015.clsFileExtensions
+    Friend HostFeatures As New HostFeatureFlags
     Friend Logger As New TraceLogger
     Friend ProgressItem As New ProgressLog
     Friend ControlBinder As New ControlLocalizer
@@ -49,11 +49,11 @@ Namespace Support
     Friend SettingsSaved As Boolean
     Friend SolutionChanged As Boolean
     Friend ParseOptionsValue As Boolean
-    Friend ShowFooters As Boolean
+    Friend SuppressOptionEvents As Boolean
     Friend IsLoadingFontItem As Boolean
     Friend PageCount As Integer
     Friend CurrentLine As Integer
-    Friend SourcePath As String
+    Friend VersionText As String
     Friend FooterText As String
     Friend HeaderText As String
     Friend DebugTraceFile As String

@@ -60,7 +60,7 @@ Partial Class RestoreOptionsWindow
         'Initialization
         Dim _SectLanguage = AddInModule.PrintSettings.Current.SectionLanguage
 
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
     End Sub
 
     Private Sub win_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded

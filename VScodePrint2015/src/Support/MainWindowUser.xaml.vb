@@ -355,7 +355,7 @@ Partial Friend Class SolutionExplorerWindow
 
         ' The output line counter starts from zero each time the window loads.
         Me.OutputLineCount = 0
-        Me.ucRenderingWindowTitle.Version = AddInModule.SourcePath
+        Me.ucRenderingWindowTitle.Version = AddInModule.VersionText
 
         ' Print and export are available only when the add-in is collated. Preview stays enabled.
         tbPrint.IsEnabled = AddInModule.IsCollated
@@ -667,7 +667,7 @@ Partial Friend Class SolutionExplorerWindow
     ''' assembly's image resources; without them the buttons show their labels only.
     ''' </summary>
     Private Sub LoadLogo()
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         Try
             imgPreview.Source = ToImageSource(ImageResources.PrintPreview_48x48)
             imgPrint.Source = ToImageSource(ImageResources.Print_48x48)

@@ -89,7 +89,7 @@ Namespace Support
                 ' returns 2 whatever was stored. The stored value is kept and comes back once
                 ' support is reported again. The setter always stores and writes, even when the
                 ' feature is unsupported.
-                If AddInModule.ActiveParseOptions.PaperSizeSupported = True Then
+                If AddInModule.HostFeatures.PaperSizeSupported = True Then
                     Return mi_PaperSize
                 Else
                     Return 2
@@ -105,7 +105,7 @@ Namespace Support
 
             Get
                 ' Same rule as PaperSize: returns 2 while duplex is unsupported.
-                If AddInModule.ActiveParseOptions.DuplexSupported = True Then
+                If AddInModule.HostFeatures.DuplexSupported = True Then
                     Return mi_Duplex
                 Else
                     Return 2
@@ -121,7 +121,7 @@ Namespace Support
 
             Get
                 ' Same rule as PaperSize: returns 2 while collate is unsupported.
-                If AddInModule.ActiveParseOptions.CollateSupported = True Then
+                If AddInModule.HostFeatures.CollateSupported = True Then
                     Return mi_Collate
                 Else
                     Return 2
@@ -151,7 +151,7 @@ Namespace Support
 
             Get
                 ' Same rule as PaperSize: returns 2 while quality is unsupported.
-                If AddInModule.ActiveParseOptions.QualitySupported = True Then
+                If AddInModule.HostFeatures.QualitySupported = True Then
                     Return mi_Quality
                 Else
                     Return 2
@@ -167,7 +167,7 @@ Namespace Support
 
             Get
                 ' Same rule as PaperSize: returns 2 while resolution is unsupported.
-                If AddInModule.ActiveParseOptions.ResolutionSupported = True Then
+                If AddInModule.HostFeatures.ResolutionSupported = True Then
                     Return mi_Resolution
                 Else
                     Return 2

@@ -25,7 +25,7 @@ Partial Friend Class SolutionLoaderProgressWindow
 
     Public Sub New()
         Me.InitializeComponent()
-        Me.ucWindowTitle.Version = AddInModule.SourcePath
+        Me.ucWindowTitle.Version = AddInModule.VersionText
 
         Me.InitializeWindow()
     End Sub

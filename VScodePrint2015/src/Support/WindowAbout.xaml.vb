@@ -53,7 +53,7 @@ Partial Friend Class RegistrationWindow
             txtPurchaseDate.Text = ""
         End If
 
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
 
         Me.Caption = ResourceLoader.GetString(36501)
     End Sub

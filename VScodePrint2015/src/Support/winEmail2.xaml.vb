@@ -31,7 +31,7 @@ Partial Friend Class EmailNoticeWindow
 
         ' Add any initialization after the InitializeComponent() call.
 
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         Me.Caption = ResourceLoader.GetString(60643)
     End Sub
 #End Region
@@ -53,7 +53,7 @@ Partial Friend Class EmailNoticeWindow
     Private Sub ucWindowTitle_Loaded(sender As Object, e As RoutedEventArgs)
 
         Dim registeredName As String = AddInModule.ActiveCommandHandler.XmlPrefs.RegisteredName
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         ' Loaded fires after the constructor, so this caption replaces the one set there.
         Me.Caption = ResourceLoader.GetString(59976)
     End Sub

@@ -34,7 +34,7 @@ Partial Class NagWindow
         _LoadNoticeText()
         ' Must follow InitializeComponent, which loads the XAML and assigns ucWindowTitle. Before
         ' that the field is Nothing.
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         Me.Caption = ResourceLoader.GetString(62426)
 
     End Sub

@@ -79,7 +79,7 @@ Partial Class RegistrationWindow2
     End Sub
 
     Private Sub WindowLoaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles winRegister.Loaded
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         cjr()
         ' The XAML starts this box disabled; it becomes editable only once loading completes.
         txtUpgradeLicenseKey.IsEnabled = True

@@ -321,7 +321,7 @@ Namespace VScodePrint2015
 
 				AddInModule.m_ApplicationObject = AddInModule.HostDte
 				'Getting the project item events here
-				AddInModule.ShowFooters = True
+				AddInModule.SuppressOptionEvents = True
 				AddInModule.HostApplication = AddInModule.HostDte
 
 				AddInModule.SolutionDte = AddInModule.m_ApplicationObject
@@ -417,7 +417,7 @@ Namespace VScodePrint2015
 
 
 							'Set up the standard modules
-							With AddInModule.ActiveParseOptions
+							With AddInModule.HostFeatures
 								' These are defaults. Each probe below only turns a flag True when
 								' its property read succeeds. A failed read is logged and leaves
 								' the default, so flags that start True stay True.
@@ -436,7 +436,7 @@ Namespace VScodePrint2015
 							'------------------------------------------------------------------------------
 
 
-							AddInModule.ExtensionsHelper = New clsFleExtensions
+							AddInModule.ExtensionsHelper = New clsFileExtensions
 							AddInModule.Logger.WriteLog(ResourceLoader.GetString(15459))
 							AddInModule.ExtensionsHelper.ScanUserRegistry()
 
@@ -451,21 +451,21 @@ Namespace VScodePrint2015
 							' CInt throws matters.
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15619)).Item(ResourceLoader.GetString(15628)).Value)
-								AddInModule.ActiveParseOptions.m_VB_vbproj_present = True
+								AddInModule.HostFeatures.m_VB_vbproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15643))
 							End Try
 
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15686)).Item(ResourceLoader.GetString(15628)).Value)
-								AddInModule.ActiveParseOptions.m_VJS_sjsproj_present = True
+								AddInModule.HostFeatures.m_VJS_sjsproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15693))
 							End Try
 
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15734)).Item(ResourceLoader.GetString(15628)).Value)
-								AddInModule.ActiveParseOptions.m_VJS_njsproj_present = True
+								AddInModule.HostFeatures.m_VJS_njsproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15743))
 							End Try
@@ -473,27 +473,27 @@ Namespace VScodePrint2015
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15786)).Item(ResourceLoader.GetString(15797)).Value)
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15818))
-								AddInModule.ActiveParseOptions.m_CSharp_sproj_present = True
+								AddInModule.HostFeatures.m_CSharp_sproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15855))
 							End Try
 
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15900)).Item(ResourceLoader.GetString(15797)).Value)
-								AddInModule.ActiveParseOptions.m_CSharp_csproj_present = True
+								AddInModule.HostFeatures.m_CSharp_csproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15913))
 							End Try
 
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(15952)).Item(ResourceLoader.GetString(15797)).Value)
-								AddInModule.ActiveParseOptions.m_VJS_jsproj_present = True
+								AddInModule.HostFeatures.m_VJS_jsproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15979))
 							End Try
 							Try
 								binaryValue = CInt(AddInModule.HostApplication.Properties(ResourceLoader.GetString(15598), ResourceLoader.GetString(16018)).Item(ResourceLoader.GetString(15797)).Value)
-								AddInModule.ActiveParseOptions.m_VJS_sljsproj_present = True
+								AddInModule.HostFeatures.m_VJS_sljsproj_present = True
 							Catch ex As Exception
 								AddInModule.Logger.WriteLog(ResourceLoader.GetString(15979))
 							End Try
@@ -521,9 +521,9 @@ Namespace VScodePrint2015
 									sName = System.IO.Path.GetFileNameWithoutExtension(assemInfo.AssemblyName)
 								End If
 								AddInModule.FooterText = assemInfo.ProductName
-								AddInModule.SourcePath = String.Format(ResourceLoader.GetString(16107), assemInfo.Version.Major, assemInfo.Version.Minor, assemInfo.Version.Build, assemInfo.Version.Revision)
+								AddInModule.VersionText = String.Format(ResourceLoader.GetString(16107), assemInfo.Version.Major, assemInfo.Version.Minor, assemInfo.Version.Build, assemInfo.Version.Revision)
 
-								AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), AddInModule.SourcePath)
+								AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), AddInModule.VersionText)
 								CheckIfRegistrationIsFine()
 								AddInModule.HeaderText = ResourceLoader.GetString(6777)
 

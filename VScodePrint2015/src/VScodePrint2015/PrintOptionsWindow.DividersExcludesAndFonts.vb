@@ -21,9 +21,9 @@ Partial Friend Class PrintOptionsWindow
 
         strProcName = ""
 
-        ' While AddInModule.ShowFooters is True, this handler changes no option; the other
+        ' While AddInModule.SuppressOptionEvents is True, this handler changes no option; the other
         ' handlers here check it the same way.
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -67,7 +67,7 @@ Partial Friend Class PrintOptionsWindow
 
         strProcName = ""
 
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -92,7 +92,7 @@ Partial Friend Class PrintOptionsWindow
 
     'item !!
     Private Sub lstDividerItem_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -110,7 +110,7 @@ Partial Friend Class PrintOptionsWindow
 
         strProcName = ""
 
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -298,7 +298,7 @@ Partial Friend Class PrintOptionsWindow
 
     ' items to exclude on print changed....
     Private Sub txtExcludeFilesAndFolders_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -341,7 +341,7 @@ Partial Friend Class PrintOptionsWindow
 
     'the colour - type
     Private Sub cboColorUsing_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -416,7 +416,7 @@ Partial Friend Class PrintOptionsWindow
         Dim oData As ComboItem
         Dim oSelectedItem As System.Windows.Controls.ListBoxItem
 
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -477,7 +477,7 @@ Partial Friend Class PrintOptionsWindow
         strProcName = ""
 
         Try
-            ' The progress text is written before the ShowFooters and IsLoadingFontItem checks, so it
+            ' The progress text is written before the SuppressOptionEvents and IsLoadingFontItem checks, so it
             ' appears even when the handler then exits.
             AddInModule.ProgressItem.Write(ResourceLoader.GetString(24970), ResourceLoader.GetString(48350), "")
             Dim intI As Integer
@@ -487,7 +487,7 @@ Partial Friend Class PrintOptionsWindow
             Dim oFont As clsFontItem
             Dim oItemChange As clsFontItem
 
-            If AddInModule.ShowFooters Then
+            If AddInModule.SuppressOptionEvents Then
                 Exit Sub
             End If
 
@@ -557,7 +557,7 @@ Partial Friend Class PrintOptionsWindow
             Dim oFont As clsFontItem
             Dim oData As ComboItem
 
-            If AddInModule.ShowFooters Then
+            If AddInModule.SuppressOptionEvents Then
                 Exit Sub
             End If
 
@@ -588,7 +588,7 @@ Partial Friend Class PrintOptionsWindow
 
     'turn on printing in color
     Private Sub chkOutputInColor_Changed(ByVal sender As Object, ByVal e As EventArgs)
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -606,7 +606,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
 
     Private Sub chkOutputInColor_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -633,7 +633,7 @@ Partial Friend Class PrintOptionsWindow
         strProcName = ""
 
         Try
-            If AddInModule.ShowFooters Then
+            If AddInModule.SuppressOptionEvents Then
                 Exit Sub
             End If
 
@@ -682,7 +682,7 @@ Partial Friend Class PrintOptionsWindow
         strProcName = ""
 
         Try
-            If AddInModule.ShowFooters Then
+            If AddInModule.SuppressOptionEvents Then
                 Exit Sub
             End If
 
@@ -791,9 +791,9 @@ Partial Friend Class PrintOptionsWindow
             ' set display select
             oFirstItem = CType(Me.lstDisplayItems.Items(0), System.Windows.Controls.ListBoxItem)
             oItem = CType(oFirstItem.Content, ComboItem)
-            ' The second argument is True unless AddInModule.ShowFooters is set. Selecting a row
+            ' The second argument is True unless AddInModule.SuppressOptionEvents is set. Selecting a row
             ' passes False, and changing the colour mode passes True.
-            ApplyFontSettings(oItem.Value, Not AddInModule.ShowFooters)
+            ApplyFontSettings(oItem.Value, Not AddInModule.SuppressOptionEvents)
             Me.chkOutputInColor.IsChecked = AddInModule.ActiveCommandHandler.FontOptions.OutputInColor
 
             If AddInModule.ActiveCommandHandler.FontOptions.OutputInColor Then

@@ -152,7 +152,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     'Avoid inter-initialization or exiting.
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       AddInModule.PrintSettings.IndexOptions.OutputIndex = chkOutputIndex.IsChecked.Value
 
@@ -174,7 +174,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     'Avoid inter-initialization or exiting.
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfOutput
     Catch exThis As Exception
@@ -185,7 +185,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     'Avoid inter-initialization or exiting.
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfProjectItem
     Catch exThis As Exception
@@ -196,7 +196,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     'Avoid inter-initialization or exiting.
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfProject
     Catch exThis As Exception
@@ -207,7 +207,7 @@ Partial Friend Class PrintOptionsWindow
     Dim strProcName As String = ""
 
     'Avoid inter-initialization or exiting.
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       AddInModule.PrintSettings.IndexOptions.Placement = AddInModule.IndexPlacement.EndOfSolution
     Catch exThis As Exception
@@ -515,7 +515,7 @@ Partial Friend Class PrintOptionsWindow
     If AddInModule.PrintSettings.PageSetup.Margins.Right < txtMarginRight.Minimum Or AddInModule.PrintSettings.PageSetup.Margins.Right > txtMarginRight.Maximum Then AddInModule.PrintSettings.PageSetup.Margins.Right = IIf(AddInModule.PrintSettings.PageSetup.Margins.Unit = ResourceLoader.kr(29552), 2, 0.5)
   End Sub
   Private Sub OrientationChanged(sender As Object, e As EventArgs)
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     ' Only Checked events are wired. The IsChecked test means the button that became selected is
     ' the one that sets the orientation.
     If sender Is rbtnPageOrientationPortrait Then
@@ -534,17 +534,17 @@ Partial Friend Class PrintOptionsWindow
     Dim objItem As ComboItem
     Dim strProcName As String = ""
 
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     Try
       objItem = cboPaperSizes.SelectedItem
       ' The flag is held during the update so that selection events raised by the refresh are
       ' ignored.
-      AddInModule.ShowFooters = True
+      AddInModule.SuppressOptionEvents = True
       ' The combo Value holds the RawKind, which maps back to PaperKind because only defined kinds
       ' are listed.
       AddInModule.PrintSettings.PageSetup.PaperKind = CType(objItem.Value, Printing.PaperKind)
       QueueRefresh()
-      AddInModule.ShowFooters = False
+      AddInModule.SuppressOptionEvents = False
     Catch EX As Exception
       AddInModule.HandleError(EX, strProcName)
     End Try
@@ -554,45 +554,45 @@ Partial Friend Class PrintOptionsWindow
   ''' refresh.
   ''' </summary>
   Private Sub OnMarginBottomChanged(NewValue As Decimal)
-    If AddInModule.ShowFooters Then Return
-    AddInModule.ShowFooters = True
+    If AddInModule.SuppressOptionEvents Then Return
+    AddInModule.SuppressOptionEvents = True
     If AddInModule.PrintSettings.PageSetup.Margins.Bottom <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Bottom = NewValue
       QueueRefresh()
     End If
-    AddInModule.ShowFooters = False
+    AddInModule.SuppressOptionEvents = False
   End Sub
   Private Sub OnMarginLeftChanged(NewValue As Decimal)
-    If AddInModule.ShowFooters Then Return
-    AddInModule.ShowFooters = True
+    If AddInModule.SuppressOptionEvents Then Return
+    AddInModule.SuppressOptionEvents = True
     If AddInModule.PrintSettings.PageSetup.Margins.Left <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Left = NewValue
       QueueRefresh()
     End If
-    AddInModule.ShowFooters = False
+    AddInModule.SuppressOptionEvents = False
   End Sub
   Private Sub OnMarginRightChanged(NewValue As Decimal)
-    If AddInModule.ShowFooters Then Return
-    AddInModule.ShowFooters = True
+    If AddInModule.SuppressOptionEvents Then Return
+    AddInModule.SuppressOptionEvents = True
     If AddInModule.PrintSettings.PageSetup.Margins.Right <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Right = NewValue
       QueueRefresh()
     End If
-    AddInModule.ShowFooters = False
+    AddInModule.SuppressOptionEvents = False
   End Sub
   Private Sub OnMarginTopChanged(NewValue As Decimal)
-    If AddInModule.ShowFooters Then Return
-    AddInModule.ShowFooters = True
+    If AddInModule.SuppressOptionEvents Then Return
+    AddInModule.SuppressOptionEvents = True
     If AddInModule.PrintSettings.PageSetup.Margins.Top <> NewValue Then
       AddInModule.PrintSettings.PageSetup.Margins.Top = NewValue
       QueueRefresh()
     End If
-    AddInModule.ShowFooters = False
+    AddInModule.SuppressOptionEvents = False
   End Sub
   Private Sub cboMarginUnits_SelectionChanged(sender As Object, e As EventArgs)
     Dim objItem As ComboItem
 
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
     objItem = cboMarginUnits.SelectedItem
     ' The unit is stored before ConvertMarginUnits runs because that routine picks its factor from
     ' the stored unit.
@@ -606,7 +606,7 @@ Partial Friend Class PrintOptionsWindow
     Dim objitem As clsListItem
 
 
-    If AddInModule.ShowFooters Then Return
+    If AddInModule.SuppressOptionEvents Then Return
 
     'We assume that if nothing is selected, then they want the custom text
     With AddInModule.PrintSettings.HeaderFooterOptions.oFooterStringsIn

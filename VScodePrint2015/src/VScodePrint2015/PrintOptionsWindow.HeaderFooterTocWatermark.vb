@@ -4,9 +4,9 @@ Namespace VScodePrint2015
 Partial Friend Class PrintOptionsWindow
 
     Private Sub HeaderTextChanged(ByVal sender As Object, ByVal e As EventArgs)
-        ' While ShowFooters is set, header edits are not stored; the settings object is written
+        ' While SuppressOptionEvents is set, header edits are not stored; the settings object is written
         ' directly, with no separate commit step.
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             With AddInModule.PrintSettings.HeaderFooterOptions.oHeaderStringsIn
                 If sender Is Me.cboHeaderLeft Then
                     Dim liselected As clsListItem = CType(Me.cboHeaderLeft.SelectedItem, clsListItem)
@@ -180,7 +180,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputTOC_Changed(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim sProcName As String = ""
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             Try
                 ' IsChecked is Nullable(Of Boolean); .Value throws on a null (indeterminate)
                 ' state, and that exception is passed to GeneralExceptionHandler.
@@ -198,7 +198,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkTOCIncludeMethods_Changed(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim sProcName As String = ""
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             Try
                 AddInModule.PrintSettings.PrintMethodOptions.bTOCIncludeMethods = chkTocIncludeMethods.IsChecked.Value
             Catch err As Exception
@@ -209,7 +209,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkTOCIncludeProperties_Changed(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim sProcName As String = ""
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             Try
                 AddInModule.PrintSettings.PrintMethodOptions.bTOCIncludeProperties = chkTocIncludeProperties.IsChecked.Value
             Catch err As Exception
@@ -220,7 +220,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkTOCSortMethodsAndProperties_Changed(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim sProcName As String = ""
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             Try
                 AddInModule.PrintSettings.PrintMethodOptions.bTOCSortMethodsAndPropertiesAlphabetically = chkTOCSortMethodsAndProperties.IsChecked.Value
             Catch err As Exception
@@ -262,7 +262,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputWatermark_Changed(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Dim sProcName As String = ""
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
             Try
                 AddInModule.PrintSettings.WatermarkOptions.bOutputWatermark = chkOutputWatermark.IsChecked.Value
                 ' The label, text box and browse button are enabled only while a watermark is

@@ -506,86 +506,86 @@ Partial Friend Class PrintOptionsWindow
         Me._activeExpander = DirectCast(sender, Expander)
 
         ' Each section has its own one-shot flag, and once it is set, expanding that section again
-        ' skips the load. ShowFooters is True only while the load runs.
+        ' skips the load. SuppressOptionEvents is True only while the load runs.
         If sender Is Me.expAlternativeLineColor AndAlso Not Me._alternativeLineColorsLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindAlternativeLineColors()
             Me._alternativeLineColorsLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
         ElseIf sender Is Me.expBitmaps AndAlso Not Me._bitmapsLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindBitmapOptions()
             Me._bitmapsLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
         ElseIf sender Is Me.expConnectingLines AndAlso Not Me._connectingLinesLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindConnectingLines()
             Me._connectingLinesLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expCoversheet AndAlso Not Me._coversheetLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindCoversheetOptions()
             Me._coversheetLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expDividers AndAlso Not Me._dividersLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.InitializeDividerTab()
             Me._dividersLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
         ElseIf sender Is Me.expExcludeFilesAndFolders AndAlso Not Me._excludeFilesLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.InitializeExcludeBox()
             Me._excludeFilesLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expFontsAndColors AndAlso Not Me._fontsAndColorsLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.InitializeColorTab()
             Me._fontsAndColorsLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expGeneral AndAlso Not Me._generalLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindOutputOptions()
             Me._generalLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expIndex AndAlso Not Me._indexLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.InitializeIndexOptions()
             Me._indexLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
         ElseIf sender Is Me.expLineNumbers AndAlso Not Me._lineNumbersLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.BindLineNumberOptions()
             Me._lineNumbersLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expPageHeaderFooter AndAlso Not Me._pageHeaderFooterLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.LoadHeaderFooterItems()
             Me._pageHeaderFooterLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expPageLayout AndAlso Not Me._pageLayoutLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.InitializePageSetup()
             Me._pageLayoutLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expTOC AndAlso Not Me._tocLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.LoadTocOptions()
             Me._tocLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         ElseIf sender Is Me.expWatermark AndAlso Not Me._watermarkLoaded Then
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
             Me.LoadWatermarkOptions()
             Me._watermarkLoaded = True
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
         End If
 

@@ -197,15 +197,15 @@ Partial Friend Class PrintOptionsWindow
 
         Dim cFuncName As String = ""
 
-        ' ShowFooters works as a guard. While it is set, selection changes made from code are
+        ' SuppressOptionEvents works as a guard. While it is set, selection changes made from code are
         ' ignored. It is set during the update so the change made here is not handled a second
         ' time.
-        If Not AddInModule.ShowFooters Then
+        If Not AddInModule.SuppressOptionEvents Then
 
             Try
                 Dim selectedItem As ComboItem
                 selectedItem = cboPreviewLanguage.SelectedItem
-                AddInModule.ShowFooters = True
+                AddInModule.SuppressOptionEvents = True
 
                 Dim language As ParseContext.ContextStyle
                 ' The item's Value string is converted to the enum, so it has to hold a valid
@@ -213,7 +213,7 @@ Partial Friend Class PrintOptionsWindow
                 language = CInt(selectedItem.Value)
                 AddInModule.ActiveCommandHandler.IntfOptionsPreview.IntfExportLanguage = language
                 QueueRefresh()
-                AddInModule.ShowFooters = False
+                AddInModule.SuppressOptionEvents = False
 
             Catch ex As Exception
                 AddInModule.ShowError(ex, cFuncName)
@@ -227,7 +227,7 @@ Partial Friend Class PrintOptionsWindow
 
         ' This returns early while the guard is set, so filling the list in win_Loaded does not
         ' write a device back to the options.
-        If AddInModule.ShowFooters Then
+        If AddInModule.SuppressOptionEvents Then
             Exit Sub
         End If
 
@@ -254,12 +254,12 @@ Partial Friend Class PrintOptionsWindow
 
             ' The guard stays on while both combos are filled, so their SelectionChanged handlers
             ' do not store the temporary selections.
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
 
             PopulateOutputDevices()
             PopulatePreviewLanguages()
 
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
             BuildPrintPreview()
 
@@ -422,7 +422,7 @@ Partial Friend Class PrintOptionsWindow
             AddInModule.ActiveCommandHandler.ApplyOptions()
 
             ' The guard keeps the combo handlers from reacting while the sections are refreshed.
-            AddInModule.ShowFooters = True
+            AddInModule.SuppressOptionEvents = True
 
             'collapse all and expand the active expander
             _alternativeLineColorsLoaded = False
@@ -456,7 +456,7 @@ Partial Friend Class PrintOptionsWindow
                 Next
             End If
 
-            AddInModule.ShowFooters = False
+            AddInModule.SuppressOptionEvents = False
 
             QueueRefresh()
 

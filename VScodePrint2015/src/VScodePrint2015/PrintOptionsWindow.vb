@@ -44,17 +44,17 @@ Partial Friend Class PrintOptionsWindow
         ' BindControls works on the named controls that InitializeComponent creates, so it has to
         ' come after it.
         BindControls()
-        ucWindowTitle.Version = SourcePath
+        ucWindowTitle.Version = VersionText
         MyBase.Caption = ResourceLoader.GetString(58904)
         MyBase.AllowResize = True
     End Sub
 
     Private Sub chkOutputCollapsedOutlines_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputCollapsedOutlines_Changed"
-        ' ShowFooters acts as the re-entrancy guard for this window. Every handler returns at once
+        ' SuppressOptionEvents acts as the re-entrancy guard for this window. Every handler returns at once
         ' while it is True, and handlers that change other controls raise it first so the events
         ' those controls fire are ignored.
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.SourceOptions.OutputCollapsedOutlines = chkOutputCollapsedOutlines.IsChecked
             Catch ex As Exception
@@ -65,13 +65,13 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputComments_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputComments_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 ' Raised for the write and the refresh; any handler reached meanwhile returns
                 ' without acting.
-                ShowFooters = True
+                SuppressOptionEvents = True
                 PrintSettings.SourceOptions.OutputComments = chkOutputComments.IsChecked
-                QueueRefresh() : ShowFooters = False
+                QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -81,7 +81,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputDesignerGeneratedSourceCode_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputDesignerGeneratedSourceCode_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try : PrintSettings.SourceOptions.OutputDesignerCode = chkOutputDesignerGeneratedSourceCode.IsChecked
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
@@ -107,7 +107,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputLineNumbers_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputLineNumbers_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.LineNumberOptions.OutputLineNumbers = chkOutputLineNumbers.IsChecked
                 ' Collapsed rather than Hidden, so the interval panel takes no layout space while
@@ -126,7 +126,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub rbtnLineNumbersResetNever_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnLineNumbersResetNever_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             ' The three reset handlers are also wired to Unchecked and do not test IsChecked, so
             ' moving from one button to another runs two of them; the stored scope is whichever
             ' ran last.
@@ -139,7 +139,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub rbtnLineNumbersResetStartOfProcedure_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnLineNumbersResetStartOfProcedure_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try : PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProcedure : QueueRefresh()
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
@@ -148,7 +148,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub rbtnLineNumbersResetStartOfProjectItem_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnLineNumbersResetStartOfProjectItem_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try : PrintSettings.LineNumberOptions.ResetScope = LineNumberResetScope.StartOfProjectItem : QueueRefresh()
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
@@ -157,13 +157,13 @@ Partial Friend Class PrintOptionsWindow
     End Sub
 
     Private Sub LineNumberIntervalChanged(newValue As Decimal)
-        If ShowFooters = False Then
-            ShowFooters = True
+        If SuppressOptionEvents = False Then
+            SuppressOptionEvents = True
             ' Interval arrives as a whole number from 1 to 100, the spinner limits set in
             ' BindLineNumberOptions.
             PrintSettings.LineNumberOptions.Interval = newValue
             QueueRefresh()
-            ShowFooters = False
+            SuppressOptionEvents = False
         End If
     End Sub
 
@@ -219,7 +219,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub chkOutputCoversheet_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputCoversheet_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.CoversheetOptions.OutputCoversheet = ChkOutputCoversheet.IsChecked
                 ' The box is reloaded from the setting, so any typing that never reached the
@@ -265,19 +265,19 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub btnAlternativeLineColorDefault_Click(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "btnAlternativeLineColorDefault_Click"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 ' The guard is raised before the picker and spinner are set, so their ColorChanged
                 ' and ValueChanged handlers stay idle. Both settings are then written here from
                 ' the control values, with a single refresh.
-                ShowFooters = True
+                SuppressOptionEvents = True
                 ' Defaults are LightSlateGray at an alpha blend of 30.
                 clrAlternativeLineColor.Color = Drawing.Color.LightSlateGray
                 txtAlternativeLineColorAlphaBlend.Value = 30
                 PrintSettings.AlternativeLineOptions.BackColor = clrAlternativeLineColor.Color
                 PrintSettings.AlternativeLineOptions.AlphaBlend = txtAlternativeLineColorAlphaBlend.Value
                 QueueRefresh()
-                ShowFooters = False
+                SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -286,10 +286,10 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkUseAlternativeLineColors_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkUseAlternativeLineColors_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.AlternativeLineOptions.UseAlternativeColors = chkUseAlternativeLineColors.IsChecked
-                ShowFooters = True
+                SuppressOptionEvents = True
                 ' Every colour control follows the checkbox, so colour and transparency can only
                 ' be edited while alternating colours are on.
                 clrAlternativeLineColor.IsEnabled = PrintSettings.AlternativeLineOptions.UseAlternativeColors
@@ -299,7 +299,7 @@ Partial Friend Class PrintOptionsWindow
                 lblAlternativeLineBackgroundColor.IsEnabled = PrintSettings.AlternativeLineOptions.UseAlternativeColors
                 lblAlternativeLineBackgroundColor.IsEnabled = PrintSettings.AlternativeLineOptions.UseAlternativeColors
                 lblTransparency.IsEnabled = PrintSettings.AlternativeLineOptions.UseAlternativeColors
-                QueueRefresh() : ShowFooters = False
+                QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -307,10 +307,10 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub AlternativeLineColorChanged(newColor As Drawing.Color)
         Const NameOfThisSub As String = "clrAlternativeLineColor_ColorChanged"
-        If ShowFooters = False Then
+        If SuppressOptionEvents = False Then
             Try
                 PrintSettings.AlternativeLineOptions.BackColor = newColor
-                ShowFooters = True : QueueRefresh() : ShowFooters = False
+                SuppressOptionEvents = True : QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -318,13 +318,13 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub AlternativeLineAlphaChanged(newValue As Decimal)
         Const NameOfThisSub As String = "txtAlternativeLineColorAlphaBlend_DecimalChanged"
-        If ShowFooters = False Then
+        If SuppressOptionEvents = False Then
             Try
                 ' Reads the control rather than newValue. A value equal to the stored one is dropped, so
                 ' the spinner settling on its current value queues no refresh.
                 Dim decNew As Decimal = txtAlternativeLineColorAlphaBlend.Value
                 If Not decNew = PrintSettings.AlternativeLineOptions.AlphaBlend Then
-                    PrintSettings.AlternativeLineOptions.AlphaBlend = decNew : ShowFooters = True : QueueRefresh() : ShowFooters = False
+                    PrintSettings.AlternativeLineOptions.AlphaBlend = decNew : SuppressOptionEvents = True : QueueRefresh() : SuppressOptionEvents = False
                 End If
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
@@ -380,7 +380,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkOutputBitmaps_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkOutputBitmaps_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.BitmapOptions.OutputBitmaps = chkOutputBitmaps.IsChecked
                 ' The folder and alignment controls are usable only while bitmaps are printed.
@@ -398,7 +398,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub rbtnBitmapAlignmentCenter_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnBitmapAlignmentCenter_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 ' Also wired to Unchecked; the IsChecked test turns the unchecking call into a
                 ' no-op, so only the newly selected button writes the alignment.
@@ -410,7 +410,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub rbtnBitmapAlignmentLeft_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnBitmapAlignmentLeft_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 If rbtnBitmapsAlignmentLeft.IsChecked Then PrintSettings.BitmapOptions.Alignment = HeaderStyle.Left
             Catch ex As Exception
@@ -420,7 +420,7 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub rbtnBitmapAlignmentRight_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "rbtnBitmapAlignmentight_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 If rbtnBitmapsAlignmentRight.IsChecked Then PrintSettings.BitmapOptions.Alignment = HeaderStyle.Right
             Catch ex As Exception
@@ -461,17 +461,17 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub chkDrawConnectingLines_Changed(sender As Object, e As RoutedEventArgs)
         Const NameOfThisSub As String = "chkUseAlternativeLineColors_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.ConnectingLineOptions.DrawLines = chkDrawConnectingLines.IsChecked
-                ShowFooters = True
+                SuppressOptionEvents = True
                 ' The thickness and colour controls are usable only while connecting lines are
                 ' drawn.
                 cboConnectingLinesThickness.IsEnabled = PrintSettings.ConnectingLineOptions.DrawLines
                 clrConnectingLines.IsEnabled = PrintSettings.ConnectingLineOptions.DrawLines
                 lblConnectingLinesColor.IsEnabled = PrintSettings.ConnectingLineOptions.DrawLines
                 lblConnectingLinesThickness.IsEnabled = PrintSettings.ConnectingLineOptions.DrawLines
-                QueueRefresh() : ShowFooters = False
+                QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -479,16 +479,16 @@ Partial Friend Class PrintOptionsWindow
     End Sub
     Private Sub ConnectingLineColorChanged(newColor As Drawing.Color)
         Const NameOfThisSub As String = "clrDrawConnectingLines_ColorChanged"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 PrintSettings.ConnectingLineOptions.LineStyle.Color = newColor
                 ' Raised before PopulateThicknessOptions, because replacing the combo's items and
                 ' setting SelectedIndex can raise SelectionChanged, which must not be taken as a
                 ' thickness choice.
-                ShowFooters = True
+                SuppressOptionEvents = True
                 ' The thickness samples are rebuilt so their brushes use the new line colour.
                 PopulateThicknessOptions()
-                QueueRefresh() : ShowFooters = False
+                QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, NameOfThisSub)
             End Try
@@ -497,7 +497,7 @@ Partial Friend Class PrintOptionsWindow
 
     Private Sub ConnectingLineThickness_Changed(sender As Object, e As Controls.SelectionChangedEventArgs)
         Const sMethod As String = "ConnectingLineThickness_Changed"
-        If Not ShowFooters Then
+        If Not SuppressOptionEvents Then
             Try
                 ' sender is always cboConnectingLinesThickness, the only control wired to this
                 ' handler.
@@ -506,7 +506,7 @@ Partial Friend Class PrintOptionsWindow
                 ' Thickness is the value of the chosen sample entry, 1 to 6, which
                 ' PopulateThicknessOptions maps back to an index.
                 PrintSettings.ConnectingLineOptions.LineStyle.Thickness = CInt(objActiveItem.Thickness)
-                QueueRefresh() : ShowFooters = False
+                QueueRefresh() : SuppressOptionEvents = False
             Catch ex As Exception
                 HandleError(ex, sMethod)
             End Try

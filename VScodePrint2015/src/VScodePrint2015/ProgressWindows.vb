@@ -156,7 +156,7 @@ Partial Friend Class SolutionProgressWindow : Inherits MyCustomControls.CustomWi
         ' Bindings in the XAML resolve against this window's own properties.
         Me.DataContext = Me
 
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         Me.Caption = ResourceLoader.GetString(61528)
     End Sub
     Friend Sub UpdateProjectProgress(ByVal ProjectName As String, ByVal Current As Integer, ByVal Total As Integer)
@@ -197,7 +197,7 @@ Partial Friend Class GenerateProgressWindow : Inherits MyCustomControls.CustomWi
         Dim strVersion As String = AddInModule.PrintSettings.rtSln.strRVersion
 
         ' Add any initialization after the InitializeComponent() call.
-        ucWindowTitle.Version = AddInModule.SourcePath
+        ucWindowTitle.Version = AddInModule.VersionText
         Me.Caption = ResourceLoader.GetString(61849)
         InitializeWindow()
     End Sub

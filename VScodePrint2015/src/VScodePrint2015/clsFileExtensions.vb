@@ -8,7 +8,7 @@ Namespace VScodePrint2015
     ''' culture, so ContainsKey, Item and GetKind ignore case. Each MapEntry keeps the extension as
     ''' it was first given.
     ''' </summary>
-    Public Class clsFleExtensions
+    Public Class clsFileExtensions
         Inherits DictionaryBase
         Private TAG_FILE_EXT As String = ResourceLoader.kr(19700)
 
@@ -272,5 +272,5 @@ Namespace VScodePrint2015
             End Get
         End Property
 
-    End Class 'clsFleExtensions
+    End Class 'clsFileExtensions
 End Namespace
