@@ -203,10 +203,6 @@ Namespace Support
       Return s.Substring(0, pos)
     End Function
 
-    Friend Function AdjustString(s As String, marker As String) As String
-      Return RemoveText(s, marker)
-    End Function
-
     Friend Function fnRemovePrefix(text As String, prefix As String) As String
       If text.StartsWith(prefix, StringComparison.Ordinal) Then Return text.Substring(prefix.Length)
       Return text

@@ -20,20 +20,20 @@ Friend Module SessionFiles
 
 
     ''' <summary>
-    ''' Values start at 1, so a LogKind left at its default of 0 matches neither member.
+    ''' Values start at 1, so a CopyKind left at its default of 0 matches neither member.
     ''' </summary>
-    Public Enum LogKind
+    Public Enum CopyKind
         Primary = 1
         Secondary = 2
         Encrypted = 3
     End Enum
 
     ''' <summary>
-    ''' Writes source to target: encrypted with key and iv (AES, CBC) for LogKind.Encrypted, as it
+    ''' Writes source to target: encrypted with key and iv (AES, CBC) for CopyKind.Encrypted, as it
     ''' is otherwise.
     ''' </summary>
-    Friend Sub CopyFile(ByVal source As String, ByVal target As String, ByVal key As Byte(), ByVal iv As Byte(), ByVal kind As LogKind)
-        If kind <> LogKind.Encrypted Then
+    Friend Sub CopyFile(ByVal source As String, ByVal target As String, ByVal key As Byte(), ByVal iv As Byte(), ByVal kind As CopyKind)
+        If kind <> CopyKind.Encrypted Then
             IO.File.Copy(source, target, True)
             Return
         End If

@@ -896,7 +896,7 @@ Public Class clsMessages : Implements IDisposable
       ' The plain file must exist before the next call, which takes sSource as its source path and
       ' sTarget as its output.
       XDMessageTextLocal.Save(sSource)
-      SessionFiles.CopyFile(sSource, sTarget, pCryptKey, pCryptIV, SessionFiles.LogKind.Encrypted)
+      SessionFiles.CopyFile(sSource, sTarget, pCryptKey, pCryptIV, SessionFiles.CopyKind.Encrypted)
     Catch ex As Exception
       Dim msg As MsgBoxResult = MsgBox(ResourceLoader.kr(25723) & sTarget & ResourceLoader.kr(25627) & Err.Description,
                                       MsgBoxStyle.Critical Or MsgBoxStyle.MsgBoxSetForeground)
