@@ -94,7 +94,7 @@ Namespace VScodePrint2015
         ''' licence check in this class writes it. MenuItemCallback uses it to gate the print, range
         ''' and settings commands.
         ''' </summary>
-        Private m_isRegistered As Boolean = False
+        Private m_isSolutionLoaded As Boolean = False
 
         Private ReadOnly m_package As Package
 
@@ -120,7 +120,7 @@ Namespace VScodePrint2015
 
             Me.m_package = ownerPackage
 
-            m_isRegistered = False
+            m_isSolutionLoaded = False
             m_connect = New Connect
             ' Pairs with OnDisconnection in Dispose.
             m_connect.OnConnection()
@@ -137,7 +137,7 @@ Namespace VScodePrint2015
             ' the first status query.
             ValidateLicense()
 
-            Dim commandService = DirectCast(getService.GetService(GetType(IMenuCommandService)), OleMenuCommandService)
+            Dim commandService = DirectCast(ServiceProvider.GetService(GetType(IMenuCommandService)), OleMenuCommandService)
             ' Without a command service, none of the commands are registered.
             If commandService IsNot Nothing Then
                 'create the command for each button/menu and a handler for click event
@@ -210,12 +210,12 @@ Namespace VScodePrint2015
 
             cmdId = CUInt(mc.CommandID.ID)
             ' These five commands do not depend on a loaded solution, so their status queries
-            ' leave m_isRegistered unchanged.
+            ' leave m_isSolutionLoaded unchanged.
             If cmdId = CmdOptions Or cmdId = CmdUpdate Or cmdId = CmdAbout Or cmdId = CmdHelp Or cmdId = CmdWebsite Then
             Else
                 ' One field serves all commands, so the most recent status query decides whether
                 ' the next click may print.
-                m_isRegistered = isActive <> 0
+                m_isSolutionLoaded = isActive <> 0
             End If
         End Sub
 
@@ -226,7 +226,7 @@ Namespace VScodePrint2015
             ' receives its text in SetCommandText. Invoking it runs no code here.
             Dim oleCommand = New OleMenuCommand(handler, newCmdId)
             ' Handlers on the same event run in the order added, so text and enabled state are set
-            ' before CheckSolutionContext updates m_isRegistered.
+            ' before CheckSolutionContext updates m_isSolutionLoaded.
             AddHandler oleCommand.BeforeQueryStatus, AddressOf CommandStatusChanged
             service.AddCommand(oleCommand)
             AddHandler oleCommand.BeforeQueryStatus, AddressOf CheckSolutionContext
@@ -234,7 +234,7 @@ Namespace VScodePrint2015
         End Sub
 
 
-        Private ReadOnly Property getService() As System.IServiceProvider
+        Private ReadOnly Property ServiceProvider() As System.IServiceProvider
             Get
                 Return Me.m_package
             End Get
@@ -391,7 +391,7 @@ Namespace VScodePrint2015
                     Case CommandKind.All
                         sMsg = ResourceLoader.GetString(35829)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(35840))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             ' Quality follows scope: All prints High, Current Normal, Selected
                             ' Low.
@@ -403,7 +403,7 @@ Namespace VScodePrint2015
                     Case CommandKind.Current
                         sMsg = ResourceLoader.GetString(36011)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(36026))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Normal, m_printManager)
                         Else
@@ -413,7 +413,7 @@ Namespace VScodePrint2015
                     Case CommandKind.Selected
                         sMsg = ResourceLoader.GetString(36057)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(36070))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Low, m_printManager)
                         Else
@@ -422,7 +422,7 @@ Namespace VScodePrint2015
 
                     Case CommandKind.Range
                         sMsg = ResourceLoader.GetString(36099)
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             Dim SCV As New SmartFormatter
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintFiles(SCV.InitPrjSettings(), True, m_printManager)
@@ -432,7 +432,7 @@ Namespace VScodePrint2015
                         End If
 
                     Case CommandKind.Register
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             LoadSettingsManager()
                         Else
                             Dim xi = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
