@@ -83,7 +83,7 @@ Public Class SettingsTests
     Assert.Equal(0, settings._cache.Count)
   End Sub
 
-  ' ExecuteCommandPrint writes the snapshot before the options window opens and stores the settings
+  ' ShowPrintOptions writes the snapshot before the options window opens and stores the settings
   ' when it is confirmed; Cancel (DiscardChanges) reads the snapshot back and stores it.
   <Fact>
   Public Sub TheOptionsWindowKeepsConfirmedEditsAndRestoresCancelledOnes()

@@ -397,7 +397,7 @@ Namespace VScodePrint2015
                             ' Low.
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.High, m_printManager)
                         Else
-                            Dim ckb = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Current
@@ -407,7 +407,7 @@ Namespace VScodePrint2015
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Normal, m_printManager)
                         Else
-                            Dim ckd = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Selected
@@ -423,19 +423,19 @@ Namespace VScodePrint2015
                     Case CommandKind.Range
                         sMsg = ResourceLoader.GetString(36099)
                         If m_isSolutionLoaded Then
-                            Dim SCV As New SmartFormatter
+                            Dim formatter As New SmartFormatter
                             m_printManager.EnsureInitialized()
-                            m_printSession.PrintFiles(SCV.InitPrjSettings(), True, m_printManager)
+                            m_printSession.PrintFiles(formatter.InitPrjSettings(), True, m_printManager)
 
                         Else
-                            Dim ci = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
                     Case CommandKind.Register
                         If m_isSolutionLoaded Then
                             LoadSettingsManager()
                         Else
-                            Dim xi = MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
+                            MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
                         End If
 
 
@@ -443,7 +443,7 @@ Namespace VScodePrint2015
                     ' options, Update opens the second registration window, Website opens the help
                     ' URL, About opens the user guide, and Options opens the registration window.
                     Case CommandKind.Help
-                        ExecuteCommandPrint()
+                        ShowPrintOptions()
 
 
                     Case CommandKind.Update
@@ -455,16 +455,16 @@ Namespace VScodePrint2015
 
 
                     Case CommandKind.About
-                        ShowHelpDocAccelerator()
+                        ShowUserGuide()
 
                     Case CommandKind.Options
                         ShowRegistration()
 
                 End Select
 
-            Catch yk As Exception
+            Catch ex As Exception
                 ' sMsg holds the last stage reached, so the report shows which branch failed.
-                AddInModule.ReportError(yk, sMsg)
+                AddInModule.ReportError(ex, sMsg)
 
             Finally
                 ' Pairs with the LogEvent at the start of the Try and runs even after an error.
@@ -633,7 +633,7 @@ Namespace VScodePrint2015
             End If
         End Sub
 
-        Private Sub ShowHelpDocAccelerator()
+        Private Sub ShowUserGuide()
             Dim sFile = String.Concat(AddInModule.GetAppFolder(), ResourceLoader.GetString(36621))
             ' In debug mode, the guide is taken from AppFolderPath under a fixed file name instead
             ' of the resource path.
@@ -644,7 +644,7 @@ Namespace VScodePrint2015
         End Sub
 
 
-        Private Sub ExecuteCommandPrint()
+        Private Sub ShowPrintOptions()
             Dim sCheckFunction As String = ""
             Dim oWin As PrintOptionsWindow = Nothing
 
@@ -673,9 +673,9 @@ Namespace VScodePrint2015
                     AddInModule.SettingsSaved = AddInModule.ActiveCommandHandler.ApplyOptions()
                 Else
                     ' Otherwise the temp file is processed against the Visual Studio INI name.
-                    Dim openIniCompileDefault = New XmlAttributeStore
+                    Dim attributeStore = New XmlAttributeStore
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(37101))
-                    Dim bFileOK = openIniCompileDefault.Process_File(tempPath, AddInModule.GetVsIniName())
+                    Dim bFileOK = attributeStore.Process_File(tempPath, AddInModule.GetVsIniName())
                     AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(37068))
                 End If
 
