@@ -382,7 +382,7 @@ Namespace VScodePrint2015
                         kind = CommandKind.Options
                 End Select
 
-                Dim gsLocation = String.Format("ProjTyp: {0}   FrameWork: {1}", kind, layout)
+                Dim commandDescription = String.Format("ProjTyp: {0}   FrameWork: {1}", kind, layout)
 
                 ' Runs for every command. Custom has no case in ApplyLayout, so non-print commands
                 ' keep their current zoom, including the Settings zoom set above for CmdRegister.
@@ -578,19 +578,19 @@ Namespace VScodePrint2015
         ''' <summary>
         ''' Set the owner of a new window
         ''' </summary>
-        ''' <param name="oThisWinForm"></param>
-        Friend Shared Sub SetOwnerWindow(ByVal oThisWinForm As System.Windows.Window)
+        ''' <param name="window"></param>
+        Friend Shared Sub SetOwnerWindow(ByVal window As System.Windows.Window)
             ' The WPF window gets the Visual Studio main window as its owner, so it stays above
             ' it. Call this before ShowDialog.
             Dim iHwnd = AddInModule.HostApplication.MainWindow.HWnd
-            Dim oHelper = New System.Windows.Interop.WindowInteropHelper(oThisWinForm)
+            Dim oHelper = New System.Windows.Interop.WindowInteropHelper(window)
             oHelper.Owner = iHwnd
         End Sub
 
-        Friend Shared Sub ClearOwnerWindow(ByVal thisWinForm As System.Windows.Window)
+        Friend Shared Sub ClearOwnerWindow(ByVal window As System.Windows.Window)
             Dim hwnd_VSHOST As Integer
             hwnd_VSHOST = AddInModule.HostApplication.MainWindow.HWnd
-            Dim ofrmHelper = New System.Windows.Interop.WindowInteropHelper(thisWinForm)
+            Dim ofrmHelper = New System.Windows.Interop.WindowInteropHelper(window)
             ' Removes the owner link to the Visual Studio main window.
             ofrmHelper.Owner = IntPtr.Zero
         End Sub
