@@ -40,8 +40,8 @@ Namespace VScodePrint2015
 		Private cmdPrintParseTreeNode As CommandBarButton
 		Private mnuPrintParseTreeNodes As CommandBarPopup = Nothing
 
-		Private m_CodeModel As CodePrintSession
-		Private m_ProjectItemEvents As clsProjectItemMembers
+		Private m_PrintSession As CodePrintSession
+		Private m_ItemMembers As clsProjectItemMembers
 		Private m_ThisProjectLoaded As Boolean
 
 		Private WithEvents m_CodeModelEvents As EnvDTE80.CodeModelEvents
@@ -410,9 +410,9 @@ Namespace VScodePrint2015
 							AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), ResourceLoader.GetString(15420))
 
 
-							m_CodeModel = New CodePrintSession
-							m_ProjectItemEvents = New clsProjectItemMembers
-							m_CodeModel.ProjectItemMembers = m_ProjectItemEvents
+							m_PrintSession = New CodePrintSession
+							m_ItemMembers = New clsProjectItemMembers
+							m_PrintSession.ProjectItemMembers = m_ItemMembers
 							AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), ResourceLoader.GetString(11648))
 
 
@@ -570,10 +570,10 @@ Namespace VScodePrint2015
 				' Any startup exception is logged and shown, and both flags are reset.
 				' ParseOptionsValue is cleared because it may have been left True by the probing
 				' step.
-				Dim str1 As String
-				str1 = String.Format(ResourceLoader.GetString(16817), eOnConnect.ToString)
-				AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), str1)
-				Dim _dlgResult As MsgBoxResult = MsgBox(str1)
+				Dim errorText As String
+				errorText = String.Format(ResourceLoader.GetString(16817), eOnConnect.ToString)
+				AddInModule.Logger.WriteStatus(ResourceLoader.GetString(14780), ResourceLoader.GetString(14801), errorText)
+				Dim _dlgResult As MsgBoxResult = MsgBox(errorText)
 				AddInModule.IsRecording = False
 				AddInModule.ParseOptionsValue = False
 			Finally
@@ -601,8 +601,8 @@ Namespace VScodePrint2015
 						AddInModule.ActiveCommandHandler.WriteSetting(ResourceLoader.GetString(16939), "")
 					End If
 
-					m_CodeModel = Nothing
-					m_ProjectItemEvents = Nothing
+					m_PrintSession = Nothing
+					m_ItemMembers = Nothing
 					AddInModule.ActiveDte = Nothing
 
 					Try
@@ -704,8 +704,8 @@ Namespace VScodePrint2015
 			' with disposing True, but the fields below are cleared in both cases.
 			If Not Me.disposedValue Then
 				If disposing Then
-					If (m_CodeModel IsNot Nothing) Then
-						m_CodeModel.Dispose()
+					If (m_PrintSession IsNot Nothing) Then
+						m_PrintSession.Dispose()
 					End If
 					If (AddInModule.MessageCatalog Is Nothing = False) Then
 						AddInModule.MessageCatalog.Dispose()
@@ -717,7 +717,7 @@ Namespace VScodePrint2015
 
 				cmdPrintParseTreeNode = Nothing
 				mnuPrintParseTreeNodes = Nothing
-				m_ProjectItemEvents = Nothing
+				m_ItemMembers = Nothing
 				m_CodeModelEvents = Nothing
 				m_CheckRegistration = Nothing
 			End If
