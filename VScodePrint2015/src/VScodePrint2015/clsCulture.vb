@@ -9,7 +9,7 @@ Namespace VScodePrint2015
 	Public Class clsCulture
 		Const ClassName As String = "clsCulture"
 
-		Private m_eCultureChanger As CultureInfo
+		Private m_ActiveCulture As CultureInfo
 
 		Private m_CultureAtStartup As CultureInfo
 		Private m_CurrentUICultureAtStartup As CultureInfo
@@ -59,7 +59,7 @@ Namespace VScodePrint2015
 
 				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17977), m_CurrentCultureName))
 				m_CurrentCultureName = ResourceLoader.GetString(17934)
-				m_eCultureChanger = cOriginalDefault
+				m_ActiveCulture = cOriginalDefault
 			Catch ex As Exception
 				AddInModule.HandleError(ex, sFuncName)
 			End Try
@@ -78,7 +78,7 @@ Namespace VScodePrint2015
 		''' </summary>
 		Friend ReadOnly Property ActiveCulture() As CultureInfo
 			Get
-				Return m_eCultureChanger
+				Return m_ActiveCulture
 			End Get
 		End Property
 		Friend ReadOnly Property ThreadCulture() As CultureInfo
