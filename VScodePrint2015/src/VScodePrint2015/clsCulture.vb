@@ -21,8 +21,8 @@ Namespace VScodePrint2015
 			Dim sFuncName As String = ""
 			Try
 				AddInModule.Logger.EnterFunction(ResourceLoader.GetString(17831), ResourceLoader.GetString(18036), "")
-				' Captured at construction, before DetectLanguage runs; ThreadCulture and
-				' ThreadUiCulture keep returning these startup values even if the thread culture
+				' Captured at construction, before DetectLanguage runs; StartupCulture and
+				' StartupUiCulture keep returning these startup values even if the thread culture
 				' later changes.
 				m_CultureAtStartup = Threading.Thread.CurrentThread.CurrentCulture
 				m_CurrentUICultureAtStartup = Threading.Thread.CurrentThread.CurrentUICulture
@@ -81,12 +81,12 @@ Namespace VScodePrint2015
 				Return m_ActiveCulture
 			End Get
 		End Property
-		Friend ReadOnly Property ThreadCulture() As CultureInfo
+		Friend ReadOnly Property StartupCulture() As CultureInfo
 			Get
 				Return m_CultureAtStartup
 			End Get
 		End Property
-		Friend ReadOnly Property ThreadUiCulture() As CultureInfo
+		Friend ReadOnly Property StartupUiCulture() As CultureInfo
 			Get
 				Return m_CurrentUICultureAtStartup
 			End Get
