@@ -613,7 +613,7 @@ Namespace VScodePrint2015
             ' Under the .NET Framework default of shell execution, the URL opens in the default
             ' browser.
             Dim startInfo = New ProcessStartInfo(sHelpURL)
-            Dim p = System.Diagnostics.Process.Start(startInfo)
+            System.Diagnostics.Process.Start(startInfo)
 
         End Sub
 
@@ -639,7 +639,7 @@ Namespace VScodePrint2015
             ' of the resource path.
             If AddInModule.IsDebugMode() Then sFile = Path.Combine(AddInModule.AppFolderPath(), "VScodePrintUserGuide2015.pdf")
             ' The file opens in the application associated with its type.
-            Dim p1 = System.Diagnostics.Process.Start(sFile)
+            System.Diagnostics.Process.Start(sFile)
 
         End Sub
 
@@ -662,7 +662,7 @@ Namespace VScodePrint2015
                 AddInModule.ActiveCommandHandler.SetValue(ResourceLoader.GetString(36722), tempPath)
                 AddInModule.ActiveCommandHandler.SaveOptions("", tempPath)
 
-                Dim r = oWin.ShowDialog()
+                oWin.ShowDialog()
 
                 AddInModule.ProgressItem.UnLogEvent(ResourceLoader.GetString(35663), ResourceLoader.GetString(36695), ResourceLoader.GetString(36825))
                 If oWin.DialogResult.HasValue And oWin.DialogResult.Value Then
