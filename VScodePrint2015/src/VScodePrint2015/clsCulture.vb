@@ -40,13 +40,13 @@ Namespace VScodePrint2015
 			Try
 				AddInModule.Logger.EnterFunction(ResourceLoader.GetString(17831), ResourceLoader.GetString(17852), "")
 
-				Dim cOriginalDefault As CultureInfo
+				Dim uiCulture As CultureInfo
 				' The UI culture is used here, not the formatting culture.
-				cOriginalDefault = Threading.Thread.CurrentThread.CurrentUICulture
+				uiCulture = Threading.Thread.CurrentThread.CurrentUICulture
 
-				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17887), cOriginalDefault.Name))
+				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17887), uiCulture.Name))
 
-				Dim strCultureName As String = cOriginalDefault.Name
+				Dim strCultureName As String = uiCulture.Name
 				m_CurrentCultureName = ResourceLoader.GetString(17934)
 
 				If (strCultureName.StartsWith(ResourceLoader.GetString(17945))) Then
@@ -59,7 +59,7 @@ Namespace VScodePrint2015
 
 				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17977), m_CurrentCultureName))
 				m_CurrentCultureName = ResourceLoader.GetString(17934)
-				m_ActiveCulture = cOriginalDefault
+				m_ActiveCulture = uiCulture
 			Catch ex As Exception
 				AddInModule.HandleError(ex, sFuncName)
 			End Try
