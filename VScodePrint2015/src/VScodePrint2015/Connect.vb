@@ -688,8 +688,8 @@ Namespace VScodePrint2015
 						End If
 					Next
 
-				Catch eCheckCommandStatus As Exception
-					AddInModule.HandleError(eCheckCommandStatus, sFuncName)
+				Catch ex As Exception
+					AddInModule.HandleError(ex, sFuncName)
 				End Try
 			End Set
 

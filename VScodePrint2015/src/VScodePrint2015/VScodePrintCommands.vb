@@ -270,7 +270,7 @@ Namespace VScodePrint2015
                 sMsg = ResourceLoader.GetString(35733)
 
                 AddInModule.ActiveCulture.Refresh()
-                Dim oUICulture As CultureInfo = Thread.CurrentThread.CurrentCulture
+                Dim currentCulture As CultureInfo = Thread.CurrentThread.CurrentCulture
                 ' Page and line counters restart at 1 for every command.
                 AddInModule.PageCount = 1
                 AddInModule.CurrentLine = AddInModule.PageCount
