@@ -94,7 +94,7 @@ Namespace VScodePrint2015
         ''' licence check in this class writes it. MenuItemCallback uses it to gate the print, range
         ''' and settings commands.
         ''' </summary>
-        Private m_isRegistered As Boolean = False
+        Private m_isSolutionLoaded As Boolean = False
 
         Private ReadOnly m_package As Package
 
@@ -120,7 +120,7 @@ Namespace VScodePrint2015
 
             Me.m_package = ownerPackage
 
-            m_isRegistered = False
+            m_isSolutionLoaded = False
             m_connect = New Connect
             ' Pairs with OnDisconnection in Dispose.
             m_connect.OnConnection()
@@ -210,12 +210,12 @@ Namespace VScodePrint2015
 
             cmdId = CUInt(mc.CommandID.ID)
             ' These five commands do not depend on a loaded solution, so their status queries
-            ' leave m_isRegistered unchanged.
+            ' leave m_isSolutionLoaded unchanged.
             If cmdId = CmdOptions Or cmdId = CmdUpdate Or cmdId = CmdAbout Or cmdId = CmdHelp Or cmdId = CmdWebsite Then
             Else
                 ' One field serves all commands, so the most recent status query decides whether
                 ' the next click may print.
-                m_isRegistered = isActive <> 0
+                m_isSolutionLoaded = isActive <> 0
             End If
         End Sub
 
@@ -226,7 +226,7 @@ Namespace VScodePrint2015
             ' receives its text in SetCommandText. Invoking it runs no code here.
             Dim oleCommand = New OleMenuCommand(handler, newCmdId)
             ' Handlers on the same event run in the order added, so text and enabled state are set
-            ' before CheckSolutionContext updates m_isRegistered.
+            ' before CheckSolutionContext updates m_isSolutionLoaded.
             AddHandler oleCommand.BeforeQueryStatus, AddressOf CommandStatusChanged
             service.AddCommand(oleCommand)
             AddHandler oleCommand.BeforeQueryStatus, AddressOf CheckSolutionContext
@@ -386,7 +386,7 @@ Namespace VScodePrint2015
                     Case CommandKind.All
                         sMsg = ResourceLoader.GetString(35829)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(35840))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             ' Quality follows scope: All prints High, Current Normal, Selected
                             ' Low.
@@ -398,7 +398,7 @@ Namespace VScodePrint2015
                     Case CommandKind.Current
                         sMsg = ResourceLoader.GetString(36011)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(36026))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Normal, m_printManager)
                         Else
@@ -408,7 +408,7 @@ Namespace VScodePrint2015
                     Case CommandKind.Selected
                         sMsg = ResourceLoader.GetString(36057)
                         AddInModule.ProgressItem.MsgBarStat(ResourceLoader.GetString(36070))
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintCodeToPrinter(AddInModule.PrintQuality.Low, m_printManager)
                         Else
@@ -417,7 +417,7 @@ Namespace VScodePrint2015
 
                     Case CommandKind.Range
                         sMsg = ResourceLoader.GetString(36099)
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             Dim formatter As New SmartFormatter
                             m_printManager.EnsureInitialized()
                             m_printSession.PrintFiles(formatter.InitPrjSettings(), True, m_printManager)
@@ -427,7 +427,7 @@ Namespace VScodePrint2015
                         End If
 
                     Case CommandKind.Register
-                        If m_isRegistered Then
+                        If m_isSolutionLoaded Then
                             LoadSettingsManager()
                         Else
                             MsgBox(String.Format(ResourceLoader.GetString(35867)), MsgBoxStyle.Exclamation)
@@ -438,7 +438,7 @@ Namespace VScodePrint2015
                     ' options, Update opens the second registration window, Website opens the help
                     ' URL, About opens the user guide, and Options opens the registration window.
                     Case CommandKind.Help
-                        ExecuteCommandPrint()
+                        ShowPrintOptions()
 
 
                     Case CommandKind.Update
@@ -450,7 +450,7 @@ Namespace VScodePrint2015
 
 
                     Case CommandKind.About
-                        ShowHelpDocAccelerator()
+                        ShowUserGuide()
 
                     Case CommandKind.Options
                         ShowRegistration()
@@ -573,19 +573,19 @@ Namespace VScodePrint2015
         ''' <summary>
         ''' Set the owner of a new window
         ''' </summary>
-        ''' <param name="oThisWinForm"></param>
-        Friend Shared Sub SetOwnerWindow(ByVal oThisWinForm As System.Windows.Window)
+        ''' <param name="window"></param>
+        Friend Shared Sub SetOwnerWindow(ByVal window As System.Windows.Window)
             ' The WPF window gets the Visual Studio main window as its owner, so it stays above
             ' it. Call this before ShowDialog.
             Dim iHwnd = AddInModule.HostApplication.MainWindow.HWnd
-            Dim oHelper = New System.Windows.Interop.WindowInteropHelper(oThisWinForm)
+            Dim oHelper = New System.Windows.Interop.WindowInteropHelper(window)
             oHelper.Owner = iHwnd
         End Sub
 
-        Friend Shared Sub ClearOwnerWindow(ByVal thisWinForm As System.Windows.Window)
+        Friend Shared Sub ClearOwnerWindow(ByVal window As System.Windows.Window)
             Dim hwnd_VSHOST As Integer
             hwnd_VSHOST = AddInModule.HostApplication.MainWindow.HWnd
-            Dim ofrmHelper = New System.Windows.Interop.WindowInteropHelper(thisWinForm)
+            Dim ofrmHelper = New System.Windows.Interop.WindowInteropHelper(window)
             ' Removes the owner link to the Visual Studio main window.
             ofrmHelper.Owner = IntPtr.Zero
         End Sub
@@ -628,7 +628,7 @@ Namespace VScodePrint2015
             End If
         End Sub
 
-        Private Sub ShowHelpDocAccelerator()
+        Private Sub ShowUserGuide()
             Dim sFile = String.Concat(AddInModule.GetAppFolder(), ResourceLoader.GetString(36621))
             ' In debug mode, the guide is taken from AppFolderPath under a fixed file name instead
             ' of the resource path.
@@ -639,7 +639,7 @@ Namespace VScodePrint2015
         End Sub
 
 
-        Private Sub ExecuteCommandPrint()
+        Private Sub ShowPrintOptions()
             Dim sCheckFunction As String = ""
             Dim oWin As PrintOptionsWindow = Nothing
 

@@ -21,8 +21,8 @@ Namespace VScodePrint2015
 			Dim sFuncName As String = ""
 			Try
 				AddInModule.Logger.EnterFunction(ResourceLoader.GetString(17831), ResourceLoader.GetString(18036), "")
-				' Captured at construction, before DetectLanguage runs; ThreadCulture and
-				' ThreadUiCulture keep returning these startup values even if the thread culture
+				' Captured at construction, before DetectLanguage runs; StartupCulture and
+				' StartupUiCulture keep returning these startup values even if the thread culture
 				' later changes.
 				m_CultureAtStartup = Threading.Thread.CurrentThread.CurrentCulture
 				m_CurrentUICultureAtStartup = Threading.Thread.CurrentThread.CurrentUICulture
@@ -40,13 +40,13 @@ Namespace VScodePrint2015
 			Try
 				AddInModule.Logger.EnterFunction(ResourceLoader.GetString(17831), ResourceLoader.GetString(17852), "")
 
-				Dim cOriginalDefault As CultureInfo
+				Dim uiCulture As CultureInfo
 				' The UI culture is used here, not the formatting culture.
-				cOriginalDefault = Threading.Thread.CurrentThread.CurrentUICulture
+				uiCulture = Threading.Thread.CurrentThread.CurrentUICulture
 
-				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17887), cOriginalDefault.Name))
+				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17887), uiCulture.Name))
 
-				Dim strCultureName As String = cOriginalDefault.Name
+				Dim strCultureName As String = uiCulture.Name
 				m_CurrentCultureName = ResourceLoader.GetString(17934)
 
 				If (strCultureName.StartsWith(ResourceLoader.GetString(17945))) Then
@@ -59,7 +59,7 @@ Namespace VScodePrint2015
 
 				AddInModule.Logger.WriteLog(String.Format(ResourceLoader.GetString(17977), m_CurrentCultureName))
 				m_CurrentCultureName = ResourceLoader.GetString(17934)
-				m_ActiveCulture = cOriginalDefault
+				m_ActiveCulture = uiCulture
 			Catch ex As Exception
 				AddInModule.HandleError(ex, sFuncName)
 			End Try
@@ -81,12 +81,12 @@ Namespace VScodePrint2015
 				Return m_ActiveCulture
 			End Get
 		End Property
-		Friend ReadOnly Property ThreadCulture() As CultureInfo
+		Friend ReadOnly Property StartupCulture() As CultureInfo
 			Get
 				Return m_CultureAtStartup
 			End Get
 		End Property
-		Friend ReadOnly Property ThreadUiCulture() As CultureInfo
+		Friend ReadOnly Property StartupUiCulture() As CultureInfo
 			Get
 				Return m_CurrentUICultureAtStartup
 			End Get
